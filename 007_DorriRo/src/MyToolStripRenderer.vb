@@ -1,0 +1,7 @@
+Class MyToolStripRenderer
+    Inherits System.Windows.Forms.ToolStripProfessionalRenderer
+    Public Sub New()
+        ' Colours come from the table passed here; drawing stays the professional renderer's.
+        MyBase.New(New MyNamespace.ToolRenderer())
+    End Sub
+End Class
