@@ -148,7 +148,7 @@ namespace DBC_ReadWriter
                 {
                     // message line
                     string line = "BO_ ";
-                    line = line + message.MessageId.ToString() + " ";
+                    line = line + ((uint)message.MessageId | (message.ExtendedID ? 0x80000000u : 0u)).ToString() + " ";
                     line = line + this.ParseSigName(message.Name) + ": ";
                     line = line + message.DLC.ToString() + " ";
                     line = line + this.ParseSigName(message.Node);

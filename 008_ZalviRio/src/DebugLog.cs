@@ -24,7 +24,8 @@ namespace ZalviRio
         {
             Error,
             Warning,
-            Info
+            Info,
+            Debug
         }
 
         private DebugLog()
@@ -156,6 +157,11 @@ namespace ZalviRio
                 }
                 if (m_oDebugEventLogQueue != null) m_oDebugEventLogQueue = null;
             }
+        }
+
+        public void LogEvent(string Application, string Location, string Description)
+        {
+            LogEvent(Application, Location, Description, enumDebugEventType.Info);
         }
 
         public void LogEvent(string Application, string Location, string Description, enumDebugEventType EventType)

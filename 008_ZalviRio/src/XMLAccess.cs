@@ -279,6 +279,16 @@ namespace ZalviRio
             Write(oXmlDoc, sLocation, sValue, eValueType);
         }
 
+        public void WriteValue(XmlDocument oXmlDoc, string sLocation, string sValue)
+        {
+            Write(oXmlDoc, sLocation, sValue, enumXMLValueType.String);
+        }
+
+        public void WriteArray_1D(XmlDocument oXmlDoc, string sLocation, string[] sValue)
+        {
+            WriteArray_1D(oXmlDoc, sLocation, sValue, enumXMLValueType.String);
+        }
+
         public void WriteArray_1D(XmlDocument oXmlDoc, string sLocation, string[]sValue, enumXMLValueType eValueType)
         {
             // Example: {"a","b"} becomes "a^b". A null array throws.
@@ -317,6 +327,18 @@ namespace ZalviRio
         public string ReadValue(XmlDocument oXmlDoc, string sLocation, ref enumXMLValueType eValueType)
         {
             return Read(oXmlDoc, sLocation, ref eValueType);
+        }
+
+        public string ReadValue(XmlDocument oXmlDoc, string sLocation)
+        {
+            enumXMLValueType eValueType = enumXMLValueType.Null;
+            return Read(oXmlDoc, sLocation, ref eValueType);
+        }
+
+        public string[] ReadArray_1D(XmlDocument oXmlDoc, string sLocation)
+        {
+            enumXMLValueType eValueType = enumXMLValueType.Null;
+            return ReadArray_1D(oXmlDoc, sLocation, ref eValueType);
         }
 
         /// <summary>
@@ -584,8 +606,7 @@ namespace ZalviRio
                                 case "UInt64":
                                     eValueType = enumXMLValueType.UInt64;
                                     break;
-                                // Matches the text "Float". Write stores Single as "Single", so
-                                // Single values read back with type Null.
+                                case "Single":
                                 case "Float":
                                     eValueType = enumXMLValueType.Single;
                                     break;
