@@ -1729,7 +1729,7 @@ Public Class InterpTable
                             Me.Position.Y + (Me.Size.Height \ 2 - size_.Height / 2))
         End Sub
         Public Sub DrawInterpBoxDisabled(ByVal g As Graphics)
-            g.FillRectangle(New SolidBrush(System.Windows.Forms.SystemColors.Control), New RectangleF(Me.Position.X, Me.Position.Y, Size.Width, Size.Height))
+            g.FillRectangle(New SolidBrush(System.Drawing.SystemColors.Control), New RectangleF(Me.Position.X, Me.Position.Y, Size.Width, Size.Height))
 
             g.DrawRectangle(New System.Drawing.Pen(Color.Black), New System.Drawing.Rectangle(Me.Position.X,
                                                             Me.Position.Y,
@@ -1738,7 +1738,7 @@ Public Class InterpTable
             Dim size_ As SizeF = g.MeasureString(Text, New Font("Century Gothic", m_TextSize))
             g.DrawString(Text,
                             New Font("Century Gothic", m_TextSize),
-                            New SolidBrush(System.Windows.Forms.SystemColors.InactiveCaptionText),
+                            New SolidBrush(System.Drawing.SystemColors.InactiveCaptionText),
                             Me.Position.X + (Me.Size.Width \ 2 - size_.Width / 2),
                             Me.Position.Y + (Me.Size.Height \ 2 - size_.Height / 2))
         End Sub
