@@ -12,6 +12,17 @@ Public Class CANWrapper
     Private m_BaudRate As Integer
 
     ''' <summary>
+    ''' The CAN bus rates, in bits/s, that Connect accepts.
+    ''' </summary>
+    Public Enum enumBaud
+        BAUD_2000k = 2000000
+        BAUD_1000k = 1000000
+        BAUD_500k = 500000
+        BAUD_250k = 250000
+        BAUD_125k = 125000
+    End Enum
+
+    ''' <summary>
     ''' All callers share this one instance, and so share one analyser connection and one set of
     ''' events.
     ''' </summary>

@@ -25,7 +25,7 @@ Public Class RemoteConnection
     Private m_bEnableThread_TCPServer As Boolean = False
 
     Private Const m_sConnectionType As String = "Remote iFace Connection"
-    Private Const m_sUDPBroadcastAddress As String = "255.255.255.255"
+    Private ReadOnly m_sUDPBroadcastAddress As String = My.Settings.UDPBroadcastAddress
     Private Const m_sUDPPort_BroadcastDevice As Integer = 8000
     Private Const m_sUDPPort_Connection As Integer = 8001
     Private Const m_sTCPConnectionPort As Integer = 8003

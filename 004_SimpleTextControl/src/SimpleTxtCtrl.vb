@@ -377,7 +377,7 @@ Partial Public Class SimpleTxtCtrl
     ''' </summary>
     Public Sub NewCANData(ByVal CANMsg As CalnoLin.iFaceCANMsg, ByVal CANTime As UInt32)
         If Not m_oCanParameter Is Nothing Then
-            If (CANMsg.ID = m_oCanParameter.MsgID) AndAlso (CANMsg.MsgType = CType(IIf(m_oCanParameter.ExtenedID, CalnoLin.iFaceCANMsgType.CAN_MSG_EXTENDED_DATA, CalnoLin.iFaceCANMsgType.CAN_MSG_DATA), CalnoLin.iFaceCANMsgType)) Then
+            If (CANMsg.ID = m_oCanParameter.MsgID) AndAlso (CANMsg.MsgType = CType(IIf(m_oCanParameter.ExtenedID, CalnoLin.iFaceCANMsgType.IFACE_CAN_MSG_EXT, CalnoLin.iFaceCANMsgType.IFACE_CAN_MSG_STD), CalnoLin.iFaceCANMsgType)) Then
                 'We have a message queue 
                 m_oQueueCANMessagesRecieved.Enqueue(CANMsg)
             End If

@@ -10,7 +10,7 @@ Public Class CalNotes
 #End Region
 
 #Region "Properties"
-    Public Property l() As String
+    Public Property CalNotes() As String
         Get
             Return m_CalNotes
         End Get
@@ -35,7 +35,7 @@ Public Class CalNotes
             m_CalNotes = System.Text.Encoding.UTF8.GetString(Data, Offset, 512)
             Offset += 512
         Else
-            Me.l = ""
+            Me.CalNotes = ""
         End If
     End Sub
 

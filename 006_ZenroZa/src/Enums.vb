@@ -103,7 +103,7 @@ Public Class InterpolationTable
                 For x As Integer = 0 To TableLen - 1
                     If y = 0 Then
                         If m_InterpTable.InputLinkX = 0 Then
-                            oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) * m_InterpTable.GainX, m_InterpTable.TypeX, 4)
+                            oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) * m_InterpTable.GainX, m_InterpTable.TypeX, 4)
                         Else
                             ' For a linked input the raw value is divided by the divider, and the
                             ' display code follows the divider. For example, raw 1234 with
@@ -111,28 +111,28 @@ Public Class InterpolationTable
                             ' 10, 100 or 1000 leaves the cell as Nothing.
                             Select Case DividerX
                                 Case 1
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 30, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 30, 4)
                                 Case 10
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 31, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 31, 4)
                                 Case 100
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 32, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 32, 4)
                                 Case 1000
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 33, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerX, 33, 4)
                             End Select
                         End If
                     Else
                         If m_InterpTable.InputLinkY = 0 Then
-                            oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) * m_InterpTable.GainY, m_InterpTable.TypeY, 4)
+                            oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) * m_InterpTable.GainY, m_InterpTable.TypeY, 4)
                         Else
                             Select Case DividerY
                                 Case 1
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 30, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 30, 4)
                                 Case 10
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 31, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 31, 4)
                                 Case 100
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 32, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 32, 4)
                                 Case 1000
-                                    oValues(x, y) = ZalviRio.DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 33, 4)
+                                    oValues(x, y) = DisplayHelper.GetDisplayString(m_InterpTable.TableDims(y * 16 + x) / DividerY, 33, 4)
                             End Select
                         End If
                     End If

@@ -556,10 +556,10 @@ Partial Public Class FlashConfig
         m_oXMLAccess.WriteValue(oXMLDocument, String.Format("{0}.UserName", strLocationName), oSaveConfigHistoryEntry.UserName)
         m_oXMLAccess.WriteValue(oXMLDocument, String.Format("{0}.PCName", strLocationName), oSaveConfigHistoryEntry.MachineName)
 
-        ' Base64 adds a third, so a 30000-byte image is stored as 40000 characters.
-        Dim strConfigData As String = System.Convert.ToBase64String(oSaveConfigHistoryEntry.CalibrationData)
+        ' One hexadecimal item per byte, as ReadCalibrationHistory reads them back.
+        Dim strConfigData() As String = Array.ConvertAll(oSaveConfigHistoryEntry.CalibrationData, Function(b) b.ToString("X2"))
 
-        m_oXMLAccess.WriteValue(oXMLDocument, String.Format("{0}.CalibrationData", strLocationName), strConfigData)
+        m_oXMLAccess.WriteArray_1D(oXMLDocument, String.Format("{0}.CalibrationData", strLocationName), strConfigData)
 
     End Sub
 

@@ -27,9 +27,9 @@ Partial Public Class FlashConfig
 					' oCalCompare produces no entry, and neither does an item found only in
 					' oCalCompare.
 					If oInput.Name = (oInput2.Name) Then
-						' IsNot compares object references, not contents. Any two distinct objects
-						' sharing a name give an entry with empty Original and New values.
-						If oInput IsNot oInput2 Then
+						' <> compares contents through the class's own operator. Items that differ
+						' give an entry with empty Original and New values.
+						If oInput <> oInput2 Then
 							Dim oNewDiff As New CalDifference
 							oNewDiff.Type = enumCalDifferenceType.Inputs
 							oNewDiff.Name = oInput.Name
@@ -51,7 +51,7 @@ Partial Public Class FlashConfig
 			For iCanInput = 0 To m_CANInputs.Count - 1
 
 				If oCalCompare.m_CANInputs.Count > iCanInput Then
-					If m_CANInputs(iCanInput) IsNot oCalCompare.m_CANInputs(iCanInput) Then
+					If m_CANInputs(iCanInput) <> oCalCompare.m_CANInputs(iCanInput) Then
 						Dim oNewDiff As New CalDifference
 						oNewDiff.Type = enumCalDifferenceType.CANReceive
 						' D2 pads the one-based index, so index 0 becomes "CAN Rx 01" and index 9
@@ -65,7 +65,7 @@ Partial Public Class FlashConfig
 			Next
 			For iCanInput = 0 To m_CANOutputs.Count - 1
 				If oCalCompare.m_CANOutputs.Count > iCanInput Then
-					If m_CANOutputs(iCanInput) IsNot oCalCompare.m_CANOutputs(iCanInput) Then
+					If m_CANOutputs(iCanInput) <> oCalCompare.m_CANOutputs(iCanInput) Then
 						Dim oNewDiff As New CalDifference
 						oNewDiff.Type = enumCalDifferenceType.CANTransmit
 						oNewDiff.Name = "CAN Tx " & (iCanInput + 1).ToString("D2")
@@ -129,7 +129,7 @@ Partial Public Class FlashConfig
 			For Each oGT As GearTable In m_GearTables
 				For Each oGT2 As GearTable In oCalCompare.m_GearTables
 					If oGT.Name = oGT2.Name Then
-						If oGT IsNot oGT2 Then
+						If oGT <> oGT2 Then
 							Dim oNewDiff As New CalDifference
 							oNewDiff.Type = enumCalDifferenceType.Calibration_GearTable
 							oNewDiff.Name = oGT.Name
@@ -146,7 +146,7 @@ Partial Public Class FlashConfig
 			For Each oIT As InterpolationTable In m_InterpTables
 				For Each oIT2 As InterpolationTable In oCalCompare.m_InterpTables
 					If oIT.Name = oIT2.Name Then
-						If oIT IsNot oIT2 Then
+						If oIT <> oIT2 Then
 							Dim oNewDiff As New CalDifference
 							oNewDiff.Type = enumCalDifferenceType.Calibration_Interp
 							oNewDiff.Name = oIT.Name
@@ -163,7 +163,7 @@ Partial Public Class FlashConfig
 			For Each oGM As GearMap In m_GearMaps
 				For Each oGM2 As GearMap In oCalCompare.m_GearMaps
 					If oGM.Name = oGM2.Name Then
-						If oGM IsNot oGM2 Then
+						If oGM <> oGM2 Then
 							Dim oNewDiff As New CalDifference
 							oNewDiff.Type = enumCalDifferenceType.Calibration_GearMap
 							oNewDiff.Name = oGM.Name
@@ -180,7 +180,7 @@ Partial Public Class FlashConfig
 			For Each o3DM As _3DMap In m_3DMaps
 				For Each o3DM2 As _3DMap In oCalCompare.m_3DMaps
 					If o3DM.Name = o3DM2.Name Then
-						If o3DM IsNot o3DM2 Then
+						If o3DM <> o3DM2 Then
 							Dim oNewDiff As New CalDifference
 							oNewDiff.Type = enumCalDifferenceType.Calibration_3DMap
 							oNewDiff.Name = o3DM.Name
@@ -198,7 +198,7 @@ Partial Public Class FlashConfig
 			' shown as "Channel 05".
 			For iChan As Integer = 0 To m_LoggerChans.Count - 1
 				If oCalCompare.m_LoggerChans.Count > iChan Then
-					If m_LoggerChans(iChan) IsNot oCalCompare.m_LoggerChans(iChan) Then
+					If m_LoggerChans(iChan) <> oCalCompare.m_LoggerChans(iChan) Then
 						Dim oNewDiff As New CalDifference
 						oNewDiff.Type = enumCalDifferenceType.LoggerChannels
 						oNewDiff.Name = "Channel " & (iChan + 1).ToString("D2")
@@ -224,6 +224,12 @@ Partial Public Class FlashConfig
 		Public UserName As String
 		Public MachineName As String
 		Public CalibrationData As Byte()
+		''' <summary>Appends one byte to CalibrationData, as a history file is read back.</summary>
+		Public Sub AddCalHistoryDataItem(ByVal Item As Byte)
+			If CalibrationData Is Nothing Then CalibrationData = New Byte() {}
+			ReDim Preserve CalibrationData(CalibrationData.Length)
+			CalibrationData(CalibrationData.Length - 1) = Item
+		End Sub
 	End Class
 
     ''' <summary>
@@ -249,7 +255,7 @@ Partial Public Class FlashConfig
 		Private m_Offset As UInt16
 		Private m_Value As UInt16
 		Private m_Done As Boolean
-		Public Sub New(ByVal Offset As UInt16, ByVal Value As UInt16, ByVal Done As Boolean)
+		Public Sub New(ByVal Offset As UInt16, ByVal Value As UInt16, Optional ByVal Done As Boolean = False)
 			m_Offset = Offset
 			m_Value = Value
 			m_Done = Done

@@ -9,6 +9,15 @@ Partial Public Class FlashConfig
     ''' </summary>
     Private Const NO_UPDATE As Integer = 1 << 0
     Private Const DEFAULT_ZERO As Integer = 1 << 1
+    ''' <summary>
+    ''' An image whose stored checksum is the setup tool's placeholder &amp;HDEFD was compiled by that
+    ''' tool without a checksum, and loads as it is.
+    ''' </summary>
+    Private Const CompileTime As Boolean = True
+    ''' <summary>
+    ''' The header version of the current layout, the newest the version checks here know.
+    ''' </summary>
+    Public Const CFG_NONCOMP_FILE_HEADER_VER As UShort = 14
 
 #End Region
 
@@ -462,7 +471,7 @@ Partial Public Class FlashConfig
                 CO.CANTxIndex = i
                 'Quick loop to fill in the source names
                 For j As Integer = 0 To 9
-                    CO.MessageSourceName(j) = GetSourceNameFromAddress(CO.MessageSource(j))
+                    CO.SourceNames(j) = GetSourceNameFromAddress(CO.MessageSource(j))
                 Next
                 m_CANOutputs.Add(CO)
             Next i
@@ -605,10 +614,10 @@ Partial Public Class FlashConfig
 
             ' From struct definitions, exclude actual checksum value , is compared against validation file
             For i As Integer = 0 To ConfArray.Length - 1
-                ' The checksum is the sum of every 16-bit word except word 63, which is bytes 126
+                ' The checksum is the 16-bit sum, wrapping, of every word except word 63, bytes 126
                 ' and 127 where the stored checksum sits. Without that skip, the stored value
                 ' would feed into its own check.
-                If Not i = 63 Then ConfigChecksum += ConfArray(i)
+                If Not i = 63 Then ConfigChecksum = CUShort((CInt(ConfigChecksum) + ConfArray(i)) And &HFFFF)
             Next
 
             Return ConfigChecksum

@@ -40,7 +40,7 @@ Partial Public Class FlashConfig
         End If
 
         ConfigName = compCfg.ConfigName
-        If compCfg.CalibrationNotes.l <> "" Then CalibrationNotes.l = compCfg.CalibrationNotes.l
+        If compCfg.CalibrationNotes.CalNotes <> "" Then CalibrationNotes.CalNotes = compCfg.CalibrationNotes.CalNotes
         ' CAN inputs are copied by index, only when this device has at least as many slots as the
         ' saved one. The loop also stops at the saved header's CANInputNum. For example, with 8
         ' slots here and CANInputNum 4, slots 0 to 3 are copied and slots 4 to 7 stay as they

@@ -659,8 +659,8 @@ Public Class GearMap
         yLinkedGain = 1
         zInputLink = 18
         zLinkedGain = 10
-        m_GearMap.yType = ZalviRio.Reading.RawUnits_t.PHYSAL_UNIT_NONE
-        m_GearMap.zType = ZalviRio.Reading.RawUnits_t.PHYSAL_UNIT_TIMES_TEN
+        m_GearMap.yType = RawUnits_t.PHYSAL_UNIT_NONE
+        m_GearMap.zType = RawUnits_t.PHYSAL_UNIT_TIMES_TEN
         m_GearMap.GearTable = {
                         0, 1, 2, 3, 4, 5, 6, 7, 8, 9, 1000,     '//torqueup
                         10, 20, 30, 40, 50, 60, 70, 80, 0, 2000,

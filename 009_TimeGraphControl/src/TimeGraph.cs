@@ -389,11 +389,11 @@ namespace TimeGraphControl
         public void NewCANData(iFaceCANMsg CANMsg, uint CANTime)
         {
             //   Write in pull graph data
-            if (CANMsg.MsgType == iFaceCANMsgType.iFace_CAN_Std || CANMsg.MsgType == iFaceCANMsgType.iFace_CAN_Ext)
+            if (CANMsg.MsgType == iFaceCANMsgType.IFACE_CAN_MSG_STD || CANMsg.MsgType == iFaceCANMsgType.IFACE_CAN_MSG_EXT)
             {
                 foreach (GraphSeriesProperties gsp in GraphSeriesList)
                 {
-                    bool blnExtendedID = CANMsg.MsgType == iFaceCANMsgType.iFace_CAN_Ext;
+                    bool blnExtendedID = CANMsg.MsgType == iFaceCANMsgType.IFACE_CAN_MSG_EXT;
                     // A message matches a series only when the ID, the standard or extended format
                     // and the multiplex state all agree. Standard and extended frames that share
                     // an ID stay separate.
@@ -436,7 +436,7 @@ namespace TimeGraphControl
 
                         foreach (CANProcessorMessages.CANMessageStatus cms in CANProcessorMessages.CANMsgList)
                         {
-                            if (cms.CANMsg.ID == cp.MsgID && (cms.CANMsg.MsgType == iFaceCANMsgType.iFace_CAN_Ext) == cp.ExtenedID)
+                            if (cms.CANMsg.ID == cp.MsgID && (cms.CANMsg.MsgType == iFaceCANMsgType.IFACE_CAN_MSG_EXT) == cp.ExtenedID)
                             {
                                 String sCANTime = cms.TimeString;
                                 UpdateActiveState(gsp.Name, cms.IsActive);

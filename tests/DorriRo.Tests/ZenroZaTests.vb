@@ -1,0 +1,118 @@
+Imports System.IO
+Imports ZenroZa
+Imports K = DorriRo.Tests.ZenrozaImage.Kind
+
+''' <summary>
+''' The calibration model on images that ZenrozaImage builds: load, edit by name, save, compare,
+''' history and merge.
+''' </summary>
+Public Class ZenroZaTests
+    Private Const MapEdit As String = ",10.0,20.0,1000,1.5,2.5,2000,3.5,9.9"
+
+    Private Shared Function Load(ByVal Bytes As Byte()) As FlashConfig
+        Dim Ok As Boolean
+        Dim Cfg As New FlashConfig(Bytes, Ok, Nothing)
+        Assert.True(Ok)
+        Return Cfg
+    End Function
+
+    ''' <summary>An image with a serial of its own, so its history file is its own too.</summary>
+    Private Shared Function Unique() As ZenrozaImage
+        Dim Img As ZenrozaImage = ZenrozaImage.Sample()
+        Img.Serial = "H" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Return Img
+    End Function
+
+    <Fact>
+    Public Sub LoadsEveryKindOfRecord()
+        Dim Cfg As FlashConfig = Load(ZenrozaImage.Sample().Build())
+        Assert.Equal("TestBox", Cfg.ProductName)
+        Assert.Equal("12.5", Cfg.GetValueFromName("Boost"))
+        Assert.Equal("hello", Cfg.GetValueFromName("Str"))
+        Assert.Equal("CANOut1", Cfg.m_CANOutputs(0).MessageName)
+        Assert.Equal("bar,", Cfg.GetUnitFromName("Map3"))
+        Assert.Equal(",10.0,20.0,1000,1.5,2.5,2000,3.5,4.5", Cfg.m_3DMaps(0).ValueString)
+    End Sub
+
+    <Fact>
+    Public Sub EditByNameRaisesTheChangedWords()
+        Dim Img As ZenrozaImage = Unique()
+        Dim Cfg As FlashConfig = Load(Img.Build())
+        Dim Changed As New List(Of FlashConfig.ConfigChangedEventArgs)
+        AddHandler Cfg.ConfigChanged, Sub(s, e) Changed.Add(e)
+        Try
+            Assert.Equal("13.0", Cfg.UpdateConfigurableFromName("13.0", "Boost"))
+            ' The checksum word and the value's word, then the event that ends the comparison.
+            Assert.Equal({126, Img.Offsets("Boost")}, Changed.FindAll(Function(e) Not e.Done).ConvertAll(Function(e) CInt(e.Offset)))
+            Assert.True(Changed.Last().Done)
+            Assert.Equal(130, BitConverter.ToUInt16(Cfg.FlashCfgBytes, Img.Offsets("Boost")))
+        Finally
+            File.Delete(Cfg.GetSaveHistoryFilePath(""))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SavedFileLoadsWithTheSameBytesAndValues()
+        Dim Cfg As FlashConfig = Load(ZenrozaImage.Sample().Build())
+        Cfg.Offline = True
+        Assert.Equal(MapEdit, Cfg.UpdateConfigurableFromName(MapEdit, "Map3"))
+        Dim FileName As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sic")
+        Dim Bytes As Byte() = Nothing
+        Try
+            Assert.True(Cfg.SaveConfig(FileName))
+            Assert.True(Cfg.LoadConfigFromFile(FileName, Bytes))
+        Finally
+            File.Delete(FileName)
+        End Try
+        Assert.Equal(Cfg.FlashCfgBytes, Bytes)
+        Dim Again As FlashConfig = Load(Bytes)
+        Assert.Equal(MapEdit, Again.m_3DMaps(0).ValueString)
+    End Sub
+
+    <Fact>
+    Public Sub ComparisonListsOnlyTheChangedItems()
+        Dim Bytes As Byte() = ZenrozaImage.Sample().Build()
+        Dim Other As FlashConfig = Load(Bytes)
+        Other.Offline = True
+        Other.UpdateConfigurableFromName("13.0", "Boost")
+        Other.UpdateConfigurableFromName(MapEdit, "Map3")
+        Dim Diffs As List(Of FlashConfig.CalDifference) = Load(Bytes).GetListCalDifferences(Other)
+        Assert.Equal({"Boost 12.5 13.0", "Map3  "}, Diffs.ConvertAll(Function(d) d.Name & " " & d.OriginalValue & " " & d.NewValue))
+        Assert.Equal(FlashConfig.enumCalDifferenceType.Calibration_3DMap, Diffs(1).Type)
+    End Sub
+
+    <Fact>
+    Public Sub EditByNameIsReadBackFromTheHistory()
+        Dim Cfg As FlashConfig = Load(Unique().Build())
+        Try
+            Cfg.UpdateConfigurableFromName("13.0", "Boost")
+            Dim Entry As FlashConfig.SaveConfigHistoryEntry = Cfg.GetLastSavedCalibration()
+            Assert.Equal("Calibration item: Boost changed from 12.5 to 13.0 ", Entry.Description)
+            Assert.Equal(Cfg.FlashCfgBytes, Entry.CalibrationData)
+        Finally
+            File.Delete(Cfg.GetSaveHistoryFilePath(""))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MergeTakesItemsByNameAndListsTheUnmatched()
+        Dim Own As FlashConfig = Load(ZenrozaImage.Sample().Build())
+        Own.Offline = True
+        Dim Img As ZenrozaImage = ZenrozaImage.Sample()
+        ZenrozaImage.W(Img.Add(K.Conf16, "Extra"), 36, &H101)
+        Dim Other As FlashConfig = Load(Img.Build())
+        Other.Offline = True
+        Other.UpdateConfigurableFromName("13.0", "Boost")
+        Other.UpdateConfigurableFromName(MapEdit, "Map3")
+
+        Own.UpdateFromCfg(Other, False)
+        Assert.Equal("13.0", Own.GetValueFromName("Boost"))
+        Assert.Equal(MapEdit, Own.m_3DMaps(0).ValueString)
+        Dim Unmatched As Collection = Nothing
+        Dim Lost As List(Of String) = Nothing
+        Assert.True(Own.GetUnMatchedCollection(Unmatched))
+        Assert.Same(Other.m_Confs16bit(1), Assert.Single(Unmatched.Cast(Of Object)))
+        Assert.True(Own.GetLostList(Lost))
+        Assert.Equal({"Option Extra could not be matched"}, Lost)
+    End Sub
+End Class
