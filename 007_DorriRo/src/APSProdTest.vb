@@ -234,7 +234,7 @@ Public Class APSProdTest : Inherits DockContent
         m_TemperatureMin = Double.Parse(GetSetting("ZalvaTia", "APS_TEMP", "Min", "10"))
         m_TemperatureMax = Double.Parse(GetSetting("ZalvaTia", "APS_TEMP", "Max", "110"))
 
-        m_LogFileDirectory = GetSetting("ZalvaTia", "APS_LOG", "LoG_DIR", System.IO.Path.GetDirectoryName(Application.ExecutablePath) + "\Logs")
+        m_LogFileDirectory = GetSetting("ZalvaTia", "APS_LOG", "LOG_DIR", System.IO.Path.GetDirectoryName(Application.ExecutablePath) + "\Logs")
 
         m_SysP = 0
         m_Volts = 0
@@ -1393,8 +1393,6 @@ Public Class APSProdTest : Inherits DockContent
             SaveSetting("ZalvaTia", "APS_CAN", "CANTxSID", "0x" + m_CANTxSID.ToString("X"))
             SaveSetting("ZalvaTia", "APS_CAN", "CANRxSID3", "0x" + m_CANRxSID3.ToString("X"))
 
-            ' Registry value names are case-insensitive, so this matches the LoG_DIR read in the
-            ' constructor.
             SaveSetting("ZalvaTia", "APS_LOG", "LOG_DIR", m_LogFileDirectory)
             SaveSetting("ZalvaTia", "APS_FILL", "MaxTime", m_MaxFillTime.ToString())
             SaveSetting("ZalvaTia", "APS_DUTY", "Percentage", m_DutyPercentage.ToString())

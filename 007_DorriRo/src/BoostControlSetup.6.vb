@@ -10,7 +10,6 @@ Partial Public Class BoostControlSetup
     Inherits WeifenLuo.WinFormsUI.Docking.DockContent
 
     Private Delegate Sub NewCANDataDeleg(ByVal CANMsg As CalnoLin.iFaceCANMsg, ByVal CANTime As UInt32)
-    Private Delegate Sub NoCommsDeleg()
 
     Partial Private Class Config
         ''' <summary>

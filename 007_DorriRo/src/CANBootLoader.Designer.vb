@@ -106,7 +106,7 @@ Partial Class CANBootLoader
         Me.neroBar1.DrawThresholds = False
         Me.neroBar1.Location = New System.Drawing.Point(13, 43)
         Me.neroBar1.Name = "neroBar1"
-        Me.neroBar1.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.PercentageOfMaxValue
+        Me.neroBar1.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.NbpcmMaxValue
         Me.neroBar1.PercentageShow = True
         Me.neroBar1.Segment1Color = System.Drawing.Color.FromArgb(255, 65, 196, 220)
         Me.neroBar1.SegmentCount = JCS.Components.NeroBar.NeroBarSegments.One

@@ -144,10 +144,10 @@ Partial Class CANLoggerExport
         Me.CSVProg.DrawThresholds = False
         Me.CSVProg.Location = New System.Drawing.Point(10, 46)
         Me.CSVProg.Name = "CSVProg"
-        Me.CSVProg.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.Independant
+        Me.CSVProg.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.NbpcmMaxValue
         Me.CSVProg.PercentageShow = True
         Me.CSVProg.Segment1Color = System.Drawing.Color.FromArgb((CInt((CByte(255)))), (CInt((CByte(65)))), (CInt((CByte(196)))), (CInt((CByte(220)))))
-        Me.CSVProg.SegmentCount = JCS.Components.NeroBar.NeroBarSegments.Single
+        Me.CSVProg.SegmentCount = JCS.Components.NeroBar.NeroBarSegments.One
         Me.CSVProg.Size = New System.Drawing.Size(376, 15)
         Me.CSVProg.TabIndex = 2
         Me.CSVProg.TextAlign = System.Drawing.ContentAlignment.MiddleCenter

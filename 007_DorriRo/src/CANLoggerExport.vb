@@ -5,6 +5,11 @@ Imports System.Windows.Forms
 Imports System.Threading
 Imports DBC_ReadWriter
 
+''' <summary>
+''' Work with no arguments that a worker thread hands to Invoke or BeginInvoke to run on the UI thread.
+''' </summary>
+Public Delegate Sub InvokeDelegate()
+
 Public Partial Class CANLoggerExport
 	#Region "Variables and Objects"
 	
@@ -247,7 +252,7 @@ Public Partial Class CANLoggerExport
 								Dim Data(7) As Byte
 								System.Array.Copy(CurLine, 6, Data, 0, 8)
 
-								For Each msg As Message In DBCStore.Messages
+								For Each msg As DBC_ReadWriter.Message In DBCStore.Messages
 									' Every message with a matching ID and frame type is decoded,
 									' not just the first one.
 									If msg.MessageId = ID AndAlso msg.ExtendedID = ((IDX And &H10) <> 0) Then
@@ -320,7 +325,7 @@ Public Partial Class CANLoggerExport
 	Private Sub MakeCSVLogHeader(ByVal WriteF As TextWriter)
 		' These five fixed columns match DataBoxes 0 to 4.
 		Dim HeaderStr As String = "Time ms, User1, User2, User3, User4" ''' time in ms at beginning of each line
-		For Each msg As Message In DBCStore.Messages
+		For Each msg As DBC_ReadWriter.Message In DBCStore.Messages
 			For Each sg As Signal In msg.Signals
 				HeaderStr = HeaderStr & ", " & sg.SignalName
 			Next

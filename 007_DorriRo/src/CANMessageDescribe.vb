@@ -71,7 +71,7 @@ Public Class CANMessageDescribe
             ' Setting this to True raises ExtIDChk_CheckedChanged, which rebuilds CPMUXParamCmb
             ' from the ID and name set above, so those must be assigned first.
             ExtIDChk.Checked = CANParam.ExtenedID
-            BigEndianChk.Checked = CBool(IIf(CANParam.Type = EndianType.endianBigBigEndian, True, False))
+            BigEndianChk.Checked = CBool(IIf(CANParam.Type = EndianType.BIG_ENDIAN, True, False))
             OffGainChk.Checked = CBool(IIf(CANParam.OffsetGain, True, False))
             IncludeInCSVCreationChk.Checked = CANParam.CSVCreation_Selected
             ' Setting this to True raises MultiplexedChk_CheckedChanged, which shows the multiplex
@@ -465,7 +465,7 @@ Public Class CANMessageDescribe
             m_CANParam.Format = CPFormatTxt.Text
             m_CANParam.Signed = SignedChk.Checked
             m_CANParam.ExtenedID = ExtIDChk.Checked
-            m_CANParam.Type = CType(IIf(BigEndianChk.Checked, EndianType.endianBigBigEndian, EndianType.endianLittleBigEndian), EndianType)
+            m_CANParam.Type = CType(IIf(BigEndianChk.Checked, EndianType.BIG_ENDIAN, EndianType.LITTLE_ENDIAN), EndianType)
             m_CANParam.OffsetGain = OffGainChk.Checked
             m_CANParam.CSVCreation_Selected = IncludeInCSVCreationChk.Checked
 
@@ -550,7 +550,7 @@ Public Class CANMessageDescribe
         Try
 
             'Try both message types
-            Dim MsgType As iFaceCANMsgType = CByte(IIf(ExtIDChk.Checked, iFaceCANMsgType.iFaceCANMsgExt, iFaceCANMsgType.iFaceCANMsgStd))
+            Dim MsgType As iFaceCANMsgType = CByte(IIf(ExtIDChk.Checked, iFaceCANMsgType.IFACE_CAN_MSG_EXT, iFaceCANMsgType.IFACE_CAN_MSG_STD))
             Dim intVal As Integer
             ' AllowHexSpecifier does not accept a "0x" prefix, so it is removed first: "0x1A3"
             ' parses to 419. A 29-bit extended ID (at most 1FFFFFFF = 536870911) fits in Integer.
@@ -625,7 +625,7 @@ Public Class CANMessageDescribe
                         Dim NewCANParameter As New CANProcessorMessages.CANParameter()
 
 
-                        NewCANParameter.Type = CType(IIf(BigEndianChk.Checked, EndianType.endianBigBigEndian, EndianType.endianLittleBigEndian), EndianType)
+                        NewCANParameter.Type = CType(IIf(BigEndianChk.Checked, EndianType.BIG_ENDIAN, EndianType.LITTLE_ENDIAN), EndianType)
 
                         ' These parses throw on the same text the TryParse calls above tolerate.
                         ' The Catch logs this on every tick, the bit map keeps the data set above,

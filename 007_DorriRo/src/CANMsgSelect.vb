@@ -354,7 +354,7 @@ Public Class CANMsgSelect
       AddMessageClick(sender, e)
    End Sub
 
-   Public Sub EditParameterToolStripMenuItemClick(ByVal sender As Object, ByVal e As EventArgs) Handles editParameterToolStripMenuItem.Click
+   Public Sub EditParameterToolStripMenuItemClick(ByVal sender As Object, ByVal e As EventArgs) Handles editParameterToolStripMenuItem.Click, TsEditCmd.Click
       EditParameter()
    End Sub
 
@@ -515,7 +515,7 @@ Public Class CANMsgSelect
                   cPar.Name = Signal.SignalName
                   cPar.Signed = Signal.Signed
 
-                  cPar.Type = CType(IIf(Signal.BigEndian, EndianType.BigEndian, EndianType.LittleEndian), EndianType)
+                  cPar.Type = CType(IIf(Signal.BigEndian, EndianType.BIG_ENDIAN, EndianType.LITTLE_ENDIAN), EndianType)
 
                   cPar.Len = Signal.Length
                   cPar.Position = Signal.StartBit
@@ -687,6 +687,38 @@ l1:
             IxbedorMessageFrm.Show(Me, "Error creating DBC", "The DBC file could not be generated with fault " & ex.Message, IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, IxbedorMessageFrm.IxbedorMessageIconStyle.ERROR)
       End Try
    End Sub
+
+   ''' <summary>
+   ''' Fills the list with the processor's CAN parameters, one row each, sorted by name and kept
+   ''' to those matching the filter text. With Show Message Details checked the rows are grouped
+   ''' by message: the header names the stored node and message, if any, then the ID width and the
+   ''' ID, e.g. "Body Status 11 bit 0x100", which GroupClick reads back.
+   ''' </summary>
+   Public Sub LoadList()
+      If folv.Columns.Count = 0 Then
+         Dim col As New OLVColumn("Name", "Name")
+         col.Width = 250
+         col.GroupKeyGetter = AddressOf GroupHeader
+         folv.Columns.Add(col)
+      End If
+      folv.ShowGroups = chkShowMessageDetails.Checked
+      folv.ModelFilter = tFilter
+      folv.UseFiltering = tFilter IsNot Nothing
+      folv.SetObjects(CANProcessorMessages.Instance().m_CANParameters)
+      folv.Sort("Name")
+   End Sub
+
+   Private Function GroupHeader(ByVal row As Object) As Object
+      Dim p As CANParameter = CType(row, CANParameter)
+      Dim oMD As New MessageDetail()
+      oMD.MessageID = p.MsgID
+      oMD.ExtendedID = p.ExtenedID
+      Dim sHeader As String = String.Format("{0} 0x{1:X}", IIf(p.ExtenedID, "29 bit", "11 bit"), p.MsgID)
+      If m_dicMessageDetails.TryGetValue(oMD.GetSortKey(), oMD) Then
+         sHeader = oMD.NodeName & " " & oMD.MessageName & " " & sHeader
+      End If
+      Return sHeader
+   End Function
 
    ''' <summary>
    ''' This setting is also saved through GetPersistString.

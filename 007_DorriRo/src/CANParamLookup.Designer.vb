@@ -41,7 +41,7 @@ Partial Class CANParamLookup
 		'
 		'FilterTxt
 		'
-		Me.FilterTxt.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top  _
+		Me.FilterTxt.Anchor = CType(CType(((System.Windows.Forms.AnchorStyles.Top  _
 					Or System.Windows.Forms.AnchorStyles.Left)  _
 					Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles),System.Windows.Forms.AnchorStyles)
 		Me.FilterTxt.Location = New System.Drawing.Point(71, 13)

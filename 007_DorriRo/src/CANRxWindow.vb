@@ -112,9 +112,9 @@ Public Class CANRxWindow
 
     Private Function MessageTypeToString(ByVal Type As iFaceCANMsgType) As String
         Select Case Type
-            Case iFaceCANMsgType.STANDARD
+            Case iFaceCANMsgType.IFACE_CAN_MSG_STD
                 Return "Standard"
-            Case iFaceCANMsgType.EXTENDED
+            Case iFaceCANMsgType.IFACE_CAN_MSG_EXT
                 Return "Extended"
             Case Else
                 Return "Special"
@@ -228,6 +228,7 @@ Public Class CANRxWindow
                 csvForm.LoadCANParams(CANProcessorMessages.Instance.m_CANParameters)
                 csvForm.CurrentFile = m_CurrentFile
                 csvForm.ShowDialog(Me)
+                If csvForm.SaveFileName <> "" Then m_SaveFileName = csvForm.SaveFileName : LoadDataView()
             End If
         Catch ex As Exception
             DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
@@ -255,6 +256,7 @@ Public Class CANRxWindow
             csvForm.LoadCANParams(CANProcessorMessages.Instance.m_CANParameters)
             csvForm.CurrentFile = ofd.FileName
             csvForm.ShowDialog(Me)
+            If csvForm.SaveFileName <> "" Then m_SaveFileName = csvForm.SaveFileName : LoadDataView()
         End If
     End Sub
 #End Region
@@ -302,11 +304,11 @@ Public Class CANRxWindow
 
     Private Function GetMsgType(ByVal ifaceMsgType As iFaceCANMsgType) As String
         Select Case ifaceMsgType
-            Case iFaceCANMsgType.STANDARD
+            Case iFaceCANMsgType.IFACE_CAN_MSG_STD
                 Return "STD"
-            Case iFaceCANMsgType.EXTENDED
+            Case iFaceCANMsgType.IFACE_CAN_MSG_EXT
                 Return "EXT"
-            Case iFaceCANMsgType.RTR
+            Case iFaceCANMsgType.IFACE_CAN_MSG_RTR
                 Return "RTR"
         End Select
         Return "N/A"

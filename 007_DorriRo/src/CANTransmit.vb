@@ -201,10 +201,10 @@ Public Class CANTransmit
 
     Public Function CheckScreenSupported() As Boolean
         Dim fFirmware As Single
-        ' Only a USBowl device whose firmware string parses as a number of at least 1.8 is
+        ' Only an analyser device whose firmware string parses as a number of at least 1.8 is
         ' supported. "1.8" and "2.0" pass, while "1.7" and non-numeric text do not.
         If CANWrapper.Instance.AnalyserAlive AndAlso _
-        CANWrapper.Instance.DeviceType = enumDeviceType.USBowl AndAlso _
+        CANWrapper.Instance.DeviceType = enumDeviceType.IXBEDOR_ANALYSER AndAlso _
             Single.TryParse(CANWrapper.Instance().Firmware, fFirmware) AndAlso _
             fFirmware >= 1.8F Then
             Return True

@@ -91,59 +91,49 @@ Public Partial Class CalCompare
         Next
 
         FolderNode = DiffTree.Nodes.Add("CAN Rx")
-        Dim DiffCANRxList As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.CANRx)
+        Dim DiffCANRxList As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.CANReceive)
         For Each CANRxList As FlashConfig.CalDifference In DiffCANRxList
             FolderNode.Nodes.Add(CANRxList.Name).Name = CANRxList.Name
         Next
 
         FolderNode = DiffTree.Nodes.Add("CAN Tx")
-        Dim DiffCANTxList As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.CANTx)
+        Dim DiffCANTxList As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.CANTransmit)
         For Each CANTxList As FlashConfig.CalDifference In DiffCANTxList
             FolderNode.Nodes.Add(CANTxList.Name).Name = CANTxList.Name
         Next
 
-        ' This one folder collects scalar, 1D table, gear table, gear map, 3D map, signature and
-        ' float differences. MergeCal searches all the typed collections of Cal2 by name for each
+        ' This one folder collects scalar, 1D table, gear table, gear map and 3D map
+        ' differences. MergeCal searches all the typed collections of Cal2 by name for each
         ' checked child.
         FolderNode = DiffTree.Nodes.Add("Calibration")
 
-        Dim DiffCal As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Cals)
+        Dim DiffCal As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Calibration_Conf8Bit OrElse Diff.Type = FlashConfig.enumCalDifferenceType.Calibration_Conf16Bit OrElse Diff.Type = FlashConfig.enumCalDifferenceType.Calibration_Conf32Bit)
         For Each Confs As FlashConfig.CalDifference In DiffCal
             FolderNode.Nodes.Add(Confs.Name).Name = Confs.Name
         Next
 
-        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Interp1D)
+        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Calibration_Interp)
         For Each InterpTbls As FlashConfig.CalDifference In DiffCal
             FolderNode.Nodes.Add(InterpTbls.Name).Name = InterpTbls.Name
         Next
 
-        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.GearT)
+        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Calibration_GearTable)
         For Each GearTs As FlashConfig.CalDifference In DiffCal
             FolderNode.Nodes.Add(GearTs.Name).Name = GearTs.Name
         Next
 
-        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.GearM)
+        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Calibration_GearMap)
         For Each GearMs As FlashConfig.CalDifference In DiffCal
             FolderNode.Nodes.Add(GearMs.Name).Name = GearMs.Name
         Next
 
-        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Interp3D)
+        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Calibration_3DMap)
         For Each Interp3Ds As FlashConfig.CalDifference In DiffCal
             FolderNode.Nodes.Add(Interp3Ds.Name).Name = Interp3Ds.Name
         Next
 
-        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Signature)
-        For Each Signatures As FlashConfig.CalDifference In DiffCal
-            FolderNode.Nodes.Add(Signatures.Name).Name = Signatures.Name
-        Next
-
-        DiffCal = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Floats)
-        For Each FloatConfs As FlashConfig.CalDifference In DiffCal
-            FolderNode.Nodes.Add(FloatConfs.Name).Name = FloatConfs.Name
-        Next
-
         FolderNode = DiffTree.Nodes.Add("Logger Channels")
-        Dim DiffLogger As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.Logger)
+        Dim DiffLogger As List(Of FlashConfig.CalDifference) = DiffList.FindAll(Function(Diff) Diff.Type = FlashConfig.enumCalDifferenceType.LoggerChannels)
         For Each Logs As FlashConfig.CalDifference In DiffLogger
             FolderNode.Nodes.Add(Logs.Name).Name = Logs.Name
         Next
@@ -473,11 +463,11 @@ Public Partial Class CalCompare
         Dim cfgTxt As ConfigTxt = New ConfigTxt
 
         cfgTxt.ParamTxtList = strArr
-        If Is16bitList Then cfgTxt.DisplayType = ConfigTxt.DisplayType_t.Combobox
+        If Is16bitList Then cfgTxt.DisplayType = ConfigTxt.DisplayType_t.DisplayCmb
 
         If Is16bitToggle Then
             cfgTxt.ToggleText = strArr
-            cfgTxt.DisplayType = ConfigTxt.DisplayType_t.Checkbox
+            cfgTxt.DisplayType = ConfigTxt.DisplayType_t.DisplayToggle
         End If
 
         cfgTxt.ParamName = sName

@@ -24,6 +24,34 @@ Public Class CalibrationHistoryList
 		' The list is filled during construction, before the form is shown.
 		LoadList()
 	End Sub
+	''' <summary>
+	''' Lists the saved history files: one "ProductName_SerialNumber.sch" per unit, in the CalHistory
+	''' folder beside the program, as FlashConfig.GetSaveHistoryFilePath names them. The filter
+	''' typed above the list applies.
+	''' </summary>
+	Private Sub LoadList()
+		If folvModuleList.Columns.Count = 0 Then
+			folvModuleList.Columns.AddRange(New ColumnHeader() {New OLVColumn("Module", "ModuleType"), New OLVColumn("Serial Number", "SerialNumber"), New OLVColumn("Last Modified", "LastModified")})
+		End If
+		Dim Items As New List(Of CalHistoryItem)
+		Dim HistoryDir As String = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), "CalHistory")
+		If IO.Directory.Exists(HistoryDir) Then
+			For Each FileName As String In IO.Directory.GetFiles(HistoryDir, "*.sch")
+				Dim Name As String = IO.Path.GetFileNameWithoutExtension(FileName)
+				Dim Sep As Integer = Name.LastIndexOf("_"c)
+				Dim Item As New CalHistoryItem
+				Item.ID = Items.Count + 1
+				Item.ModuleType = If(Sep < 0, Name, Name.Substring(0, Sep))
+				Item.SerialNumber = If(Sep < 0, "", Name.Substring(Sep + 1))
+				Item.LastModified = IO.File.GetLastWriteTime(FileName).ToString("yyyy/MM/dd HH:mm:ss")
+				Item.FilePath = FileName
+				Items.Add(Item)
+			Next
+		End If
+		folvModuleList.ModelFilter = tFilter
+		folvModuleList.UseFiltering = tFilter IsNot Nothing
+		folvModuleList.SetObjects(Items)
+	End Sub
 	Private Function IDGetter(ByVal x As Object) As Object
 		Return 1944
 	End Function

@@ -24,13 +24,13 @@ Public Module CanLoggerHelper
 
                 Dim dlg As New CANLoggerExport()
                 dlg.LoggerBinFile = oFD.FileName
-				' The parent must be a CompleteConfig.ConfigReader and an IWin32Window, otherwise
+				' The parent must be a ConfigReader and an IWin32Window, otherwise
 				' the cast throws after the copy is made and no dialog opens. A Divider of 4 gives
 				' a scaler of 0.25.
-				dlg.Scaler1 = 1 / CType(parent,CompleteConfig.ConfigReader).FlashCfg.m_Inputs(0).Divider
-				dlg.Scaler2 = 1 / CType(parent,CompleteConfig.ConfigReader).FlashCfg.m_Inputs(1).Divider
-				dlg.Scaler3 = 1 / CType(parent,CompleteConfig.ConfigReader).FlashCfg.m_Inputs(2).Divider
-				dlg.Scaler4 = 1 / CType(parent,CompleteConfig.ConfigReader).FlashCfg.m_Inputs(3).Divider
+				dlg.Scaler1 = 1 / CType(parent,ConfigReader).FlashCfg.m_Inputs(0).Divider
+				dlg.Scaler2 = 1 / CType(parent,ConfigReader).FlashCfg.m_Inputs(1).Divider
+				dlg.Scaler3 = 1 / CType(parent,ConfigReader).FlashCfg.m_Inputs(2).Divider
+				dlg.Scaler4 = 1 / CType(parent,ConfigReader).FlashCfg.m_Inputs(3).Divider
                 dlg.ShowDialog(CType(parent, IWin32Window))
                 ' ShowDialog does not dispose the form on close, so it is disposed here.
                 dlg.Dispose()

@@ -683,7 +683,7 @@ Partial Public Class ConfigReader
             Dim d As New FWUpdateCalLoadDeleg(AddressOf FWupdateCalLoad)
             Me.Invoke(d, New Object() {})
         Else
-            If IxbedorMessageFrm.Show(Me, "Load calibration", "Do you want to load a calibration?", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, IxbedorMessageFrm.IxbedorMessageIconStyle.ASK) = Windows.Forms.DialogResult.Yes Then
+            If IxbedorMessageFrm.Show(Me, "Load calibration", "Do you want to load a calibration?", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, IxbedorMessageFrm.IxbedorMessageIconStyle.NONE) = Windows.Forms.DialogResult.Yes Then
 
                 Call LoadCalCmdClick(Me, New EventArgs)
 
@@ -695,9 +695,9 @@ Partial Public Class ConfigReader
         ' Only a Ctrl+double-click opens the editor.
         If Control.ModifierKeys() = Keys.Control Then
             Dim tmp As New SerialNumber
-            tmp.SerialNumber = FlashCfg.SerialNumber
+            tmp.ju = FlashCfg.SerialNumber
             If tmp.ShowDialog = Windows.Forms.DialogResult.OK Then
-                FlashCfg.SerialNumber = tmp.SerialNumber
+                FlashCfg.SerialNumber = tmp.ju
                 FlashCfg.UpdateConfig(True)
             End If
             tmp.Dispose()

@@ -448,13 +448,13 @@ Partial Public Class ConfigReader
                                     ' sources also fall back to "F0".
                                     If DirectCast(param, ZenroZa._3DMap).xInputLink = 0 Then
                                         Select Case DirectCast(param, ZenroZa._3DMap).xType
-                                            Case ConfigFormats.enumInputSource.eSrc_Value
+                                            Case CONFIGURABLE_TYPE.UINT8
                                                 cTxt.xFormat = "F0"
-                                            Case ConfigFormats.enumInputSource.eSrc_DecPt
+                                            Case CONFIGURABLE_TYPE.UINT8TENTHS
                                                 cTxt.xFormat = "F1"
-                                            Case ConfigFormats.enumInputSource.eSrc_2DecPts
+                                            Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                                                 cTxt.xFormat = "F2"
-                                            Case ConfigFormats.enumInputSource.eSrc_3DecPts
+                                            Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                                                 cTxt.xFormat = "F3"
                                             Case Else
                                                 cTxt.xFormat = "F0"
@@ -462,13 +462,13 @@ Partial Public Class ConfigReader
                                     End If
                                     If DirectCast(param, ZenroZa._3DMap).yInputLink = 0 Then
                                         Select Case DirectCast(param, ZenroZa._3DMap).yType
-                                            Case ConfigFormats.enumInputSource.eSrc_Value
+                                            Case CONFIGURABLE_TYPE.UINT8
                                                 cTxt.yFormat = "F0"
-                                            Case ConfigFormats.enumInputSource.eSrc_DecPt
+                                            Case CONFIGURABLE_TYPE.UINT8TENTHS
                                                 cTxt.yFormat = "F1"
-                                            Case ConfigFormats.enumInputSource.eSrc_2DecPts
+                                            Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                                                 cTxt.yFormat = "F2"
-                                            Case ConfigFormats.enumInputSource.eSrc_3DecPts
+                                            Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                                                 cTxt.yFormat = "F3"
                                             Case Else
                                                 cTxt.yFormat = "F0"
@@ -476,13 +476,13 @@ Partial Public Class ConfigReader
                                     End If
                                     If DirectCast(param, ZenroZa._3DMap).zInputLink = 0 Then
                                         Select Case DirectCast(param, ZenroZa._3DMap).zType
-                                            Case ConfigFormats.enumInputSource.eSrc_Value
+                                            Case CONFIGURABLE_TYPE.UINT8
                                                 cTxt.zFormat = "F0"
-                                            Case ConfigFormats.enumInputSource.eSrc_DecPt
+                                            Case CONFIGURABLE_TYPE.UINT8TENTHS
                                                 cTxt.zFormat = "F1"
-                                            Case ConfigFormats.enumInputSource.eSrc_2DecPts
+                                            Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                                                 cTxt.zFormat = "F2"
-                                            Case ConfigFormats.enumInputSource.eSrc_3DecPts
+                                            Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                                                 cTxt.zFormat = "F3"
                                             Case Else
                                                 cTxt.zFormat = "F0"
@@ -516,11 +516,11 @@ Partial Public Class ConfigReader
                             cfgTxt.Top = txtTop
                             'add in the enums if required
                             cfgTxt.ParamTxtList = cTxtList
-                            If cIsEnum Then cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.LIST
+                            If cIsEnum Then cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.DisplayCmb
                             ' add in the toggles if required
                             If cIsToggle Then
                                 cfgTxt.ToggleText = cTxtList
-                                cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.TOGGLE
+                                cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.DisplayToggle
                             End If
 
                             cfgTxt.ParamName = cName

@@ -12,8 +12,6 @@ Imports ExListBox.EXControls
 Partial Public Class ConfigReader
     Inherits WeifenLuo.WinFormsUI.Docking.DockContent
 
-    Private m_SaveFileName$
-
     ''' <summary>
     ''' Does nothing unless FlashCfg.Updating is set, and clears that flag itself, so a repeat call
     ''' does nothing until the next update sets it again. It also releases the GUI busy state, hides
@@ -229,9 +227,9 @@ Partial Public Class ConfigReader
         Dim SerFrm As SerialNumber
         If Not FlashCfg Is Nothing Then
             SerFrm = New SerialNumber
-            SerFrm.SerialNumber = FlashCfg.SerialNumber
+            SerFrm.ju = FlashCfg.SerialNumber
             If System.Windows.Forms.DialogResult.OK = SerFrm.ShowDialog() Then
-                FlashCfg.SerialNumber = SerFrm.SerialNumber
+                FlashCfg.SerialNumber = SerFrm.ju
                 Threading.Thread.Sleep(100)
                 Button1Click(Me, New EventArgs)
             End If
@@ -249,22 +247,12 @@ Partial Public Class ConfigReader
                 For Each cr As Control In tp.Controls
                     If Not TypeOf cr Is GroupBox Then
                         Select Case cr.GetType
-                            Case GetType(Variable)
-                                RemoveHandler CType(cr, Variable).DataChanged, AddressOf Me.HandleChange
-                            Case GetType(Source)
-                                RemoveHandler CType(cr, Source).DataChanged, AddressOf Me.HandleChange
-                            Case GetType(GearTable)
-                                RemoveHandler CType(cr, GearTable).DataChanged, AddressOf HandleInterpChange
-                                RemoveHandler CType(cr, GearTable).DPsChanged, AddressOf HandleDPsChange
-                                RemoveHandler CType(cr, GearTable).MouseEnter, AddressOf Me.ContextHelp
-                            Case GetType(GearMap)
-                                RemoveHandler CType(cr, GearMap).DataChanged, AddressOf HandleInterpMapChange
-                            Case GetType(InterpolationTable)
-                                RemoveHandler CType(cr, InterpolationTable).DataChanged, AddressOf HandleInterpChange
-                                RemoveHandler CType(cr, InterpolationTable).DPsChanged, AddressOf HandleDPsChange
-                                RemoveHandler CType(cr, InterpolationTable).MouseEnter, AddressOf Me.ContextHelp
-                            Case GetType(_3DMap)
-                                RemoveHandler CType(cr, _3DMap).DataChanged, AddressOf HandleInterpMapChange
+                            Case GetType(ConfigText.ConfigTxt)
+                                RemoveHandler CType(cr, ConfigText.ConfigTxt).DataChanged, AddressOf Me.HandleChange
+                            Case GetType(ConfigText.InterpTable)
+                                RemoveHandler CType(cr, ConfigText.InterpTable).DataChanged, AddressOf HandleInterpChange
+                                RemoveHandler CType(cr, ConfigText.InterpTable).DPsChanged, AddressOf HandleDPsChange
+                                RemoveHandler CType(cr, ConfigText.InterpTable).DataChanged, AddressOf HandleInterpMapChange
                         End Select
                         RemoveHandler cr.MouseEnter, AddressOf Me.ContextHelp
                     End If

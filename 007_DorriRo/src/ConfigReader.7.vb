@@ -336,8 +336,8 @@ Partial Public Class ConfigReader
                                 ' bits, and any typed length is ignored.
                                 If m_CANOutputBasicMode = True Then
                                     Select Case var.Type
-                                        Case EVarTypeSize.DataSize8Bit : nBits = 8
-                                        Case EVarTypeSize.DataSize16Bit : nBits = 16
+                                        Case Variable.SizeType.SIZE_BYTE : nBits = 8
+                                        Case Variable.SizeType.SIZE_WORD : nBits = 16
                                     End Select
                                 Else
                                     nBits = CInt(item.SubItems(2).Text)

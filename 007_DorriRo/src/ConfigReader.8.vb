@@ -493,7 +493,7 @@ Partial Public Class ConfigReader
         ' Returns at once when the logger is idle. Otherwise it pumps messages until the state
         ' becomes OK, so handlers that update m_LoggerState can still run. m_InhibitSD is only set
         ' while waiting.
-        If m_LoggerState = Logger_t.SD_IDLE Then Exit Sub
+        If m_LoggerState = Logger_t.HIDE Then Exit Sub
 
         While m_LoggerState <> Logger_t.OK
             Application.DoEvents()

@@ -154,13 +154,13 @@ Partial Public Class ConfigReader
                                     Dim NewPosition As Integer = item.MessageStartBit(i) + ((TotalBytes - UsedBytes - 1) * 8)
                                     Dim SnewPosition As Integer = bm.Shift Mod 8
                                     tmpCanParam.Position = NewPosition + (8 - SnewPosition - startBit)
-                                    tmpCanParam.Type = CalnoLin.CANProcessorMessages.EndianType.Intel_BigEndian
+                                    tmpCanParam.Type = CalnoLin.CANProcessorMessages.EndianType.BIG_ENDIAN
                                 Else
                                     ' For little-endian signals the position is the field's
                                     ' shift plus the start bit of the signal within the
                                     ' message.
                                     tmpCanParam.Position = bm.Shift + item.MessageStartBit(i)
-                                    tmpCanParam.Type = CalnoLin.CANProcessorMessages.EndianType.Intel_LittleEndian
+                                    tmpCanParam.Type = CalnoLin.CANProcessorMessages.EndianType.LITTLE_ENDIAN
                                 End If
                                 tmpCanParam.Gain = 1
                                 ' Min is not set for bitfield parameters, unlike the
@@ -217,7 +217,7 @@ Partial Public Class ConfigReader
                                 tmpCanParam.Format = "0.000"
                         End Select
                         tmpCanParam.Position = item.MessageStartBit(i)
-                        tmpCanParam.Type = CInt(IIf(item.MessageIsBigEndian(i), CalnoLin.CANProcessorMessages.EndianType.Intel_BigEndian, CalnoLin.CANProcessorMessages.EndianType.Intel_LittleEndian))
+                        tmpCanParam.Type = CInt(IIf(item.MessageIsBigEndian(i), CalnoLin.CANProcessorMessages.EndianType.BIG_ENDIAN, CalnoLin.CANProcessorMessages.EndianType.LITTLE_ENDIAN))
                         tmpCanParam.Unit = FlashCfg.GetUnitFromName(tmpCanParam.Name)
                         tmpCanParam.Max = 100
                         tmpCanParam.MaxViewable = 100
@@ -376,9 +376,6 @@ Partial Public Class ConfigReader
     End Structure
 
     Private Delegate Sub FWUpdateCalLoadDeleg()
-    Private Delegate Sub HandleMRAMLoggerDeleg()
-    Private Delegate Sub HandleSDLoggerAllDeleg()
-    Private Delegate Sub HandleSDLoggerDeleg()
 
     Public Enum Logger_t As Integer
         HIDE = 0

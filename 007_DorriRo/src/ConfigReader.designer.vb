@@ -1,6 +1,17 @@
 Partial Class ConfigReader
     Inherits WeifenLuo.WinFormsUI.Docking.DockContent
 
+    'Form overrides dispose to clean up the component list.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
@@ -352,7 +363,7 @@ Partial Class ConfigReader
         'tsPB
         '
         CType(Me.tsPB, System.Windows.Forms.ToolStripControlHost).BackColor = System.Drawing.Color.Transparent
-        Me.tsPB.ColorChangeMode = JCS.Components.NeroBar.NeroBarColorChangeModes.REAL_BASED
+        Me.tsPB.ColorChangeMode = JCS.Components.NeroBar.NeroBarColorChangeModes.MoveThroughSegments
         Me.tsPB.DrawThresholds = False
         Me.tsPB.Name = "tsPB"
         Me.tsPB.Padding = New System.Windows.Forms.Padding(2, 2, 2, 3)
@@ -1124,7 +1135,7 @@ Partial Class ConfigReader
         Me.CommsProgress.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.NbpcmMaxValue
         Me.CommsProgress.PercentageShow = True
         Me.CommsProgress.Segment1Color = System.Drawing.Color.FromArgb(CType(CType(65, Byte), Integer), CType(CType(196, Byte), Integer), CType(CType(220, Byte), Integer))
-        Me.CommsProgress.SegmentCount = JCS.Components.NeroBar.NeroBarSegments.JCSNBS_1Segment
+        Me.CommsProgress.SegmentCount = JCS.Components.NeroBar.NeroBarSegments.One
         Me.CommsProgress.Size = New System.Drawing.Size(672, 44)
         Me.CommsProgress.TabIndex = 7
         Me.CommsProgress.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -1217,4 +1228,39 @@ Partial Class ConfigReader
 
     End Sub
 
+    Private toolStrip1 As System.Windows.Forms.ToolStrip
+    Private toolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Private toolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Private toolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Private SSLoggerLbl As System.Windows.Forms.StatusStrip
+    Private InfoTab As System.Windows.Forms.TabPage
+    Private InfoTable As System.Windows.Forms.TableLayoutPanel
+    Private Cfg As System.Windows.Forms.TabPage
+    Private ShiftLog As System.Windows.Forms.TabPage
+    Private CANTxSplit As System.Windows.Forms.SplitContainer
+    Private splitContainer1 As System.Windows.Forms.SplitContainer
+    Private tableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Private tableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
+    Private CTMS As System.Windows.Forms.ContextMenuStrip
+    Private TabImgs As System.Windows.Forms.ImageList
+    Private label1 As System.Windows.Forms.Label
+    Private label2 As System.Windows.Forms.Label
+    Private label3 As System.Windows.Forms.Label
+    Private label5 As System.Windows.Forms.Label
+    Private label6 As System.Windows.Forms.Label
+    Private label7 As System.Windows.Forms.Label
+    Private label8 As System.Windows.Forms.Label
+    Private label9 As System.Windows.Forms.Label
+    Private label10 As System.Windows.Forms.Label
+    Private label11 As System.Windows.Forms.Label
+    Private label12 As System.Windows.Forms.Label
+    Private label13 As System.Windows.Forms.Label
+    Private columnHeader1 As System.Windows.Forms.ColumnHeader
+    Private columnHeader3 As System.Windows.Forms.ColumnHeader
+    Private columnHeader4 As System.Windows.Forms.ColumnHeader
+    Private columnHeader5 As System.Windows.Forms.ColumnHeader
+    Private columnHeader6 As System.Windows.Forms.ColumnHeader
+    Private columnHeader7 As System.Windows.Forms.ColumnHeader
+    Private columnHeader8 As System.Windows.Forms.ColumnHeader
+    Private columnHeader9 As System.Windows.Forms.ColumnHeader
 End Class

@@ -84,18 +84,8 @@ Partial Public Class ConfigReader
     Private m_SDFileHandler As New SDFiles
 
     Private m_LoggerState As Logger_t = Logger_t.HIDE
-    Private Structure ConfigUpdate
-        Dim Updated As Boolean
-        Dim NewItem As Boolean
-        Dim NewValue As String
-    End Structure
     Private ConfigUpdates As New List(Of ConfigUpdate)
     Private m_ConfigUpdatesSync As New Object
-    Private Structure AvailableConns_t
-        Dim ConnectionName As String
-        Dim Active As Boolean
-        Dim ConnectionId As Integer
-    End Structure
     Private AvailableConns As New List(Of AvailableConns_t)
     Private nProg As New Progress
     Private nOrphans As New UnmatchedItems

@@ -1002,7 +1002,7 @@ Public Class DataView
         Dim xmin As Double
         Dim xmax As Double
         Dim found As Boolean
-        For Each pane In ZG1.MasterPane.PaneList
+        For Each pane As GraphPane In ZG1.MasterPane.PaneList
             ' The first lane holding a trace sets the range from its first trace's first and last
             ' X. With no trace loaded the band is set to 0 to 0.
             If pane.CurveList.Count > 1 Then
@@ -1013,7 +1013,7 @@ Public Class DataView
             End If
         Next
         If found Then
-            For Each pane In ZG1.MasterPane.PaneList
+            For Each pane As GraphPane In ZG1.MasterPane.PaneList
                 pane.XAxis.Scale.Min = xmin
                 pane.XAxis.Scale.Max = xmax
             Next

@@ -116,7 +116,7 @@ Public Class FlashProtectedWrite
                         ' This adds 10 ms before every frame, so a batch of n values takes at
                         ' least 10·n ms.
                         Threading.Thread.Sleep(10)
-                        CalnoLin.CANWrapper.Instance.SendCANMsg(TxAddress, TxMsg, 8, CANMessageFormat.EXT, False, False)
+                        CalnoLin.CANWrapper.Instance.SendCANMsg(TxAddress, TxMsg, 8, 0, False, False)
                         NewData.Txd = True
                         ' TransitionList holds the same objects as NewCalData, so Txd and Rxd set
                         ' here are also seen through NewCalData. Its positions equal the indices
@@ -144,7 +144,7 @@ Public Class FlashProtectedWrite
                         End If
                         TxMsg(1) = Ws
 
-                        CalnoLin.CANWrapper.Instance.SendCANMsg(TxAddress, TxMsg, 8, CANMessageFormat.EXT, False, False)
+                        CalnoLin.CANWrapper.Instance.SendCANMsg(TxAddress, TxMsg, 8, 0, False, False)
                         CommsMonitor.AddCommsString("Tx: For 0x" + BitConverter.ToUInt16(TxMsg, 2).ToString("X4") + " With 0x" + BitConverter.ToUInt16(TxMsg, 4).ToString("X4") + " RS")
                     End If
                 Next

@@ -61,10 +61,10 @@ Partial Class MRAMProgress
         Me.myPB1.AutoScrollMargin = New System.Drawing.Size(0, 0)
         Me.myPB1.AutoScrollMinSize = New System.Drawing.Size(0, 0)
         Me.myPB1.BackColor = System.Drawing.Color.Transparent
-        Me.myPB1.ColorChangeMode = JCS.Components.NeroBar.NeroBarColorChangeModes.MaxColor
+        Me.myPB1.ColorChangeMode = JCS.Components.NeroBar.NeroBarColorChangeModes.AllSegments
         Me.myPB1.Location = New System.Drawing.Point(13, 35)
         Me.myPB1.Name = "myPB1"
-        Me.myPB1.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.PercentageBasedOnSegmentPercentages
+        Me.myPB1.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.NbpcmMaxValue
         Me.myPB1.Segment1Color = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(65, Byte), Integer), CType(CType(196, Byte), Integer), CType(CType(220, Byte), Integer))
         Me.myPB1.SegmentCount = JCS.Components.NeroBar.NeroBarSegments.One
         Me.myPB1.Size = New System.Drawing.Size(338, 23)

@@ -49,7 +49,7 @@ Public Class MainForm
 
 #Region "Main Code"
 
-    Public ReadOnly Property MainDock As DockPanel
+    Public ReadOnly Property MainDock As SkinDockPanel
         Get
             Return m_mainDock
         End Get
@@ -60,7 +60,7 @@ Public Class MainForm
     ''' </summary>
     Private _LAST_LAYOUT As String = Path.GetDirectoryName(Application.ExecutablePath) & "\LastLayout.lyf"
     Private m_CANWrapping As CANWrapper
-    Private m_mainDock As New DockPanel
+    Private m_mainDock As New SkinDockPanel
     Private WithEvents m_MRU As MRU
     Private AlreadyOpen As Boolean = False
 
@@ -942,7 +942,7 @@ Public Class MainForm
         newform.Show(m_mainDock, DockState.Document)
 
     End Sub
-    Public Sub DashConfigurationToolStripMenuItemClick(ByVal sender As Object, ByVal e As EventArgs) Handles dashConfigurationToolStripMenuItem.Click
+    Public Sub DashConfigurationToolStripMenuItemClick(ByVal sender As Object, ByVal e As EventArgs) Handles dashConfigurationToolStripMenuItem.Click, DashCfgCmd.Click
         Dim newform As New DashSetup
         newform.Show(m_mainDock, DockState.Document)
     End Sub

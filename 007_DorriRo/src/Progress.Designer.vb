@@ -32,7 +32,7 @@ Partial Class Progress
         Me.neroBar1.DrawThresholds = False
         Me.neroBar1.Location = New System.Drawing.Point(12, 39)
         Me.neroBar1.Name = "neroBar1"
-        Me.neroBar1.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.Range
+        Me.neroBar1.PercentageBasedOn = JCS.Components.NeroBar.NeroBarPercentageCalculationModes.NbpcmMaxValue
         Me.neroBar1.Segment1Color = System.Drawing.Color.FromArgb(CType(CType(65, Byte), Integer), CType(CType(196, Byte), Integer), CType(CType(220, Byte), Integer))
         Me.neroBar1.SegmentCount = JCS.Components.NeroBar.NeroBarSegments.One
         Me.neroBar1.Size = New System.Drawing.Size(437, 16)

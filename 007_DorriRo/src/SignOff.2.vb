@@ -74,6 +74,21 @@ Public Class SignOffData
 		End Set
 	End Property
 
+	''' <summary>
+	''' What the signal is to the sign-off test. The values are the positions of SignoffSetup's
+	''' Style list (Demand, Feedback, Voltage, Pressure, Temperature, Current, Logged), which is
+	''' what LoggerStyle stores; a Logged signal is only recorded.
+	''' </summary>
+	Public Enum LoggerStyle_t
+		DemandLive = 0
+		FeedbackLive = 1
+		VoltageLive = 2
+		PressureLive = 3
+		TempLive = 4
+		CurrentLive = 5
+		ControlVariable = 6
+	End Enum
+
 	Private m_LoggerStyle As Integer
 	Public Property LoggerStyle As Integer
 		Get

@@ -796,7 +796,7 @@ Public Class TabForm
 
             LoadScheme(GraphColourScheme)
 
-            txtCntrl.CtlType = SimpleTextControl.SimpleTxtCtrl.CtrlType.BarGraph
+            txtCntrl.CtlType = SimpleTextControl.SimpleTxtCtrl.CtrlType.BAR_CTRL
 
             Dim x As Integer = CInt(Math.Round((dropLocation.X - txtCntrl.Width \ 2) / m_gridWidth) * m_gridWidth)
             Dim y As Integer = CInt(Math.Round((dropLocation.Y - txtCntrl.Height \ 2) / m_gridHeight) * m_gridHeight)
@@ -823,7 +823,7 @@ Public Class TabForm
 
             LoadScheme(GraphColourScheme)
 
-            txtCntrl.CtlType = SimpleTextControl.SimpleTxtCtrl.CtrlType.Dial
+            txtCntrl.CtlType = SimpleTextControl.SimpleTxtCtrl.CtrlType.GAU_CTRL
             ' The dial is sized to 8 by 8 grid cells, 80 by 80 pixels, before snapping, so the
             ' centring uses its final size.
             txtCntrl.Width = m_gridWidth * 8

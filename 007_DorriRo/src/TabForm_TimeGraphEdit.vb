@@ -37,7 +37,7 @@ Public Class TabForm_TimeGraphEdit
   ''' <summary>
   ''' This default is used when the caller sets nothing; the same applies to the timespan below.
   ''' </summary>
-  Private m_eGraphType As TimeGraph.enumGraphType = TimeGraph.enumGraphType.LineOnly
+  Private m_eGraphType As TimeGraph.enumGraphType = TimeGraph.enumGraphType.Stacked
   Public Property GraphType() As TimeGraph.enumGraphType
     Get
       Return m_eGraphType
@@ -47,7 +47,7 @@ Public Class TabForm_TimeGraphEdit
     End Set
   End Property
 
-  Private m_eGraphTimeSpan As TimeGraph.enumGraphTimespan = TimeGraph.enumGraphTimespan.Seconds30
+  Private m_eGraphTimeSpan As TimeGraph.enumGraphTimespan = TimeGraph.enumGraphTimespan.Timespan_30s
   Public Property GraphTimespan() As TimeGraph.enumGraphTimespan
     Get
       Return m_eGraphTimeSpan
@@ -68,8 +68,8 @@ Public Class TabForm_TimeGraphEdit
     lstParamsChk.Sorted = True
 
     'Graph Types
-    cmbGraphType.Items.Add(TimeGraph.enumGraphType.LineOnly.ToString)
-    cmbGraphType.Items.Add(TimeGraph.enumGraphType.LineBar.ToString)
+    cmbGraphType.Items.Add(TimeGraph.enumGraphType.Stacked.ToString)
+    cmbGraphType.Items.Add(TimeGraph.enumGraphType.Layered.ToString)
 
     'Graph Time Spans
     cmbTimespan.Items.Add("10 seconds")
@@ -85,28 +85,28 @@ Public Class TabForm_TimeGraphEdit
     txtGraphName.Text = m_sGraphName
 
     Select Case m_eGraphType
-      Case TimeGraph.enumGraphType.LineOnly
-        cmbGraphType.Text = TimeGraph.enumGraphType.LineOnly.ToString
-      Case TimeGraph.enumGraphType.LineBar
-        cmbGraphType.Text = TimeGraph.enumGraphType.LineBar.ToString
+      Case TimeGraph.enumGraphType.Stacked
+        cmbGraphType.Text = TimeGraph.enumGraphType.Stacked.ToString
+      Case TimeGraph.enumGraphType.Layered
+        cmbGraphType.Text = TimeGraph.enumGraphType.Layered.ToString
     End Select
 
     Select Case m_eGraphTimeSpan
-      Case TimeGraph.enumGraphTimespan.Seconds10
+      Case TimeGraph.enumGraphTimespan.Timespan_10s
         cmbTimespan.Text = "10 seconds"
-      Case TimeGraph.enumGraphTimespan.Seconds30
+      Case TimeGraph.enumGraphTimespan.Timespan_30s
         cmbTimespan.Text = "30 seconds"
-      Case TimeGraph.enumGraphTimespan.Minutes1
+      Case TimeGraph.enumGraphTimespan.Timespan_1m
         cmbTimespan.Text = "1 minute"
-      Case TimeGraph.enumGraphTimespan.Minutes2
+      Case TimeGraph.enumGraphTimespan.Timespan_2m
         cmbTimespan.Text = "2 minutes"
-      Case TimeGraph.enumGraphTimespan.Minutes5
+      Case TimeGraph.enumGraphTimespan.Timespan_5m
         cmbTimespan.Text = "5 minutes"
-      Case TimeGraph.enumGraphTimespan.Minutes10
+      Case TimeGraph.enumGraphTimespan.Timespan_10m
         cmbTimespan.Text = "10 minutes"
-      Case TimeGraph.enumGraphTimespan.Minutes30
+      Case TimeGraph.enumGraphTimespan.Timespan_30m
         cmbTimespan.Text = "30 minutes"
-      Case TimeGraph.enumGraphTimespan.Hour1
+      Case TimeGraph.enumGraphTimespan.Timespan_1hr
         cmbTimespan.Text = "1 hour"
     End Select
 
@@ -132,31 +132,31 @@ Public Class TabForm_TimeGraphEdit
       ' Only text exactly matching an added item is mapped. Typed text that matches none keeps the
       ' previous value.
       Select Case cmbGraphType.Text
-        Case TimeGraph.enumGraphType.LineOnly.ToString
-          m_eGraphType = TimeGraph.enumGraphType.LineOnly
-        Case TimeGraph.enumGraphType.LineBar.ToString
-          m_eGraphType = TimeGraph.enumGraphType.LineBar
+        Case TimeGraph.enumGraphType.Stacked.ToString
+          m_eGraphType = TimeGraph.enumGraphType.Stacked
+        Case TimeGraph.enumGraphType.Layered.ToString
+          m_eGraphType = TimeGraph.enumGraphType.Layered
       End Select
 
       ' These strings must match the ones added in Load and shown by the case list there, or a
       ' choice is silently ignored.
       Select Case cmbTimespan.Text
         Case "10 seconds"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Seconds10
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_10s
         Case "30 seconds"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Seconds30
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_30s
         Case "1 minute"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Minutes1
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_1m
         Case "2 minutes"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Minutes2
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_2m
         Case "5 minutes"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Minutes5
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_5m
         Case "10 minutes"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Minutes10
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_10m
         Case "30 minutes"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Minutes30
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_30m
         Case "1 hour"
-          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Hour1
+          m_eGraphTimeSpan = TimeGraph.enumGraphTimespan.Timespan_1hr
       End Select
 
 

@@ -200,12 +200,12 @@ Public Partial Class UnmatchedItems
                 ' Entries that are neither combo nor toggle pass Nothing here.
                 cfgTxt.ParamTxtList = comboItems
                 If (IsCombo = True) Then
-                    cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.Combo
+                    cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.DisplayCmb
 
                 End If
                 If (IsToggle = True) Then
                     cfgTxt.ToggleText = comboItems
-                    cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.Toggle
+                    cfgTxt.DisplayType = ConfigText.ConfigTxt.DisplayType_t.DisplayToggle
                 End If
                 cfgTxt.ParamName = VarName
                 cfgTxt.ParamOpt = VarUnits

@@ -64,7 +64,7 @@ Partial Public Class EnumList
                 Exit Sub
             Else
                 ' A text containing "@" or ETX makes the entry unreadable on reload.
-                strenum &= item.Text & "@" & item.SubItems(1).Text & "" & ControlChars.Etx
+                strenum &= item.Text & "@" & item.SubItems(1).Text & "" & Chr(3)
             End If
         Next
         If strenum.Length > 0 Then strenum = strenum.Substring(0, strenum.Length - 1)
@@ -74,7 +74,7 @@ Partial Public Class EnumList
 
     Public Sub EnumListShown(sender As Object, e As EventArgs)
         If EnumString <> "" Then
-            Dim data() As String = EnumString.Split(ControlChars.Etx)
+            Dim data() As String = EnumString.Split(Chr(3))
             For x As Integer = 0 To data.Length - 1
                 Dim detail() As String = data(x).Split("@"c)
                 ' Parts that do not split into exactly value and text are skipped.
