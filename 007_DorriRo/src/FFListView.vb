@@ -10,4 +10,16 @@ Public Class FFListView
         SetStyle(ControlStyles.OptimizedDoubleBuffer Or ControlStyles.AllPaintingInWmPaint, True)
     End Sub
 
+    ''' <summary>
+    ''' Mono refuses to clear the items of any virtual list, even an empty one, so an empty virtual
+    ''' list clears only its columns, which is all that Clear changes there.
+    ''' </summary>
+    Public Shadows Sub Clear()
+        If VirtualMode AndAlso VirtualListSize = 0 Then
+            Columns.Clear()
+        Else
+            MyBase.Clear()
+        End If
+    End Sub
+
 End Class

@@ -156,6 +156,8 @@ namespace ZalviRio
                     thread_DoWork_ProcessEventLogs = null;
                 }
                 if (m_oDebugEventLogQueue != null) m_oDebugEventLogQueue = null;
+                // Later callers of Instance get a fresh log rather than this emptied one.
+                lock (m_oDebugLogObjectLock) { if (m_oDebugLogInstance == this) m_oDebugLogInstance = null; }
             }
         }
 

@@ -82,7 +82,7 @@ Friend Class StandInAnalyser
     End Function
 
     Public Shared Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Ms As Integer = 5000) As Boolean
-        Dim Watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+        Dim Watch As Global.System.Diagnostics.Stopwatch = Global.System.Diagnostics.Stopwatch.StartNew()
         Do Until Condition()
             If Watch.ElapsedMilliseconds > Ms Then Return False
             Thread.Sleep(10)
