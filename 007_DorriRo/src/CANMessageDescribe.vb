@@ -746,11 +746,14 @@ Public Class CANMessageDescribe
     Private Sub CPMUXParamCmb_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CPMUXParamCmb.SelectedIndexChanged
 
         Dim CANParam As CANProcessorMessages.CANParameter = Nothing
+        ' The ID entered, as MsgIDChange lists it: a new parameter has no stored ID yet.
+        Dim MsgID As UInt32
+        UInt32.TryParse(CPMsgIDCmb.Text.Replace("0x", ""), Globalization.NumberStyles.HexNumber, Nothing, MsgID)
         'Add all multiplexing values
         For i As Integer = 0 To CANProcessorMessages.Instance.m_CANParameters.Count - 1 ' add the parameters to the list if the message is the selected one
 
             'Match name and ID
-            If CANProcessorMessages.Instance.m_CANParameters(i).Name = CPMUXParamCmb.Text AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MsgID = m_CANParam.MsgID AndAlso CANProcessorMessages.Instance.m_CANParameters(i).ExtenedID = m_CANParam.ExtenedID Then
+            If CANProcessorMessages.Instance.m_CANParameters(i).Name = CPMUXParamCmb.Text AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MsgID = MsgID AndAlso CANProcessorMessages.Instance.m_CANParameters(i).ExtenedID = ExtIDChk.Checked Then
                 CANParam = CANProcessorMessages.Instance.m_CANParameters(i)
                 Exit For
             End If

@@ -710,11 +710,10 @@ l1:
 
    Private Function GroupHeader(ByVal row As Object) As Object
       Dim p As CANParameter = CType(row, CANParameter)
-      Dim oMD As New MessageDetail()
-      oMD.MessageID = p.MsgID
-      oMD.ExtendedID = p.ExtenedID
+      ' Found by ID and width, not by key: GroupClick changes a detail's ID in place.
+      Dim oMD As MessageDetail = m_dicMessageDetails.Values.FirstOrDefault(Function(md) md.ExtendedID = p.ExtenedID AndAlso md.MessageID = p.MsgID)
       Dim sHeader As String = String.Format("{0} 0x{1:X}", IIf(p.ExtenedID, "29 bit", "11 bit"), p.MsgID)
-      If m_dicMessageDetails.TryGetValue(oMD.GetSortKey(), oMD) Then
+      If oMD IsNot Nothing Then
          sHeader = oMD.NodeName & " " & oMD.MessageName & " " & sHeader
       End If
       Return sHeader

@@ -6,9 +6,9 @@ Imports ZalviRio
 ''' <summary>
 ''' Converts a CAN log that CANRxWindow recorded into a CSV file with a column per chosen CAN
 ''' parameter; those marked Include In CSV Creation start ticked. Each logged frame that carries a
-''' chosen parameter gives a row: the frame's time in ms, then every chosen parameter's latest
-''' value, decoded as CANParameter decodes a live frame. A column stays empty until its parameter
-''' is first seen. The layout is the one DataView opens.
+''' chosen parameter gives a row: the frame's time in seconds, as DataView reads it, then every
+''' chosen parameter's latest value, decoded as CANParameter decodes a live frame. A column stays
+''' empty until its parameter is first seen. The layout is the one DataView opens.
 ''' </summary>
 Public Class CSVCreator
 
@@ -93,7 +93,7 @@ Public Class CSVCreator
             Using rdr As New StreamReader(m_CurrentFile), wrt As New StreamWriter(CSVFile)
                 ' DataView skips this first line and takes the next as the column names.
                 wrt.WriteLine("Ixbedor iFace CAN log " & Path.GetFileName(m_CurrentFile))
-                wrt.WriteLine("Time ms," & String.Join(",", names))
+                wrt.WriteLine("Time s," & String.Join(",", names))
                 Dim ID As UInt32
                 Dim Extended As Boolean
                 Dim Data(7) As Byte
@@ -109,7 +109,7 @@ Public Class CSVCreator
                                 found = True
                             End If
                         Next
-                        If found Then wrt.WriteLine(Time.ToString & "," & String.Join(",", values))
+                        If found Then wrt.WriteLine((Time / 1000.0).ToString & "," & String.Join(",", values))
                     End If
                     count += 1
                     If count Mod 1000 = 0 Then

@@ -157,6 +157,7 @@ Partial Class DataView
         '
         'ZG1
         '
+        Me.ZG1.AllowDrop = True
         Me.ZG1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ZG1.IsAntiAlias = True
         Me.ZG1.IsEnableVPan = False

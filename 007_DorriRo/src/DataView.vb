@@ -663,8 +663,9 @@ Public Class DataView
     ''' <param name="sender">object sending the event</param>
     ''' <param name="e">Event arguments</param>
     ''' <remarks></remarks>
-    Public Sub ChannelLVItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs)
-
+    Public Sub ChannelLVItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles OLV.ItemDrag
+        ' ZG1DragDrop takes a ListViewItem whose text is the trace name.
+        OLV.DoDragDrop(New ListViewItem(CType(CType(e.Item, OLVListItem).RowObject, DataViewType).Name), DragDropEffects.Copy)
     End Sub
 
     ''' <summary>
