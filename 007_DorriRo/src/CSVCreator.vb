@@ -85,46 +85,53 @@ Public Class CSVCreator
     Private Sub MakeCSVThread(ByVal CSVFile As String, ByVal Params As List(Of CANParameter))
         Dim done As Boolean = False
         Try
-            Dim values(Params.Count - 1) As String
-            Dim names(Params.Count - 1) As String
-            For i As Integer = 0 To Params.Count - 1
-                names(i) = Params(i).Name
-            Next
-            Using rdr As New StreamReader(m_CurrentFile), wrt As New StreamWriter(CSVFile)
-                ' DataView skips this first line and takes the next as the column names.
-                wrt.WriteLine("Ixbedor iFace CAN log " & Path.GetFileName(m_CurrentFile))
-                wrt.WriteLine("Time s," & String.Join(",", names))
-                Dim ID As UInt32
-                Dim Extended As Boolean
-                Dim Data(7) As Byte
-                Dim Time As UInt32
-                Dim count As Integer
-                Dim line As String = rdr.ReadLine()
-                While line IsNot Nothing AndAlso Not m_Cancel
-                    If ParseLogLine(line, ID, Extended, Data, Time) Then
-                        Dim found As Boolean = False
-                        For i As Integer = 0 To Params.Count - 1
-                            If Params(i).MsgID = ID AndAlso Params(i).ExtenedID = Extended AndAlso Params(i).CheckMultiplexState(Data) Then
-                                values(i) = Params(i).CalculateOutputValue(Data).ToString
-                                found = True
-                            End If
-                        Next
-                        If found Then wrt.WriteLine((Time / 1000.0).ToString & "," & String.Join(",", values))
-                    End If
-                    count += 1
-                    If count Mod 1000 = 0 Then
-                        Dim percent As Integer = CInt(rdr.BaseStream.Position * 100 \ Math.Max(1L, rdr.BaseStream.Length))
-                        Me.BeginInvoke(New InvokeDelegate(Sub() CSVProg.Value = Math.Min(100, percent)))
-                    End If
-                    line = rdr.ReadLine()
-                End While
-            End Using
-            done = Not m_Cancel
+            done = WriteCSV(CSVFile, Params)
         Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
         End Try
         Me.Invoke(New InvokeDelegate(Sub() FinishCSV(CSVFile, done)))
     End Sub
+
+    ''' <summary>
+    ''' Writes the CSV of Params from CurrentFile to CSVFile; False when Close stopped it part way.
+    ''' </summary>
+    Public Function WriteCSV(ByVal CSVFile As String, ByVal Params As List(Of CANParameter)) As Boolean
+        Dim values(Params.Count - 1) As String
+        Dim names(Params.Count - 1) As String
+        For i As Integer = 0 To Params.Count - 1
+            names(i) = Params(i).Name
+        Next
+        Using rdr As New StreamReader(m_CurrentFile), wrt As New StreamWriter(CSVFile)
+            ' DataView skips this first line and takes the next as the column names.
+            wrt.WriteLine("Ixbedor iFace CAN log " & Path.GetFileName(m_CurrentFile))
+            wrt.WriteLine("Time s," & String.Join(",", names))
+            Dim ID As UInt32
+            Dim Extended As Boolean
+            Dim Data(7) As Byte
+            Dim Time As UInt32
+            Dim count As Integer
+            Dim line As String = rdr.ReadLine()
+            While line IsNot Nothing AndAlso Not m_Cancel
+                If ParseLogLine(line, ID, Extended, Data, Time) Then
+                    Dim found As Boolean = False
+                    For i As Integer = 0 To Params.Count - 1
+                        If Params(i).MsgID = ID AndAlso Params(i).ExtenedID = Extended AndAlso Params(i).CheckMultiplexState(Data) Then
+                            values(i) = Params(i).CalculateOutputValue(Data).ToString
+                            found = True
+                        End If
+                    Next
+                    If found Then wrt.WriteLine((Time / 1000.0).ToString & "," & String.Join(",", values))
+                End If
+                count += 1
+                If count Mod 1000 = 0 AndAlso IsHandleCreated Then
+                    Dim percent As Integer = CInt(rdr.BaseStream.Position * 100 \ Math.Max(1L, rdr.BaseStream.Length))
+                    Me.BeginInvoke(New InvokeDelegate(Sub() CSVProg.Value = Math.Min(100, percent)))
+                End If
+                line = rdr.ReadLine()
+            End While
+        End Using
+        Return Not m_Cancel
+    End Function
 
     Private Sub FinishCSV(ByVal CSVFile As String, ByVal Done As Boolean)
         m_ThreadRunning = False

@@ -20,6 +20,15 @@ Namespace Global.LiveNotes
             Controls.Add(NotesTxt)
         End Sub
 
+        ''' <summary>
+        ''' Mono gives a docked multi-line TextBox a single line's height when its handle is made
+        ''' after the note was sized, so the note's height is handed on again here.
+        ''' </summary>
+        Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            MyBase.OnHandleCreated(e)
+            NotesTxt.Height = ClientSize.Height
+        End Sub
+
         Public Property Notes() As String
             Get
                 Return NotesTxt.Text

@@ -1,0 +1,337 @@
+Imports System.IO
+Imports System.Reflection
+Imports BrightIdeasSoftware
+Imports CalnoLin
+Imports CalnoLin.CANProcessorMessages
+Imports DorriRo
+Imports WeifenLuo.WinFormsUI.Docking
+
+''' <summary>
+''' The CAN parameter list and its dialogs, DBC files, CAN logs to CSV, the Data View and the
+''' dashboard tabs, run through the program's windows.
+''' </summary>
+<Collection("CAN analyser")>
+Public Class ParametersDashboardTests
+
+    ''' <summary>Runs Act once on the next modal dialog of type T that shows.</summary>
+    Private Shared Function OnDialog(Of T As Form)(ByVal Act As Action(Of T)) As IDisposable
+        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler Tmr.Tick, Sub()
+                                 Dim F As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Modal)
+                                 If F IsNot Nothing Then Tmr.Stop() : Act(F)
+                             End Sub
+        Tmr.Start()
+        Return Tmr
+    End Function
+
+    ''' <summary>Answers the program's message boxes with the results Left holds, in turn.</summary>
+    Private Shared Function AnswerInTurn(ByVal Left As Queue(Of DialogResult)) As IDisposable
+        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler Tmr.Tick, Sub()
+                                 For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "IxbedorMessageFrm" AndAlso x.Modal).ToArray()
+                                     F.DialogResult = Left.Dequeue()
+                                 Next
+                             End Sub
+        Tmr.Start()
+        Return Tmr
+    End Function
+
+    Private Shared Function Ctl(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True).First(), T)
+    End Function
+
+    Private Shared Function Param(ByVal Name As String) As CANParameter
+        Return CANProcessorMessages.Instance.GetCANParameterByName(Name)
+    End Function
+
+    ''' <summary>Fills the parameter dialog for ID 0x200 and presses OK after More.</summary>
+    Private Shared Sub Describe(ByVal D As CANMessageDescribe, ByVal Name As String, ByVal Start As String, ByVal More As Action)
+        Ctl(Of TextBox)(D, "CPNameTxt").Text = Name
+        Ctl(Of ComboBox)(D, "CPMsgIDCmb").Text = "200"
+        Ctl(Of TextBox)(D, "CPStartBitTxt").Text = Start
+        Ctl(Of TextBox)(D, "CPLenTxt").Text = "8"
+        More?.Invoke()
+        Ctl(Of Button)(D, "OKCmd").PerformClick()
+    End Sub
+
+    Private Shared Function Log(ByVal Rx As CANRxWindow, ByVal Time As UInteger, ByVal Id As UInteger, ByVal ParamArray Data As Byte()) As iFaceCANMsg
+        Dim Msg As New iFaceCANMsg With {.ID = Id, .MsgType = iFaceCANMsgType.IFACE_CAN_MSG_STD, .DataLength = CByte(Data.Length), .Data = New Byte(7) {}, .Recieve = True}
+        Data.CopyTo(Msg.Data, 0)
+        Rx.NewCANData(Msg, Time)
+        Return Msg
+    End Function
+
+    ''' <summary>
+    ''' A parameter and one multiplexed by reference to it are added, decode their frame, move to a
+    ''' new message ID with Change Group ID under their message's name, and come back with the
+    ''' layout.
+    ''' </summary>
+    <Fact>
+    Public Sub ParametersAreAddedMultiplexedRegroupedAndKeptInTheLayout()
+        Dim Main As MainForm = StartTests.StartOffline()
+        Dim Sel As CANMsgSelect = Main.MainDock.Contents.OfType(Of CANMsgSelect)().Single()
+        CANProcessorMessages.Instance.m_CANParameters.Clear()
+        Sel.ClearMessageDetails()
+        Sel.SetMessageDetails("ECU:Engine:512:0")
+        Using OnDialog(Of CANMessageDescribe)(Sub(D) Describe(D, "Mode", "40", Nothing))
+            Sel.AddMessageClick(Nothing, EventArgs.Empty)
+        End Using
+        Using OnDialog(Of CANMessageDescribe)(Sub(D) Describe(D, "ModeVal", "48",
+            Sub()
+                Ctl(Of CheckBox)(D, "MultiplexedChk").Checked = True
+                Ctl(Of CheckBox)(D, "ExtIDChk").Checked = True ' lists the parameters of the ID
+                Ctl(Of CheckBox)(D, "ExtIDChk").Checked = False
+                Ctl(Of ComboBox)(D, "CPMUXParamCmb").SelectedItem = "Mode"
+                Ctl(Of TextBox)(D, "CPMUXValueTxt").Text = "2"
+            End Sub))
+            Sel.AddMessageClick(Nothing, EventArgs.Empty)
+        End Using
+        Dim ModeVal As CANParameter = Param("ModeVal")
+        Assert.Equal({40, 8}, {ModeVal.MUXStartBit, ModeVal.MUXLength})
+        Assert.True(ModeVal.CheckMultiplexState(New Byte() {0, 0, 0, 0, 0, 2, 33, 0}))
+        Assert.Equal(33.0, ModeVal.CalculateOutputValue(New Byte() {0, 0, 0, 0, 0, 2, 33, 0}))
+        Assert.False(ModeVal.CheckMultiplexState(New Byte() {0, 0, 0, 0, 0, 1, 33, 0}))
+
+        Ctl(Of CheckBox)(Sel, "chkShowMessageDetails").Checked = True
+        Using OnDialog(Of CANAddrChange)(Sub(D)
+                                              Ctl(Of TextBox)(D, "NewIDTxt").Text = "300"
+                                              Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                          End Sub)
+            GetType(CANMsgSelect).GetMethod("GroupClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Sel, {Nothing, New GroupTaskClickedEventArgs(New OLVGroup(Nothing, "ECU Engine 11 bit 0x200"))})
+        End Using
+        Assert.Equal(&H300UI, Param("ModeVal").MsgID)
+        Assert.Contains(Ctl(Of ListView)(Sel, "folv").Groups.Cast(Of ListViewGroup), Function(g) g.Header.StartsWith("ECU Engine 11 bit 0x300"))
+
+        Main.Close()
+        Dim Again As MainForm = StartTests.StartOffline()
+        Assert.Equal("ECU:Engine:768:0", Again.MainDock.Contents.OfType(Of CANMsgSelect)().Single().GetMessageDetailsString())
+        Assert.Equal({&H300UI, 40UI, 8UI, 2UI}, {Param("ModeVal").MsgID, CUInt(Param("ModeVal").MUXStartBit), CUInt(Param("ModeVal").MUXLength), CUInt(Param("ModeVal").MUXIndex)})
+        Again.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Deleting a multiplexer index whose multiplexed parameter stays asks again, and No keeps it.
+    ''' </summary>
+    <Fact>
+    Public Sub DeletingAMultiplexIndexAloneAsksAgain()
+        Dim Sel As New CANMsgSelect("")
+        Sel.Show()
+        CANProcessorMessages.Instance.m_CANParameters.Clear()
+        CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Mode", .MsgID = &H200})
+        CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "ModeVal", .MsgID = &H200, .Multiplexed = True, .MUXParameterRef = "Mode"})
+        Sel.LoadList()
+        Dim List As ObjectListView = Ctl(Of ObjectListView)(Sel, "folv")
+        List.SelectedObjects = {Param("Mode")}
+        Dim Answers As New Queue(Of DialogResult)({DialogResult.Yes, DialogResult.No})
+        Using AnswerInTurn(Answers)
+            Sel.TsDeleteCmdClick(Nothing, EventArgs.Empty)
+        End Using
+        Assert.Empty(Answers)
+        Assert.NotNull(Param("Mode"))
+        List.SelectedObjects = {Param("Mode"), Param("ModeVal")}
+        Using AnswerInTurn(New Queue(Of DialogResult)({DialogResult.Yes}))
+            Sel.TsDeleteCmdClick(Nothing, EventArgs.Empty)
+        End Using
+        Assert.Empty(CANProcessorMessages.Instance.m_CANParameters)
+        Sel.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Two messages, one extended, read from a DBC file are written again the same, as Import
+    ''' and Export DBC File do.
+    ''' </summary>
+    <Fact>
+    Public Sub DbcFileIsWrittenAsItWasRead()
+        Dim Dbc As String = "BO_ 512 Engine: 8 ECU" & vbCrLf &
+            " SG_ Rpm : 0|16@1+ (0.25,0) [0|8000] ""rpm"" ECU" & vbCrLf &
+            " SG_ Throttle : 31|16@0+ (0.1,0) [0|100] ""%"" ECU" & vbCrLf & vbCrLf &
+            "BO_ 2566848513 Body: 8 Body" & vbCrLf &
+            " SG_ Temp : 8|8@1- (1,-40) [-40|215] ""degC"" Body" & vbCrLf
+        Dim Read = Function(Text As String)
+                       Dim R As New DBC_ReadWriter.DBCReadWriter()
+                       R.ReadDBC(New StreamReader(New MemoryStream(Text.Select(Function(c) CByte(AscW(c))).ToArray())))
+                       Return R
+                   End Function
+        Dim First As DBC_ReadWriter.DBCReadWriter = Read(Dbc)
+        Dim Out As New MemoryStream()
+        Using W As New StreamWriter(Out)
+            First.WriteDBC(W)
+        End Using
+        Dim Back As DBC_ReadWriter.DBCReadWriter = Read(Text.Encoding.ASCII.GetString(Out.ToArray()))
+        Dim Describe = Function(R As DBC_ReadWriter.DBCReadWriter) String.Join(";", R.Messages.SelectMany(
+            Function(m) m.Signals.Select(Function(s) String.Join(",", m.Name, m.Node, m.MessageId, m.ExtendedID, s.SignalName, s.StartBit, s.Length, s.BigEndian, s.Signed, s.Gain, s.Offset, s.Min, s.Max, s.Unit))))
+        Assert.Equal("Engine,ECU,512,False,Rpm,0,16,False,False,0.25,0,0,8000,rpm;Engine,ECU,512,False,Throttle,24,16,True,False,0.1,0,0,100,%;" &
+                     "Body,Body,419364865,True,Temp,8,8,False,True,1,-40,-40,215,degC", Describe(First))
+        Assert.Equal(Describe(First), Describe(Back))
+    End Sub
+
+    ''' <summary>
+    ''' A log recorded by the CAN receive window becomes a CSV with a column per parameter, each
+    ''' row at its frame's time in seconds.
+    ''' </summary>
+    <Fact>
+    Public Sub RecordedLogConvertsToCsvWithTheParameters()
+        Dim Params As New List(Of CANParameter) From {
+            New CANParameter With {.Name = "Rpm", .MsgID = &H200, .Type = EndianType.LITTLE_ENDIAN, .Len = 16, .Gain = 0.25},
+            New CANParameter With {.Name = "Temp", .MsgID = &H201, .Type = EndianType.LITTLE_ENDIAN, .Len = 8, .Signed = True, .Gain = 1, .Offset = -40}}
+        CANProcessorMessages.Instance.m_CANParameters.Clear()
+        Params.ForEach(AddressOf CANProcessorMessages.Instance.AddNewCANParameter)
+        Dim Rx As New CANRxWindow()
+        Rx.TsRecCANClick(Nothing, EventArgs.Empty)
+        Log(Rx, 1500, &H200, &H40, &H1F)
+        Log(Rx, 1600, &H201, &HFE)
+        Log(Rx, 1700, &H7FF, 1)
+        Using Answer(DialogResult.No)
+            Rx.TsStopCANClick(Nothing, EventArgs.Empty)
+        End Using
+        Dim Csv As String = Path.GetTempFileName()
+        Using Creator As New CSVCreator()
+            Creator.LoadCANParams(Params)
+            Creator.CurrentFile = CStr(GetType(CANRxWindow).GetField("m_CurrentFile", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Rx))
+            Assert.True(Creator.WriteCSV(Csv, Params))
+        End Using
+        Assert.Equal({"Time s,Rpm,Temp", "1.5,2000,", "1.6,2000,-42"}, File.ReadAllLines(Csv).Skip(1))
+        Rx.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A CSV opens in the Data View; a trace dragged into the lane is drawn, the cursor reads its
+    ''' time and value, and the traces come back through the template string.
+    ''' </summary>
+    <Fact>
+    Public Sub DataViewDrawsDraggedTraceAndKeepsItsTemplate()
+        SaveSetting("ZalvaTia", "Dataview", "LastLayout", "")
+        Dim Csv As String = Path.GetTempFileName()
+        File.WriteAllLines(Csv, {"Ixbedor iFace CAN log", "Time s,Rpm,Temp", "1,1000,20", "2,2000,30", "3,3000,40"})
+        Dim View As New DataView()
+        View.OpenFile(Csv, False)
+        Dim Graph As ZedGraph.ZedGraphControl = Ctl(Of ZedGraph.ZedGraphControl)(View, "ZG1")
+        Dim Lane As ZedGraph.GraphPane = Graph.MasterPane.PaneList(0)
+        Dim Y As Integer = CInt(Lane.Chart.Rect.Top + Lane.Chart.Rect.Height / 2)
+        View.ZG1DragDrop(Graph, New DragEventArgs(New DataObject(New ListViewItem("Rpm")), 0, 0, Y, DragDropEffects.Copy, DragDropEffects.Copy))
+        Assert.Equal({"Rpm"}, Lane.CurveList.Skip(1).Select(Function(c) c.Label.Text))
+        Assert.Equal(3, Lane.CurveList(1).Points.Count)
+
+        Dim X As Single = Lane.GeneralTransform(2.0, 0, ZedGraph.CoordType.AxisXYScale).X
+        View.ZG1MouseMove(Graph, New MouseEventArgs(MouseButtons.None, 0, CInt(X), Y, 0))
+        Assert.Matches("^Time 00:00:0(1\.99|2\.00)\d$", Ctl(Of StatusStrip)(View, "statusStrip1").Items(0).Text)
+        Assert.Equal(2000.0, Ctl(Of ListView)(View, "OLV").Items.Cast(Of OLVListItem).Select(Function(i) CType(i.RowObject, DataViewType)).First(Function(t) t.Name = "Rpm").LiveValue)
+
+        Dim Template As String = CStr(GetType(DataView).GetMethod("GetPersistString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(View, Nothing))
+        Dim Restored As New DataView(Template)
+        Dim Traces = Ctl(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(0).CurveList.Skip(1)
+        Assert.Equal({"Rpm"}, Traces.Select(Function(c) c.Label.Text))
+        Assert.Equal(Lane.CurveList(1).Color, Traces.First().Color)
+        View.Dispose()
+        Restored.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A logger file of analogue (0xCA) and CAN (0xCD) records is exported to CSV through its DBC
+    ''' map; a record with a wrong checksum is left out.
+    ''' </summary>
+    <Fact>
+    Public Sub LoggerFileExportsToCsvThroughItsMap()
+        Dim Dir As String = Path.Combine(Path.GetTempPath(), "clf-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Dir)
+        File.WriteAllText(Path.Combine(Dir, "map.dbc"), "BO_ 256 Engine: 8 ECU" & vbCrLf & " SG_ Rpm : 0|16@1+ (0.25,0) [0|8000] ""rpm"" ECU" & vbCrLf)
+        Dim Rec = Function(Cmd As Byte, Flags As Byte, Body As Byte()) As Byte()
+                      Dim R(15) As Byte
+                      R(0) = Cmd : R(1) = Flags
+                      Body.CopyTo(R, 2)
+                      BitConverter.GetBytes(CUShort(Enumerable.Range(0, 7).Sum(Function(i) CInt(BitConverter.ToUInt16(R, i * 2))) And &HFFFF)).CopyTo(R, 14)
+                      Return R
+                  End Function
+        Dim Analogue = Function(Ms As Integer) Rec(&HCA, &H4, BitConverter.GetBytes(Ms).Concat(BitConverter.GetBytes(CUShort(7))).Concat(New Byte() {0, 0, 25, 0, 0, 0}).ToArray())
+        Dim Bad As Byte() = Rec(&HCD, 0, New Byte() {0, 1, 0, 0, &HFF, &HFF})
+        Bad(14) = Bad(14) Xor CByte(1)
+        File.WriteAllBytes(Path.Combine(Dir, "log.clf"), {Analogue(1000), Rec(&HCD, 0, New Byte() {0, 1, 0, 0, &H40, &H1F}), Bad, Analogue(1100), Analogue(1200)}.SelectMany(Function(r) r).ToArray())
+
+        SaveSetting("ZalvaTia", "CANLOG", "MapFile", Path.Combine(Dir, "map.dbc"))
+        Using Export As New CANLoggerExport With {.LoggerBinFile = Path.Combine(Dir, "log.clf")}
+            Export.Show()
+            Assert.True(PumpUntil(Function() Ctl(Of TextBox)(Export, "MapFileTxt").Text <> ""))
+            Using W As New StreamWriter(Path.Combine(Dir, "out.csv"))
+                GetType(CANLoggerExport).GetMethod("MakeCSVThread", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Export, {W})
+            End Using
+        End Using
+        Assert.Equal({"Time ms, User1, User2, User3, User4, Rpm", "1, 7, 0, 2.5, 0, 2000", "1.1, 7, 0, 2.5, 0, 2000"}, File.ReadAllLines(Path.Combine(Dir, "out.csv")))
+        Directory.Delete(Dir, True)
+    End Sub
+
+    ''' <summary>
+    ''' A dashboard tab gets a number gauge, a bar graph, a dial, a time graph and a note; with
+    ''' frames arriving they show the decoded values, a colour scheme edit reaches every gauge, and
+    ''' the renamed tab comes back with the layout and closes.
+    ''' </summary>
+    <Fact>
+    Public Sub DashboardTabShowsLiveValuesAndIsKeptInTheLayout()
+        File.Delete(Path.Combine(ProgramDir, "LastLayout.lyf"))
+        Dim Main As MainForm = StartTests.StartOffline()
+        CANProcessorMessages.Instance.m_CANParameters.Clear()
+        CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Rpm", .MsgID = &H200, .Type = EndianType.LITTLE_ENDIAN, .Len = 16, .Gain = 0.25,
+                                                                                 .Max = 8000, .MaxViewable = 8000, .Filter = 1, .Format = "F0", .Unit = "rpm"})
+        Dim Named = Function(Name As String) OnDialog(Of TabName)(Sub(D)
+                                                                      Ctl(Of TextBox)(D, "NewTabNameTxt").Text = Name
+                                                                      Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                                                  End Sub)
+        Using Named("Engine")
+            Main.TsAddTabCmdClick(Nothing, EventArgs.Empty)
+        End Using
+        Dim Tab As TabForm = Main.MainDock.Contents.OfType(Of TabForm)().Single()
+        Dim Menu = Sub(Item As String) Tab.ContextMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = Item).PerformClick()
+        For Each Item As String In {"Add Number Gauge", "Add Bar Graph", "Add Dial"}
+            Using OnDialog(Of CANParamLookup)(Sub(D)
+                                                  PumpUntil(Function() Ctl(Of ListBox)(D, "CANParamLst").Items.Count > 0) ' filled when shown
+                                                  Ctl(Of ListBox)(D, "CANParamLst").SelectedItem = "Rpm"
+                                                  Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                              End Sub)
+                Menu(Item)
+            End Using
+        Next
+        Using OnDialog(Of TabForm_TimeGraphEdit)(Sub(D)
+                                                      Ctl(Of CheckedListBox)(D, "lstParamsChk").SetItemChecked(0, True)
+                                                      Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                                  End Sub)
+            Menu("Add Time Graph")
+        End Using
+        Menu("Notes")
+        Tab.Controls.OfType(Of LiveNotes.LiveNotes)().Single().Notes = "idle check"
+        Dim Gauges = Tab.Controls.OfType(Of SimpleTextControl.SimpleTxtCtrl)().ToArray()
+        Assert.Equal({"TXT_CTRL", "BAR_CTRL", "GAU_CTRL"}, Gauges.Select(Function(g) g.CtlType.ToString()))
+
+        Using Analyser As New StandInAnalyser()
+            Analyser.Connect(CANWrapper.enumBaud.BAUD_500k)
+            Analyser.Send(StandInAnalyser.Heartbeat(1000), StandInAnalyser.Frame(&H200, False, &H40, &H1F))
+            Assert.True(PumpUntil(Function() Gauges.All(Function(g) g.ValueText = " 2000 rpm")))
+            Dim Graph As TimeGraphControl.TimeGraph = Tab.Controls.OfType(Of TimeGraphControl.TimeGraph)().Single()
+            Assert.True(PumpUntil(Function() Graph.GraphSeriesList(0).LastValueY = 2000))
+        End Using
+
+        CType(Gauges(0).ContextMenuStrip.Items.Find("propertiesToolStripMenuItem", True).Single(), ToolStripMenuItem).PerformClick()
+        Dim Props As Properties = Main.MainDock.Contents.OfType(Of Properties)().Single()
+        Dim Scheme As SimpleTextControl.ColourScheme = CType(Props.PropObject, SimpleTextControl.ColourScheme)
+        Dim Was As Color = Scheme.BackColour
+        Scheme.BackColour = Color.Yellow
+        Props.PropGridPropertyValueChanged(Nothing, Nothing)
+        Assert.All(Gauges, Sub(g) Assert.Equal(Color.Yellow, g.GetColourScheme().BackColour))
+        Scheme.BackColour = Was
+        Props.PropGridPropertyValueChanged(Nothing, Nothing)
+        Props.Close()
+
+        Using Named("Engine Data")
+            Menu("Rename Tab")
+        End Using
+        Main.Close()
+        Dim Again As MainForm = StartTests.StartOffline()
+        Tab = Again.MainDock.Contents.OfType(Of TabForm)().Single()
+        Assert.Equal("Engine Data", Tab.Text)
+        Assert.Equal({"SimpleTxtCtrl", "SimpleTxtCtrl", "SimpleTxtCtrl", "TimeGraph", "LiveNotes"}, Tab.Controls.Cast(Of Control).Select(Function(c) c.GetType.Name))
+        Dim Note As LiveNotes.LiveNotes = Tab.Controls.OfType(Of LiveNotes.LiveNotes)().Single()
+        Assert.Equal({"idle check", "60"}, {Note.Notes, Note.Controls(0).Height.ToString()})
+        Menu("Close Tab")
+        Assert.Empty(Again.MainDock.Contents.OfType(Of TabForm)())
+        Again.Close()
+    End Sub
+
+End Class
