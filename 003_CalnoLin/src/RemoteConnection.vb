@@ -202,8 +202,16 @@ Public Class RemoteConnection
 
                         'It is directed at me and came from the address it names, let's setup a TCP connection
                         If sConnectionName = m_sClientConnectionName AndAlso IPAddress.TryParse(sClientIPAddress, oClientIPAddress) AndAlso oClientIPAddress.Equals(oIPEndPoint.Address) Then
-                            m_oTCPClient = New TcpClient
-                            m_oTCPClient.Connect(sClientIPAddress, m_sTCPConnectionPort)
+                            ' Windows retries a refused connect for about a second; Linux refuses at once, maybe before the requester listens.
+                            For iTry As Integer = 1 To 10
+                                Try
+                                    m_oTCPClient = New TcpClient
+                                    m_oTCPClient.Connect(sClientIPAddress, m_sTCPConnectionPort)
+                                    Exit For
+                                Catch ex As SocketException When iTry < 10
+                                    Threading.Thread.Sleep(100)
+                                End Try
+                            Next
                             m_oTCPClientNetworkStream = m_oTCPClient.GetStream
                             RemoteiFaceClientMode = True
                         End If

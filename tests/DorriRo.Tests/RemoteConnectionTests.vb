@@ -1,0 +1,79 @@
+Imports System.Configuration
+Imports System.Net
+Imports CalnoLin
+
+<Collection("CAN analyser")>
+Public Class RemoteConnectionTests
+
+    ''' <summary>
+    ''' One copy of the program's RemoteConnection. The program's own (Instance) is made once per
+    ''' process, when the broadcast address may still be the default, so each side here is made
+    ''' through the class's protected constructor.
+    ''' </summary>
+    Private NotInheritable Class Copy
+        Inherits RemoteConnection
+    End Class
+
+    ''' <summary>
+    ''' The serving copy refuses an empty connection name, then announces itself by name; the
+    ''' viewing copy finds it, asks it to connect, and receives the analyser packet it relays.
+    ''' The broadcast address is pointed at this machine through the settings object's own
+    ''' indexer (ApplicationSettingsBase), as the test host reads no config of ours.
+    ''' </summary>
+    <Fact>
+    Public Sub ServingCopyAnnouncesConnectsAndRelaysToViewingCopy()
+        Dim Settings As ApplicationSettingsBase = CType(GetType(RemoteConnection).Assembly.GetType("CalnoLin.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        Dim Address As Object = Settings("UDPBroadcastAddress")
+        Settings("UDPBroadcastAddress") = Dns.GetHostEntry(Dns.GetHostName).AddressList.First(Function(a) a.AddressFamily = Sockets.AddressFamily.InterNetwork).ToString
+        Dim Refusals As Integer = 0
+        Dim Clicks As Integer = 0
+        Dim Ticks As Integer = 0
+        ' Answers the Remote Mode dialog: OK with no name, the refusal, then OK with a name; gives
+        ' up after 10 s.
+        Dim Tmr As New Timer With {.Interval = 100}
+        AddHandler Tmr.Tick, Sub()
+                                 Ticks += 1
+                                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                     If Ticks > 100 Then
+                                         F.Close()
+                                     ElseIf F.Text = "Remote Mode" AndAlso F.DialogResult = DialogResult.None Then
+                                         Refusals += 1
+                                         F.DialogResult = DialogResult.OK
+                                     ElseIf TypeOf F Is RemoteConnectionEnable AndAlso Clicks = Refusals * 2 Then
+                                         F.Controls.Find("txtConnectionName", True)(0).Text = If(Clicks = 0, "", "bench")
+                                         Clicks += 2
+                                         F.BeginInvoke(New Action(AddressOf CType(F.Controls.Find("OKCmd", True)(0), Button).PerformClick))
+                                     End If
+                                 Next
+                             End Sub
+        Try
+            Using Serving As New Copy, Viewer As New Copy
+                Tmr.Start()
+                Serving.ShowEnableForm()
+                Tmr.Stop()
+                Assert.Equal(1, Refusals)
+
+                Viewer.EnableBroadcastDeviceListening(True)
+                Dim Device As RemoteConnection.RemoteDevice = Nothing
+                Assert.True(PumpUntil(Function()
+                                          Device = Viewer.GetRemoteDevices().FirstOrDefault(Function(d) d.ConnectionName = "bench")
+                                          Return Device IsNot Nothing
+                                      End Function, 5000))
+
+                Viewer.SetupTCPServer(Device)
+                Viewer.SendUDPConnectRequestMessage(Device)
+                Assert.True(PumpUntil(Function() Serving.RemoteiFaceClientMode, 5000))
+
+                Dim Got As Byte() = Nothing
+                AddHandler Viewer.Client_DataReceived, Sub(Data, Length) Got = Data
+                Dim Packet As Byte() = StandInAnalyser.Frame(&H123, False, 1, 2, 3)
+                Serving.SendClientData(Packet, Packet.Length)
+                Assert.True(PumpUntil(Function() Got IsNot Nothing, 5000))
+                Assert.Equal(Packet, Got)
+            End Using
+        Finally
+            Tmr.Dispose()
+            Settings("UDPBroadcastAddress") = Address
+        End Try
+    End Sub
+End Class
