@@ -499,6 +499,7 @@ Public Class IxbedorCAN
                             m_ThreadRunning = True
                             m_DataProcessThr.Start()
                             m_ListenerThr.Start()
+                            AddHandler RemoteConnection.Instance().Server_DataReceived, AddressOf m_oRemoteConnectionRef_Server_DataReceived
 
                             RaiseEvent CANAnalyserConnected()
 
@@ -531,6 +532,7 @@ Public Class IxbedorCAN
             Dim ftStatus As FTDI.FT_STATUS
 
             m_ThreadRunning = False
+            RemoveHandler RemoteConnection.Instance().Server_DataReceived, AddressOf m_oRemoteConnectionRef_Server_DataReceived
 
             ' Gives both threads, which sleep about 1 ms per loop, time to see the cleared flag
             ' before the queue and port go away.
@@ -1062,6 +1064,11 @@ Public Class IxbedorCAN
                 Return False
             End If
 
+            ' A viewing copy's analyser is the serving copy's, at the other end of the TCP link.
+            If RemoteConnection.Instance().RemoteiFaceServerMode Then
+                Return RemoteConnection.Instance().SendServerData(TxBuff, TxBuff.Length)
+            End If
+
             If CheckError(m_FTDI.Write(TxBuff, TxBuff.Length, ftWritten)) Then
 
 
@@ -1322,6 +1329,11 @@ NextData:
         ' Remote data skips the framing in ProcessThread. Each call must pass one whole packet
         ' with its checksum as the last byte.
         Me.ProcessRxData(oData, iDataLength)
+    End Sub
+
+    ''' <summary>A viewing copy's packet, sent on to this copy's analyser.</summary>
+    Private Sub m_oRemoteConnectionRef_Server_DataReceived(ByVal oData() As Byte, ByVal iDataLength As Integer)
+        Me.SendToCANAnalyser(oData)
     End Sub
 
     Private Sub ProcessRxData(ByVal RxBytes() As Byte, ByVal PacketLen As Integer)

@@ -1,4 +1,4 @@
-Imports System.Net
+﻿Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
 Imports ZalviRio
@@ -39,6 +39,8 @@ Public Class RemoteConnection
     Private Shared m_oRemoteConnectionLock As New Object
 
     Public Event Client_DataReceived(ByVal oData() As Byte, ByVal iDataLength As Integer)
+    ' What the viewing copy sends to the analyser, read by the serving copy from its TCP client.
+    Public Event Server_DataReceived(ByVal oData() As Byte, ByVal iDataLength As Integer)
 
 
     Public Shared Function Instance() As RemoteConnection
@@ -214,6 +216,10 @@ Public Class RemoteConnection
                             Next
                             m_oTCPClientNetworkStream = m_oTCPClient.GetStream
                             RemoteiFaceClientMode = True
+                            Dim oStream As NetworkStream = m_oTCPClientNetworkStream
+                            Dim oReadThread As New Threading.Thread(Sub() DoWork_TCPClientRead(oStream))
+                            oReadThread.IsBackground = True
+                            oReadThread.Start()
                         End If
                     End If
                 End If
@@ -327,6 +333,7 @@ Public Class RemoteConnection
             oTCPListener.Start()
             Dim oTCPClient As TcpClient = oTCPListener.AcceptTcpClient
             Dim oTCPNetworkStream As NetworkStream = oTCPClient.GetStream
+            m_oTCPServerNetworkStream = oTCPNetworkStream
             m_oTCPServerDataStream = New Byte() {}
             While m_bEnableThread_TCPServer
                 Dim oBuf(oTCPClient.ReceiveBufferSize) As Byte
@@ -432,6 +439,70 @@ Public Class RemoteConnection
         m_bEnableThread_TCPServer = False
     End Sub
     Private m_oTCPServerDataStream() As Byte
+    Private m_oTCPServerNetworkStream As NetworkStream
+
+    ''' <summary>
+    ''' The serving copy's side of the TCP link: each packet that the viewing copy sends, framed as
+    ''' SendClientData frames it, is handed on whole through Server_DataReceived.
+    ''' </summary>
+    Private Sub DoWork_TCPClientRead(ByVal oStream As NetworkStream)
+        Try
+            Dim oHeader(2) As Byte
+            While ReadAll(oStream, oHeader)
+                Dim oRest(oHeader(2)) As Byte
+                If Not ReadAll(oStream, oRest) Then Exit While
+                Dim iChecksum As Integer = oHeader(0) Xor oHeader(1) Xor oHeader(2)
+                For i As Integer = 0 To oRest.Length - 2 Step 1
+                    iChecksum = iChecksum Xor oRest(i)
+                Next
+                If oHeader(0) = TCP_PACKET_START_BYTE_1 AndAlso oHeader(1) = TCP_PACKET_START_BYTE_2 AndAlso iChecksum = oRest(oRest.Length - 1) Then
+                    ReDim Preserve oRest(oHeader(2) - 1)
+                    RaiseEvent Server_DataReceived(oRest, oHeader(2))
+                End If
+            End While
+        Catch ex As Exception
+            DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+        End Try
+    End Sub
+
+    Private Shared Function ReadAll(ByVal oStream As NetworkStream, ByVal oBuf() As Byte) As Boolean
+        Dim iRead As Integer = 0
+        While iRead < oBuf.Length
+            Dim iLength As Integer = oStream.Read(oBuf, iRead, oBuf.Length - iRead)
+            If iLength <= 0 Then Return False
+            iRead += iLength
+        End While
+        Return True
+    End Function
+
+    ''' <summary>The viewing copy's packet for the analyser, sent to the serving copy.</summary>
+    Public Function SendServerData(ByVal oData() As Byte, ByVal iDataLength As Integer) As Boolean
+        Try
+            Dim oBuf() As Byte = TCPPacket(oData, iDataLength)
+            m_oTCPServerNetworkStream.Write(oBuf, 0, oBuf.Length)
+            Return True
+        Catch ex As Exception
+            DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+            Return False
+        End Try
+    End Function
+
+    Private Shared Function TCPPacket(ByVal oData() As Byte, ByVal iDataLength As Integer) As Byte()
+        Dim iBufSize As Integer = 3 + iDataLength + 1
+        Dim oBuf(iBufSize - 1) As Byte
+        oBuf(0) = TCP_PACKET_START_BYTE_1
+        oBuf(1) = TCP_PACKET_START_BYTE_2
+        oBuf(2) = iDataLength
+        Array.Copy(oData, 0, oBuf, 3, iDataLength)
+
+        Dim chk As Integer = 0
+        For i As Integer = 0 To oBuf.Length - 2 Step 1
+            chk = chk Xor oBuf(i)
+        Next
+        oBuf(3 + iDataLength) = Convert.ToByte(chk)
+        Return oBuf
+    End Function
+
     Public Sub SendClientData(ByVal oData() As Byte, ByVal iDataLength As Integer)
 
 
@@ -439,19 +510,7 @@ Public Class RemoteConnection
         Try
 
             If m_oTCPClientNetworkStream IsNot Nothing AndAlso m_oTCPClientNetworkStream.CanWrite AndAlso m_oTCPClientNetworkStream.CanRead Then
-                Dim iBufSize As Integer = 3 + iDataLength + 1
-                Dim oBuf(iBufSize - 1) As Byte
-                oBuf(0) = TCP_PACKET_START_BYTE_1
-                oBuf(1) = TCP_PACKET_START_BYTE_2
-                oBuf(2) = iDataLength
-                Array.Copy(oData, 0, oBuf, 3, iDataLength)
-
-                Dim chk As Integer = 0
-                For i As Integer = 0 To oBuf.Length - 2 Step 1
-                    chk = chk Xor oBuf(i)
-                Next
-                oBuf(3 + iDataLength) = Convert.ToByte(chk)
-
+                Dim oBuf() As Byte = TCPPacket(oData, iDataLength)
                 m_oTCPClientNetworkStream.Write(oBuf, 0, oBuf.Length)
             Else
                 bError = True

@@ -16,7 +16,7 @@ Public Class RemoteConnectionTests
 
     ''' <summary>
     ''' The serving copy refuses an empty connection name, then announces itself by name; the
-    ''' viewing copy finds it, asks it to connect, and receives the analyser packet it relays.
+    ''' viewing copy finds it, asks it to connect, and receives the analyser packet it relays; what the viewer sends goes back the other way.
     ''' The broadcast address is pointed at this machine through the settings object's own
     ''' indexer (ApplicationSettingsBase), as the test host reads no config of ours.
     ''' </summary>
@@ -68,6 +68,13 @@ Public Class RemoteConnectionTests
                 AddHandler Viewer.Client_DataReceived, Sub(Data, Length) Got = Data
                 Dim Packet As Byte() = StandInAnalyser.Frame(&H123, False, 1, 2, 3)
                 Serving.SendClientData(Packet, Packet.Length)
+                Assert.True(PumpUntil(Function() Got IsNot Nothing, 5000))
+                Assert.Equal(Packet, Got)
+
+                ' What the viewing copy sends reaches the serving copy whole.
+                Got = Nothing
+                AddHandler Serving.Server_DataReceived, Sub(Data, Length) Got = Data
+                Assert.True(Viewer.SendServerData(Packet, Packet.Length))
                 Assert.True(PumpUntil(Function() Got IsNot Nothing, 5000))
                 Assert.Equal(Packet, Got)
             End Using
