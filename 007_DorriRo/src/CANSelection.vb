@@ -14,6 +14,7 @@ Public Class CANSelection
 	''' </summary>
 	Public ReadOnly Property SelectedHWName() As String
 		Get
+			If m_sChosenHWName IsNot Nothing Then Return m_sChosenHWName
 			If Me.CANAnalyserTV.Nodes.Count > 0 Then
 				'Check something is selected
 				If Me.CANAnalyserTV.SelectedNode IsNot Nothing Then
@@ -37,6 +38,10 @@ Public Class CANSelection
 			Return Me.BaudCmb.Text	
 		End Get
 	End Property
+
+	' Mono destroys the dialog's handles when it closes, which clears the tree's selection, so the
+	' path accepted by OK is kept here.
+	Private m_sChosenHWName As String
 
 	'Stores whether our selected analyser is using a remote connection (true) or USB (false)
 	Private m_bRemoteiFaceConnection As Boolean = False
@@ -69,6 +74,7 @@ Public Class CANSelection
 			'Must contain a slash. We are selecting the device NOT the group
 			If Me.CANAnalyserTV.SelectedNode.FullPath.Contains("\")
 				My.Settings.LastBaud = BaudCmb.Text
+				m_sChosenHWName = Me.CANAnalyserTV.SelectedNode.FullPath
 				My.Settings.Save()
 
 				'Check if the user has selected a remote device in which case we need to send a connection request message from here

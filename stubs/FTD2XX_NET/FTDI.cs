@@ -35,7 +35,7 @@ namespace FTD2XX_NET
 
         public FT_STATUS GetNumberOfDevices(ref uint devcount)
         {
-            devcount = string.IsNullOrEmpty(StandInFolder) ? 0u : 1u;
+            devcount = Directory.Exists(StandInFolder) ? 1u : 0u; // an unplugged analyser is not listed
             return FT_STATUS.FT_OK;
         }
 
