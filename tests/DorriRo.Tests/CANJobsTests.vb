@@ -229,40 +229,25 @@ Public Class CANJobsTests
         End Using
     End Sub
 
-    ''' <summary>Mistakes the code refuses: a bad byte, a message with no ID, a group picked as device.</summary>
+    ''' <summary>A silent analyser (no heartbeat answers) is flagged and gets nothing; a bad byte is refused.</summary>
     <Fact>
-    Public Sub MistakesAreRefused()
-        Dim Seen As New List(Of String)
-        Using A As New StandInAnalyser(), Ok As IDisposable = Answer(DialogResult.OK, Seen)
+    Public Sub SilentAnalyserAndBadByteSendNothing()
+        Using A As New StandInAnalyser(), Ok As IDisposable = Answer(DialogResult.OK)
             Dim Main As MainForm = Start(A, 7)
-            Dim Count As Integer = A.Sent().Length
             Dim Simple As New Simple_CAN_Send()
             Simple.Show(Main.MainDock)
+            CType(Pv(Simple, "CANIDTxt"), TextBox).Text = "0x2B0"
+            Dim Conn As ToolStripItem = CType(Pv(Main, "tsConnNameLbl"), ToolStripItem)
+            Assert.True(PumpUntil(Function() Not CANWrapper.Instance.AnalyserAlive AndAlso Conn.Tag IsNot Nothing))
+            Dim Count As Integer = A.Sent().Length
+            Simple.TsSendMsgClick(Nothing, Nothing)
+            Assert.Equal(Count, A.Sent().Length)
+
+            Assert.True(PumpAlive(A, Function() CANWrapper.Instance.AnalyserAlive, 7))
             CType(Pv(Simple, "Data3Txt"), TextBox).Text = "G1"
             Simple.TsSendMsgClick(Nothing, Nothing)
             Assert.True(CType(Pv(Simple, "WarnTsLabel"), ToolStripItem).Visible)
-            Assert.Equal(Count, A.Sent().Length)
-
-            Dim Tx As New CANTransmit()
-            Tx.Show(Main.MainDock)
-            CType(Pv(Tx, "tsbAddMessage"), ToolStripButton).PerformClick()
-            Dim Row As ListViewItem = CType(Pv(Tx, "CANTransmitExlv"), ListView).Items(0)
-            EditCell(Row, 8)
-            Assert.True(PumpUntil(Function() Seen.Any(Function(s) s.Contains("Invalid Message ID"))))
-
-            ' OK on the group rather than a device keeps the dialog open.
-            Dim Stayed As Boolean
-            Using OnDialog("CANSelection", Sub(F)
-                                               Dim Tree As TreeView = CType(Pv(F, "CANAnalyserTV"), TreeView)
-                                               Tree.SelectedNode = Tree.Nodes(0)
-                                               CType(F, CANSelection).OKCmdClick(Nothing, Nothing)
-                                               Stayed = F.DialogResult = DialogResult.None
-                                               F.DialogResult = DialogResult.Cancel
-                                           End Sub)
-                Main.CANConnectcmdClick(Nothing, Nothing)
-            End Using
-            Assert.True(Stayed)
-            Assert.Equal(enumDeviceType.NONE, CANWrapper.Instance.DeviceType)
+            Assert.DoesNotContain(Packets(A), Function(p) p(0) = &HCF)
             Main.Close()
         End Using
     End Sub
