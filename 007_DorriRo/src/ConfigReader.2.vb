@@ -205,7 +205,7 @@ Partial Public Class ConfigReader
             Me.Invoke(Sub() SetupReconnect())
         Else
             IxbedorMessageFrm.CloseMessageBox(1, Me)
-            Me.Text = AvailableConenctions.Instance.GetConnectionName(m_TypeID, m_CfgID)
+            Me.Text = AvailableConenctions.Instance.GetConnectionName(m_TypeID, m_CfgID + 1)
             Reconnecting = True
             MasterSplit.Visible = False
             MasterSplit.SendToBack()

@@ -2,7 +2,9 @@
 // It answers nothing by itself: when the environment variable FTD2XX_STANDIN names a folder it
 // lists one analyser; bytes written to it are appended to the file "tx" in that folder, and bytes
 // that someone appends to the file "rx" there are what the analyser sends. Without the variable
-// it lists no device. Only the members that CalnoLin's IxbedorCAN calls are here.
+// it lists no device. FTD2XX_STANDIN_DESCRIPTION, when set, replaces the device's description
+// ("Ixbedor CAN Analyser"), so that it can stand for a controller with its own USB link (a GCU or
+// a bridge). Only the members that CalnoLin's IxbedorCAN calls are here.
 using System;
 using System.IO;
 
@@ -42,7 +44,7 @@ namespace FTD2XX_NET
         public FT_STATUS GetDeviceList(FT_DEVICE_INFO_NODE[] devicelist)
         {
             if (string.IsNullOrEmpty(StandInFolder)) return FT_STATUS.FT_DEVICE_NOT_FOUND;
-            devicelist[0] = new FT_DEVICE_INFO_NODE { Type = FT_DEVICE.FT_DEVICE_232R, SerialNumber = Serial, Description = "Ixbedor CAN Analyser" };
+            devicelist[0] = new FT_DEVICE_INFO_NODE { Type = FT_DEVICE.FT_DEVICE_232R, SerialNumber = Serial, Description = Environment.GetEnvironmentVariable("FTD2XX_STANDIN_DESCRIPTION") ?? "Ixbedor CAN Analyser" };
             return FT_STATUS.FT_OK;
         }
 
