@@ -71,6 +71,7 @@ Public Partial Class CalCompare
     Private Sub LoadDiffTrees(ByVal Cal1 As FlashConfig, ByVal Cal2 As FlashConfig)
 
         Dim DiffList As List(Of FlashConfig.CalDifference) = Cal1.GetListCalDifferences(Cal2)
+        m_ChangesFound = DiffList.Count
 
         DiffTree.Nodes.Clear()
 
