@@ -274,7 +274,8 @@ Public Class ConfigTxt
         End If
     End Sub
 
-    Public Sub ParamCmbMouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ParamCmb.MouseClick
+    ' Mono raises Click but not MouseClick on a ComboBox.
+    Public Sub ParamCmbMouseClick(ByVal sender As Object, ByVal e As EventArgs) Handles ParamCmb.MouseClick, ParamCmb.Click
         m_IsDirty = True
     End Sub
 

@@ -60,6 +60,8 @@ Public Class CalibrationHistoryList
 		If folvModuleList.SelectedObjects.Count = 1 Then
 			selectedItem = DirectCast(folvModuleList.SelectedObject, CalHistoryItem)
 			Dim ofc As New ZenroZa.FlashConfig()
+			' The entry's unit, so that history imported in the window goes into the file it shows.
+			ofc.m_Hdr.ProductName = selectedItem.ModuleType : ofc.SerialNumber = selectedItem.SerialNumber
 			m_ofrmCalibrationHistory = New CalibrationHistory(selectedItem.FilePath, ofc, False)
 			m_ofrmCalibrationHistory.ShowDialog(Me)
 		ElseIf folvModuleList.SelectedObjects.Count < 1 Then
