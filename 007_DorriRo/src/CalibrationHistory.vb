@@ -319,6 +319,7 @@ Public Class CalibrationHistory
             exlvCalibrationHistory.VirtualListSize = 0
             ' VirtualListSize is zeroed first so the control asks for no rows while it clears.
             ' Setting a WithEvents field to Nothing also unhooks its Handles bindings.
+            exlvCalibrationHistory.VirtualMode = False ' Mono's Clear refuses a list in virtual mode, even an empty one.
             exlvCalibrationHistory.Clear()
             exlvCalibrationHistory = Nothing
         End If
