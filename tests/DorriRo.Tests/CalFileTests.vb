@@ -196,6 +196,21 @@ Public Class CalFileTests
     End Sub
 
     <Fact>
+    Public Sub OptionListIsExportedAsText()
+        Dim Reader As ConfigReader = Window()
+        Reader.LoadCalFromFilename(Sic("a"))
+        Dim Txt As String = Path.Combine(Dir, "options.txt")
+        ' What Ctrl+Shift+click on Save runs; a test can't hold the keys.
+        Using Pick({Txt})
+            GetType(ConfigReader).GetMethod("ExportTxtCalList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Reader, Nothing)
+        End Using
+        Dim Lines As String() = File.ReadAllLines(Txt)
+        Assert.Equal("Main", Lines(0))
+        Assert.Contains(vbTab & "Mode", Lines)
+        DefaultMainForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub CompareShowsTheDifferencesAndSavesWhatWasShown()
         Window() ' the program's calibration window loads the list texts that the values show with
         Dim Other As String = Sic("b")
