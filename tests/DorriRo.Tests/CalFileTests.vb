@@ -29,6 +29,7 @@ Public Class CalFileTests
         Next
         Directory.Delete(Dir, True)
         File.Delete(Path.Combine(ProgramDir, "CalHistory", "TestBox_" & Serial & ".sch"))
+        File.Delete(Path.Combine(ProgramDir, "LastLayout.lyf")) ' the calibration windows closed with the program stay out of the next start
     End Sub
 
     ''' <summary>
