@@ -1530,6 +1530,8 @@ Public Class APSProdTest : Inherits DockContent
         Dim ThreadProc As New Process
 
         ThreadProc.StartInfo = New ProcessStartInfo(m_LogFileDirectory)
+        ' Mono's shell execute tries to run a folder as a program and fails; xdg-open opens it.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then ThreadProc.StartInfo = New ProcessStartInfo("xdg-open", """" & IO.Path.GetFullPath(m_LogFileDirectory) & """")
         ThreadProc.Start()
         ThreadProc.Dispose()
     End Sub

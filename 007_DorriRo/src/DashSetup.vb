@@ -15,6 +15,18 @@ Public Class DashSetup
     Public Sub New()
         InitializeComponent()
         AddHandler AvailableConenctions.Instance.AvailableConnUpdate, AddressOf HandleConnection
+        AddHandler CANWrapper.Instance.CANMessageRcvd, AddressOf NewCANData
+    End Sub
+
+    ''' <summary>
+    ''' Units announce themselves with "Shift" in bytes 0-4 and their type in byte 6. A dash's
+    ''' announcement is registered here as ConfigReader registers it, so dashes are listed with no
+    ''' calibration window open.
+    ''' </summary>
+    Private Sub NewCANData(ByVal CANMsg As iFaceCANMsg, ByVal CANTime As UInt32)
+        If BitConverter.ToString(CANMsg.Data, 0, 5) = "53-68-69-66-74" AndAlso CANMsg.Data(6) = _DASH_TYPE_ID Then
+            AvailableConenctions.Instance.AddConnection(_DASH_TYPE_ID, CInt(CANMsg.ID))
+        End If
     End Sub
 
     ''' <summary>
@@ -69,5 +81,6 @@ Public Class DashSetup
 
     Private Sub DashSetup_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         RemoveHandler AvailableConenctions.Instance.AvailableConnUpdate, AddressOf HandleConnection
+        RemoveHandler CANWrapper.Instance.CANMessageRcvd, AddressOf NewCANData
     End Sub
 End Class

@@ -78,7 +78,7 @@ Partial Class Signoff
         Me.RunCmd = New System.Windows.Forms.ToolStripButton()
         Me.StopCmd = New System.Windows.Forms.ToolStripButton()
         Me.TableLayoutPanel1.SuspendLayout()
-        CType(Me.Chart1, System.ComponentModel.ISupportInitialize).BeginInit()
+        If Type.GetType("Mono.Runtime") Is Nothing Then CType(Me.Chart1, System.ComponentModel.ISupportInitialize).BeginInit() ' Mono's Chart throws NotImplementedException here
         Me.TabControl1.SuspendLayout()
         Me.TabPage1.SuspendLayout()
         Me.GroupBox5.SuspendLayout()
@@ -114,6 +114,8 @@ Partial Class Signoff
         '
         'Chart1
         '
+        ' Mono's Chart is a skeleton that refuses areas, legends and series, so it stays empty there.
+        If Type.GetType("Mono.Runtime") Is Nothing Then
         ChartArea2.AxisX.Enabled = System.Windows.Forms.DataVisualization.Charting.AxisEnabled.[False]
         ChartArea2.AxisX2.Enabled = System.Windows.Forms.DataVisualization.Charting.AxisEnabled.[False]
         ChartArea2.Name = "ChartArea1"
@@ -138,6 +140,7 @@ Partial Class Signoff
         Series4.XAxisType = System.Windows.Forms.DataVisualization.Charting.AxisType.Secondary
         Me.Chart1.Series.Add(Series3)
         Me.Chart1.Series.Add(Series4)
+        End If
         Me.Chart1.Size = New System.Drawing.Size(849, 295)
         Me.Chart1.TabIndex = 0
         Me.Chart1.Text = "Chart1"
@@ -618,7 +621,7 @@ Partial Class Signoff
         Me.Name = "Signoff"
         Me.Text = "Signoff Test"
         Me.TableLayoutPanel1.ResumeLayout(False)
-        CType(Me.Chart1, System.ComponentModel.ISupportInitialize).EndInit()
+        If Type.GetType("Mono.Runtime") Is Nothing Then CType(Me.Chart1, System.ComponentModel.ISupportInitialize).EndInit() ' Mono's Chart throws NotImplementedException here
         Me.TabControl1.ResumeLayout(False)
         Me.TabPage1.ResumeLayout(False)
         Me.GroupBox5.ResumeLayout(False)

@@ -174,6 +174,7 @@ Public Class Signoff
         Try
 
             'Add points to the feedback and demand vectors
+            ' The chart holds no series under Mono (see InitializeComponent), so its calls are skipped there.
             For LoopCnt As Integer = 0 To m_DataArray.Count - 1
                 Select Case CType(m_DataArray(LoopCnt), SignOffData).LoggerStyle
                     Case SignOffData.LoggerStyle_t.ControlVariable
@@ -182,13 +183,13 @@ Public Class Signoff
                         ' The series index their X values, so points are spaced by count, not by
                         ' SignalTime. A point is added on every tick even when no new CAN data
                         ' arrived.
-                        Chart1.Series(0).Points.Add(New System.Windows.Forms.DataVisualization.Charting.DataPoint(CType(m_DataArray(LoopCnt), SignOffData).SignalTime, CType(m_DataArray(LoopCnt), SignOffData).Data))
+                        If Chart1.Series.Count > 0 Then Chart1.Series(0).Points.Add(New System.Windows.Forms.DataVisualization.Charting.DataPoint(CType(m_DataArray(LoopCnt), SignOffData).SignalTime, CType(m_DataArray(LoopCnt), SignOffData).Data))
                         If GraphMax < CType(m_DataArray(LoopCnt), SignOffData).Data Then
                             GraphMax = CType(m_DataArray(LoopCnt), SignOffData).Data
                         End If
                     Case SignOffData.LoggerStyle_t.FeedbackLive
                         FeedbackLbl.Text = "Feedback:  " & CType(m_DataArray(LoopCnt), SignOffData).DataStr
-                        Chart1.Series(1).Points.Add(New System.Windows.Forms.DataVisualization.Charting.DataPoint(CType(m_DataArray(LoopCnt), SignOffData).SignalTime, CType(m_DataArray(LoopCnt), SignOffData).Data))
+                        If Chart1.Series.Count > 0 Then Chart1.Series(1).Points.Add(New System.Windows.Forms.DataVisualization.Charting.DataPoint(CType(m_DataArray(LoopCnt), SignOffData).SignalTime, CType(m_DataArray(LoopCnt), SignOffData).Data))
                         If GraphMax < CType(m_DataArray(LoopCnt), SignOffData).Data Then
                             GraphMax = CType(m_DataArray(LoopCnt), SignOffData).Data
                         End If
@@ -204,16 +205,16 @@ Public Class Signoff
             Next
 
             'Remove any unwanted points.
-            While Chart1.Series(0).Points.Count > GRAPH_SIZE
+            While Chart1.Series.Count > 0 AndAlso Chart1.Series(0).Points.Count > GRAPH_SIZE
                 Chart1.Series(0).Points.RemoveAt(0)
             End While
-            While Chart1.Series(1).Points.Count > GRAPH_SIZE
+            While Chart1.Series.Count > 0 AndAlso Chart1.Series(1).Points.Count > GRAPH_SIZE
                 Chart1.Series(1).Points.RemoveAt(0)
             End While
 
 
             ' GraphMax only grows. It is reset only when the signal setup changes.
-            Chart1.ChartAreas(0).AxisY.Maximum = GraphMax
+            If Chart1.Series.Count > 0 Then Chart1.ChartAreas(0).AxisY.Maximum = GraphMax
 
             'this code here handles the actaul test parts
             Dim ActiveTest As Integer
@@ -316,8 +317,8 @@ Public Class Signoff
         Catch ex As Exception
             ' The chart is cleared so the next tick starts fresh.
             DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
-            Chart1.Series(0).Points.Clear()
-            Chart1.Series(1).Points.Clear()
+            If Chart1.Series.Count > 0 Then Chart1.Series(0).Points.Clear()
+            If Chart1.Series.Count > 0 Then Chart1.Series(1).Points.Clear()
         End Try
     End Sub
 

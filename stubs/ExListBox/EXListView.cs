@@ -121,6 +121,10 @@ namespace ExListBox.EXControls
         private Rectangle CellBounds(ListViewItem item, int column) =>
             column == 0 ? new Rectangle(item.Bounds.X, item.Bounds.Y, Columns[0].Width, item.Bounds.Height) : item.SubItems[column].Bounds;
 
+        /// <summary>Kept, not passed on: this control edits the cells, and the ListView's own label edit
+        /// would take the focus from its editor.</summary>
+        public new bool LabelEdit { get; set; }
+
         protected override void OnMouseUp(MouseEventArgs e)
         {
             base.OnMouseUp(e);
