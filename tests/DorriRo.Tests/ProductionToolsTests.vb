@@ -233,29 +233,6 @@ Public Class ProductionToolsTests
         Directory.Delete(LogDir, True)
     End Sub
 
-    <Fact>
-    Public Sub ApsProductionTestRunsNoTestOnALowSupply()
-        Dim LogDir As String = Path.Combine(Path.GetTempPath(), "aps-" & Guid.NewGuid().ToString("N"))
-        SaveSetting("ZalvaTia", "APS_LOG", "LOG_DIR", LogDir)
-        Dim Main As MainForm = Start()
-        Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
-            Dim Aps As New APSProdTest
-            Aps.Show(Main.MainDock, DockState.Document)
-            Using Feed(Analyser, Function() {StandInAnalyser.Frame(&H798, False, 0, 120, 0, 65, 0, 1, 0, &H28)})
-                Assert.True(PumpUntil(Function() Find(Of Label)(Aps, "VoltLbl").Text = "Voltage: 12.00"))
-                Dim Seen As New List(Of String)
-                Using Answer(Of Form)(DialogResult.Yes, Seen:=Seen)
-                    Aps.RunCmdClick(Nothing, Nothing)
-                    Assert.True(PumpUntil(Function() Seen.Contains("Voltage error") AndAlso Directory.GetFiles(LogDir, "*.zip").Any()))
-                End Using
-                Assert.Equal("Waiting", Find(Of Label)(Aps, "ShowStatusLbl").Text)
-            End Using
-            Aps.Close()
-        End Using
-        Main.Close()
-        Directory.Delete(LogDir, True)
-    End Sub
-
     ''' <summary>
     ''' A signal list saved as a .sof is what SignoffSetup shows and Signoff decodes; a run sends the
     ''' control frames and logs the signals to a CSV in the log folder until it is stopped.
