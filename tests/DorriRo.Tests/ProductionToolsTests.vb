@@ -291,7 +291,8 @@ Public Class ProductionToolsTests
     ''' <summary>
     ''' The lap simulator replays a log's gear column as paddle pulses on 0x750 (byte 0 low for an
     ''' upshift, byte 1 low for a downshift); the file is read by its browse button, so its rows are
-    ''' given as that button leaves them.
+    ''' given as that button leaves them. A 50 ms pulse can fall between two 50 ms sends, so each
+    ''' shift is played twice.
     ''' </summary>
     <Fact>
     Public Sub LapSimulatorReplaysGearChangesAsPaddles()
@@ -299,7 +300,7 @@ Public Class ProductionToolsTests
             Dim Sim As New ShiftSim With {.Text = "Lap Simulator"}
             Sim.Show()
             Dim Fields As String() = {"Time", "Gear"}
-            Dim Rows As New List(Of String()) From {New String() {"0.0", "1"}, New String() {"0.3", "2"}, New String() {"0.6", "1"}, New String() {"0.9", "1"}}
+            Dim Rows As List(Of String()) = {"1", "2", "1", "2", "1", "1"}.Select(Function(g, i) New String() {(i * 0.3).ToString("0.0", Globalization.CultureInfo.InvariantCulture), g}).ToList()
             GetType(ShiftSim).GetField("m_SimData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, Rows)
             GetType(ShiftSim).GetField("m_HasFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, True)
             For Each Cmb As String In {"TimeFieldCmb", "GearFieldCmb"}
