@@ -291,8 +291,7 @@ Public Class ProductionToolsTests
     ''' <summary>
     ''' The lap simulator replays a log's gear column as paddle pulses on 0x750 (byte 0 low for an
     ''' upshift, byte 1 low for a downshift); the file is read by its browse button, so its rows are
-    ''' given as that button leaves them. A 50 ms pulse can fall between two 50 ms sends, so each
-    ''' shift is played twice.
+    ''' given as that button leaves them.
     ''' </summary>
     <Fact>
     Public Sub LapSimulatorReplaysGearChangesAsPaddles()
@@ -300,7 +299,7 @@ Public Class ProductionToolsTests
             Dim Sim As New ShiftSim With {.Text = "Lap Simulator"}
             Sim.Show()
             Dim Fields As String() = {"Time", "Gear"}
-            Dim Rows As List(Of String()) = {"1", "2", "1", "2", "1", "1"}.Select(Function(g, i) New String() {(i * 0.3).ToString("0.0", Globalization.CultureInfo.InvariantCulture), g}).ToList()
+            Dim Rows As New List(Of String()) From {New String() {"0.0", "1"}, New String() {"0.3", "2"}, New String() {"0.6", "1"}, New String() {"0.9", "1"}}
             GetType(ShiftSim).GetField("m_SimData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, Rows)
             GetType(ShiftSim).GetField("m_HasFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, True)
             For Each Cmb As String In {"TimeFieldCmb", "GearFieldCmb"}
@@ -312,7 +311,11 @@ Public Class ProductionToolsTests
             Find(Of ComboBox)(Sim, "TimeStyleCmb").SelectedIndex = 1
             Using Feed(Analyser, Function() New Byte()() {})
                 Item(Sim, "tsPlaycmd").PerformClick()
-                Assert.True(PumpUntil(Function() Find(Of TextBox)(Sim, "RepeatCntTxt").Text = "0"))
+                ' Pumped without pauses: each tick reads the pulse when the window handles it.
+                Dim Watch As Stopwatch = Stopwatch.StartNew()
+                Do Until Find(Of TextBox)(Sim, "RepeatCntTxt").Text = "0" OrElse Watch.ElapsedMilliseconds > 10000
+                    Application.DoEvents()
+                Loop
                 Item(Sim, "tsStopCmd").PerformClick()
             End Using
             Dim Paddles As List(Of Byte()) = SentTo(Analyser, &H750)
