@@ -846,6 +846,8 @@ Public Class Signoff
         ' The handler is removed first so no further BeginInvoke posts arrive. The loop then waits
         ' until the timer reports it is no longer running before it is detached and disposed.
         RemoveHandler CANWrapper.Instance().CANMessageRcvd, AddressOf NewCANData
+        ' Closed within 2 s of showing, the delay timer would still start mmTimer after it is disposed.
+        If DelTmr IsNot Nothing Then DelTmr.Dispose()
         If mmTimer IsNot Nothing Then
             mmTimer.Stop()
             While mmTimer.IsRunning = True
