@@ -159,14 +159,6 @@ Public Class CalibrationLinkTests
         Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = TypeName AndAlso f.Modal)
     End Function
 
-    ''' <summary>Runs Act on every tick until disposed, inside modal dialogs too.</summary>
-    Private Shared Function Every(ByVal Act As Action) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler Tmr.Tick, Sub() Act()
-        Tmr.Start()
-        Return Tmr
-    End Function
-
     ''' <summary>
     ''' A sample image with a serial of its own (and so a history file of its own), with words
     ''' patched: record name, then pairs of offset in the record and word.

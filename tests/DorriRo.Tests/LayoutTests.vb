@@ -48,14 +48,6 @@ Public Class LayoutTests
         End Using
     End Sub
 
-    ''' <summary>Runs Act every 50 ms on the message loop, also inside modal dialogs.</summary>
-    Private Shared Function Every(ByVal Act As Action) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler Tmr.Tick, Sub() Act()
-        Tmr.Start()
-        Return Tmr
-    End Function
-
     Private Shared Function Shown(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
     End Function

@@ -60,6 +60,14 @@ Friend Module Ui
         Return Tmr
     End Function
 
+    ''' <summary>Runs Act every 50 ms on the message loop, also inside modal dialogs, until disposed.</summary>
+    Public Function Every(ByVal Act As Action) As IDisposable
+        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler Tmr.Tick, Sub() Act()
+        Tmr.Start()
+        Return Tmr
+    End Function
+
     Private Function AllText(ByVal C As Control) As IEnumerable(Of String)
         Return {C.Text}.Concat(C.Controls.Cast(Of Control).SelectMany(AddressOf AllText))
     End Function
