@@ -584,7 +584,8 @@ Partial Public Class ConfigReader
             End If
         Next
 
-        For Each con As ConnType In AvailableConenctions.Instance.AvailableConLst
+        ' A copy, as HandleUpdateTmr sorts the list on its timer's thread.
+        For Each con As ConnType In AvailableConenctions.Instance.AvailableConLst.ToArray()
             If (con.Name = ConnName) Then
                 LoadStatusLbl.Text = "Connecting to " & ConnName
                 AvailConnsLst.Enabled = False
