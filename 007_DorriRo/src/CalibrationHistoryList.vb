@@ -61,7 +61,7 @@ Public Class CalibrationHistoryList
 			selectedItem = DirectCast(folvModuleList.SelectedObject, CalHistoryItem)
 			Dim ofc As New ZenroZa.FlashConfig()
 			' The entry's unit, so that history imported in the window goes into the file it shows.
-			ofc.m_Hdr.ProductName = selectedItem.ModuleType : ofc.SerialNumber = selectedItem.SerialNumber
+			ofc.m_Hdr.ProductName = selectedItem.ModuleType : ofc.m_Hdr.SerialNum = selectedItem.SerialNumber
 			m_ofrmCalibrationHistory = New CalibrationHistory(selectedItem.FilePath, ofc, False)
 			m_ofrmCalibrationHistory.ShowDialog(Me)
 		ElseIf folvModuleList.SelectedObjects.Count < 1 Then
