@@ -541,6 +541,7 @@ Public Class MainForm
             TxForm.Show(Me.m_mainDock, DockState.DockLeft)
             Dim RXForm As New CANRxWindow
             RXForm.Show(Me.m_mainDock, DockState.DockBottom)
+            DoFlashCalWindowChk()
         End If
         ' Project data is applied after the dock layout so the TabForm and CANMsgSelect windows
         ' already exist.

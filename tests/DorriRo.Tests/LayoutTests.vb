@@ -191,7 +191,7 @@ Public Class LayoutTests
         Dim Diag As Diagnostics = Main.MainDock.Contents.OfType(Of Diagnostics).Single()
 
         ' A new calibration window talks to ID 0, so the unit answers on ID 1: its calibration size.
-        Main.MainDock.Contents.OfType(Of ConfigReader).Single().NewCANData(New iFaceCANMsg With {.ID = 1, .DataLength = 8, .Data = {&HA1, 0, 16, 0, 0, 0, 0, 0}}, 0)
+        Main.MainDock.Contents.OfType(Of ConfigReader).Last().NewCANData(New iFaceCANMsg With {.ID = 1, .DataLength = 8, .Data = {&HA1, 0, 16, 0, 0, 0, 0, 0}}, 0)
         Dim Coms As ListView = CType(Find(Monitor, "ComsLst"), ListView)
         Assert.True(PumpUntil(Function() Coms.Items.Count = 2))
         Assert.Equal({"Config Reads required 4", "Rx: CalSize 16"}, Coms.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))

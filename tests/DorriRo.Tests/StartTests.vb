@@ -25,11 +25,10 @@ Public Class StartTests
         File.Delete(LastLayout)
 
         Dim First As MainForm = StartOffline()
-        Assert.Equal({"CANMsgSelect", "CANRxWindow"}, Windows(First))
+        Assert.Equal({"CANMsgSelect", "CANRxWindow", "ConfigReader"}, Windows(First))
         First.Close()
         Assert.True(File.Exists(LastLayout))
 
-        ' The restored layout also opens a calibration window.
         Dim Second As MainForm = StartOffline()
         Assert.True(PumpUntil(Function() Windows(Second).Contains("ConfigReader")))
         Assert.Equal({"CANMsgSelect", "CANRxWindow", "ConfigReader"}, Windows(Second))
