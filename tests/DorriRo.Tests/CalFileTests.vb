@@ -52,10 +52,6 @@ Public Class CalFileTests
         Return C.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(All(x)))
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal Root As Control, ByVal Name As String) As T
-        Return DirectCast(Root.Controls.Find(Name, True).Single(), T)
-    End Function
-
     Private Shared Function Button(ByVal F As Control, ByVal Text As String) As Button
         Return All(F).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = Text)
     End Function

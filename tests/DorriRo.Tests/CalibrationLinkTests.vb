@@ -147,10 +147,6 @@ End Class
 <Collection("CAN analyser")>
 Public Class CalibrationLinkTests
 
-    Private Shared Function Find(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T
-        Return CType(Parent.Controls.Find(Name, True).Single(), T)
-    End Function
-
     Private Shared Function Item(ByVal Parent As Control, ByVal Name As String) As ToolStripItem
         Return Parent.Controls.Find(Name.Split("."c)(0), True).OfType(Of ToolStrip).Single().Items(Name.Split("."c)(1))
     End Function

@@ -52,10 +52,6 @@ Public Class LayoutTests
         Return Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
     End Function
 
-    Private Shared Function Find(ByVal F As Control, ByVal Name As String) As Control
-        Return F.Controls.Find(Name, True).Single()
-    End Function
-
     <Fact>
     Public Sub NewLayoutKeepsTheCANWindowsAndOpensACalibration()
         Dim Main As MainForm = Start()
@@ -111,8 +107,8 @@ Public Class LayoutTests
                                Using Every(Sub()
                                                Dim F As FavouriteLayoutEdit = Shown(Of FavouriteLayoutEdit)()
                                                If F Is Nothing Then Return
-                                               Find(F, "txtLayoutName").Text = Fav
-                                               CType(Find(F, "OKCmd"), Button).PerformClick()
+                                               Find(Of Control)(F, "txtLayoutName").Text = Fav
+                                               Find(Of Button)(F, "OKCmd").PerformClick()
                                            End Sub)
                                    CType(Inner(Main, "AddNewFavouriteToolStripMenuItem"), ToolStripMenuItem).PerformClick()
                                End Using
@@ -192,12 +188,12 @@ Public Class LayoutTests
 
         ' A new calibration window talks to ID 0, so the unit answers on ID 1: its calibration size.
         Main.MainDock.Contents.OfType(Of ConfigReader).Last().NewCANData(New iFaceCANMsg With {.ID = 1, .DataLength = 8, .Data = {&HA1, 0, 16, 0, 0, 0, 0, 0}}, 0)
-        Dim Coms As ListView = CType(Find(Monitor, "ComsLst"), ListView)
+        Dim Coms As ListView = Find(Of ListView)(Monitor, "ComsLst")
         Assert.True(PumpUntil(Function() Coms.Items.Count = 2))
         Assert.Equal({"Config Reads required 4", "Rx: CalSize 16"}, Coms.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
 
         ZalviRio.DebugLog.Instance.LogEvent("Tests", "LayoutTests", "T.diagnostics", ZalviRio.DebugLog.enumDebugEventType.Warning)
-        Dim Log As ListView = CType(Find(Diag, "LogLst"), ListView)
+        Dim Log As ListView = Find(Of ListView)(Diag, "LogLst")
         Assert.True(PumpUntil(Function() Log.VirtualListSize > 0 AndAlso Log.Items(0).SubItems(4).Text = "T.diagnostics"))
         Main.Close()
     End Sub
@@ -214,9 +210,9 @@ Public Class LayoutTests
                         If Box IsNot Nothing Then
                             Refusal = Box.Text
                             Box.Close()
-                        ElseIf F IsNot Nothing AndAlso Refusal Is Nothing AndAlso Find(F, "CodeTxt").Text = "" Then
-                            Find(F, "CodeTxt").Text = "not-a-code"
-                            F.BeginInvoke(Sub() CType(Find(F, "OKCmd"), Button).PerformClick())
+                        ElseIf F IsNot Nothing AndAlso Refusal Is Nothing AndAlso Find(Of Control)(F, "CodeTxt").Text = "" Then
+                            Find(Of Control)(F, "CodeTxt").Text = "not-a-code"
+                            F.BeginInvoke(Sub() Find(Of Button)(F, "OKCmd").PerformClick())
                         ElseIf F IsNot Nothing AndAlso Refusal IsNot Nothing Then
                             StillOpen = True
                             F.Close()

@@ -36,22 +36,18 @@ Public Class ParametersDashboardTests
         Return Tmr
     End Function
 
-    Private Shared Function Ctl(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T
-        Return CType(Parent.Controls.Find(Name, True).First(), T)
-    End Function
-
     Private Shared Function Param(ByVal Name As String) As CANParameter
         Return CANProcessorMessages.Instance.GetCANParameterByName(Name)
     End Function
 
     ''' <summary>Fills the parameter dialog for ID 0x200 and presses OK after More.</summary>
     Private Shared Sub Describe(ByVal D As CANMessageDescribe, ByVal Name As String, ByVal Start As String, ByVal More As Action)
-        Ctl(Of TextBox)(D, "CPNameTxt").Text = Name
-        Ctl(Of ComboBox)(D, "CPMsgIDCmb").Text = "200"
-        Ctl(Of TextBox)(D, "CPStartBitTxt").Text = Start
-        Ctl(Of TextBox)(D, "CPLenTxt").Text = "8"
+        Find(Of TextBox)(D, "CPNameTxt").Text = Name
+        Find(Of ComboBox)(D, "CPMsgIDCmb").Text = "200"
+        Find(Of TextBox)(D, "CPStartBitTxt").Text = Start
+        Find(Of TextBox)(D, "CPLenTxt").Text = "8"
         More?.Invoke()
-        Ctl(Of Button)(D, "OKCmd").PerformClick()
+        Find(Of Button)(D, "OKCmd").PerformClick()
     End Sub
 
     Private Shared Function Log(ByVal Rx As CANRxWindow, ByVal Time As UInteger, ByVal Id As UInteger, ByVal ParamArray Data As Byte()) As iFaceCANMsg
@@ -78,11 +74,11 @@ Public Class ParametersDashboardTests
         End Using
         Using OnDialog(Of CANMessageDescribe)(Sub(D) Describe(D, "ModeVal", "48",
             Sub()
-                Ctl(Of CheckBox)(D, "MultiplexedChk").Checked = True
-                Ctl(Of CheckBox)(D, "ExtIDChk").Checked = True ' lists the parameters of the ID
-                Ctl(Of CheckBox)(D, "ExtIDChk").Checked = False
-                Ctl(Of ComboBox)(D, "CPMUXParamCmb").SelectedItem = "Mode"
-                Ctl(Of TextBox)(D, "CPMUXValueTxt").Text = "2"
+                Find(Of CheckBox)(D, "MultiplexedChk").Checked = True
+                Find(Of CheckBox)(D, "ExtIDChk").Checked = True ' lists the parameters of the ID
+                Find(Of CheckBox)(D, "ExtIDChk").Checked = False
+                Find(Of ComboBox)(D, "CPMUXParamCmb").SelectedItem = "Mode"
+                Find(Of TextBox)(D, "CPMUXValueTxt").Text = "2"
             End Sub))
             Sel.AddMessageClick(Nothing, EventArgs.Empty)
         End Using
@@ -92,15 +88,15 @@ Public Class ParametersDashboardTests
         Assert.Equal(33.0, ModeVal.CalculateOutputValue(New Byte() {0, 0, 0, 0, 0, 2, 33, 0}))
         Assert.False(ModeVal.CheckMultiplexState(New Byte() {0, 0, 0, 0, 0, 1, 33, 0}))
 
-        Ctl(Of CheckBox)(Sel, "chkShowMessageDetails").Checked = True
+        Find(Of CheckBox)(Sel, "chkShowMessageDetails").Checked = True
         Using OnDialog(Of CANAddrChange)(Sub(D)
-                                              Ctl(Of TextBox)(D, "NewIDTxt").Text = "300"
-                                              Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                              Find(Of TextBox)(D, "NewIDTxt").Text = "300"
+                                              Find(Of Button)(D, "OKCmd").PerformClick()
                                           End Sub)
             GetType(CANMsgSelect).GetMethod("GroupClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Sel, {Nothing, New GroupTaskClickedEventArgs(New OLVGroup(Nothing, "ECU Engine 11 bit 0x200"))})
         End Using
         Assert.Equal(&H300UI, Param("ModeVal").MsgID)
-        Assert.Contains(Ctl(Of ListView)(Sel, "folv").Groups.Cast(Of ListViewGroup), Function(g) g.Header.StartsWith("ECU Engine 11 bit 0x300"))
+        Assert.Contains(Find(Of ListView)(Sel, "folv").Groups.Cast(Of ListViewGroup), Function(g) g.Header.StartsWith("ECU Engine 11 bit 0x300"))
 
         Main.Close()
         Dim Again As MainForm = StartTests.StartOffline()
@@ -120,7 +116,7 @@ Public Class ParametersDashboardTests
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Mode", .MsgID = &H200})
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "ModeVal", .MsgID = &H200, .Multiplexed = True, .MUXParameterRef = "Mode"})
         Sel.LoadList()
-        Dim List As ObjectListView = Ctl(Of ObjectListView)(Sel, "folv")
+        Dim List As ObjectListView = Find(Of ObjectListView)(Sel, "folv")
         List.SelectedObjects = {Param("Mode")}
         Dim Answers As New Queue(Of DialogResult)({DialogResult.Yes, DialogResult.No})
         Using AnswerInTurn(Answers)
@@ -205,7 +201,7 @@ Public Class ParametersDashboardTests
         File.WriteAllLines(Csv, {"Ixbedor iFace CAN log", "Time s,Rpm,Temp", "1,1000,20", "2,2000,30", "3,3000,40"})
         Dim View As New DataView()
         View.OpenFile(Csv, False)
-        Dim Graph As ZedGraph.ZedGraphControl = Ctl(Of ZedGraph.ZedGraphControl)(View, "ZG1")
+        Dim Graph As ZedGraph.ZedGraphControl = Find(Of ZedGraph.ZedGraphControl)(View, "ZG1")
         Dim Lane As ZedGraph.GraphPane = Graph.MasterPane.PaneList(0)
         Dim Y As Integer = CInt(Lane.Chart.Rect.Top + Lane.Chart.Rect.Height / 2)
         View.ZG1DragDrop(Graph, New DragEventArgs(New DataObject(New ListViewItem("Rpm")), 0, 0, Y, DragDropEffects.Copy, DragDropEffects.Copy))
@@ -214,12 +210,12 @@ Public Class ParametersDashboardTests
 
         Dim X As Single = Lane.GeneralTransform(2.0, 0, ZedGraph.CoordType.AxisXYScale).X
         View.ZG1MouseMove(Graph, New MouseEventArgs(MouseButtons.None, 0, CInt(X), Y, 0))
-        Assert.Matches("^Time 00:00:0(1\.99|2\.00)\d$", Ctl(Of StatusStrip)(View, "statusStrip1").Items(0).Text)
-        Assert.Equal(2000.0, Ctl(Of ListView)(View, "OLV").Items.Cast(Of OLVListItem).Select(Function(i) CType(i.RowObject, DataViewType)).First(Function(t) t.Name = "Rpm").LiveValue)
+        Assert.Matches("^Time 00:00:0(1\.99|2\.00)\d$", Find(Of StatusStrip)(View, "statusStrip1").Items(0).Text)
+        Assert.Equal(2000.0, Find(Of ListView)(View, "OLV").Items.Cast(Of OLVListItem).Select(Function(i) CType(i.RowObject, DataViewType)).First(Function(t) t.Name = "Rpm").LiveValue)
 
         Dim Template As String = CStr(GetType(DataView).GetMethod("GetPersistString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(View, Nothing))
         Dim Restored As New DataView(Template)
-        Dim Traces = Ctl(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(0).CurveList.Skip(1)
+        Dim Traces = Find(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(0).CurveList.Skip(1)
         Assert.Equal({"Rpm"}, Traces.Select(Function(c) c.Label.Text))
         Assert.Equal(Lane.CurveList(1).Color, Traces.First().Color)
         View.Dispose()
@@ -250,7 +246,7 @@ Public Class ParametersDashboardTests
         SaveSetting("ZalvaTia", "CANLOG", "MapFile", Path.Combine(Dir, "map.dbc"))
         Using Export As New CANLoggerExport With {.LoggerBinFile = Path.Combine(Dir, "log.clf")}
             Export.Show()
-            Assert.True(PumpUntil(Function() Ctl(Of TextBox)(Export, "MapFileTxt").Text <> ""))
+            Assert.True(PumpUntil(Function() Find(Of TextBox)(Export, "MapFileTxt").Text <> ""))
             Using W As New StreamWriter(Path.Combine(Dir, "out.csv"))
                 GetType(CANLoggerExport).GetMethod("MakeCSVThread", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Export, {W})
             End Using
@@ -272,8 +268,8 @@ Public Class ParametersDashboardTests
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Rpm", .MsgID = &H200, .Type = EndianType.LITTLE_ENDIAN, .Len = 16, .Gain = 0.25,
                                                                                  .Max = 8000, .MaxViewable = 8000, .Filter = 1, .Format = "F0", .Unit = "rpm"})
         Dim Named = Function(Name As String) OnDialog(Of TabName)(Sub(D)
-                                                                      Ctl(Of TextBox)(D, "NewTabNameTxt").Text = Name
-                                                                      Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                                                      Find(Of TextBox)(D, "NewTabNameTxt").Text = Name
+                                                                      Find(Of Button)(D, "OKCmd").PerformClick()
                                                                   End Sub)
         Using Named("Engine")
             Main.TsAddTabCmdClick(Nothing, EventArgs.Empty)
@@ -282,16 +278,16 @@ Public Class ParametersDashboardTests
         Dim Menu = Sub(Item As String) Tab.ContextMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = Item).PerformClick()
         For Each Item As String In {"Add Number Gauge", "Add Bar Graph", "Add Dial"}
             Using OnDialog(Of CANParamLookup)(Sub(D)
-                                                  PumpUntil(Function() Ctl(Of ListBox)(D, "CANParamLst").Items.Count > 0) ' filled when shown
-                                                  Ctl(Of ListBox)(D, "CANParamLst").SelectedItem = "Rpm"
-                                                  Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                                  PumpUntil(Function() Find(Of ListBox)(D, "CANParamLst").Items.Count > 0) ' filled when shown
+                                                  Find(Of ListBox)(D, "CANParamLst").SelectedItem = "Rpm"
+                                                  Find(Of Button)(D, "OKCmd").PerformClick()
                                               End Sub)
                 Menu(Item)
             End Using
         Next
         Using OnDialog(Of TabForm_TimeGraphEdit)(Sub(D)
-                                                      Ctl(Of CheckedListBox)(D, "lstParamsChk").SetItemChecked(0, True)
-                                                      Ctl(Of Button)(D, "OKCmd").PerformClick()
+                                                      Find(Of CheckedListBox)(D, "lstParamsChk").SetItemChecked(0, True)
+                                                      Find(Of Button)(D, "OKCmd").PerformClick()
                                                   End Sub)
             Menu("Add Time Graph")
         End Using

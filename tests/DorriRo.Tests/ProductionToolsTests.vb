@@ -11,10 +11,6 @@ Imports WeifenLuo.WinFormsUI.Docking
 <Collection("CAN analyser")>
 Public Class ProductionToolsTests
 
-    Private Shared Function Find(Of T As Control)(ByVal Owner As Control, ByVal Name As String) As T
-        Return CType(Owner.Controls.Find(Name, True)(0), T)
-    End Function
-
     Private Shared Function Item(ByVal Owner As Control, ByVal Name As String) As ToolStripItem
         For Each C As Control In Owner.Controls
             Dim Found As ToolStripItem = If(TypeOf C Is ToolStrip, CType(C, ToolStrip).Items(Name), Nothing)

@@ -60,6 +60,11 @@ Friend Module Ui
         Return Tmr
     End Function
 
+    ''' <summary>The one control named Name among Parent's controls, at any depth.</summary>
+    Public Function Find(Of T As Control)(ByVal Parent As Control, ByVal Name As String) As T
+        Return CType(Parent.Controls.Find(Name, True).Single(), T)
+    End Function
+
     ''' <summary>Runs Act every 50 ms on the message loop, also inside modal dialogs, until disposed.</summary>
     Public Function Every(ByVal Act As Action) As IDisposable
         Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
