@@ -351,11 +351,11 @@ Partial Public Class BoostControlSetup
         Try
             Dim NewSerial As New SerialNumber
             ' "D5" pads to five digits, so 42 is shown as "00042".
-            NewSerial.ju = m_ConfigData.SerialNum.ToString("D5")
+            NewSerial.SerialNumber = m_ConfigData.SerialNum.ToString("D5")
             If NewSerial.ShowDialog = Windows.Forms.DialogResult.OK Then
                 ' CUShort accepts 0 to 65535. Any other text throws before the assignment, so the
                 ' stored serial stays unchanged, nothing is sent and the error dialog is shown.
-                m_ConfigData.SerialNum = CUShort(NewSerial.ju)
+                m_ConfigData.SerialNum = CUShort(NewSerial.SerialNumber)
                 UpdateAndSend()
             End If
 

@@ -695,9 +695,9 @@ Partial Public Class ConfigReader
         ' Only a Ctrl+double-click opens the editor.
         If Control.ModifierKeys() = Keys.Control Then
             Dim tmp As New SerialNumber
-            tmp.ju = FlashCfg.SerialNumber
+            tmp.SerialNumber = FlashCfg.SerialNumber
             If tmp.ShowDialog = Windows.Forms.DialogResult.OK Then
-                FlashCfg.SerialNumber = tmp.ju
+                FlashCfg.SerialNumber = tmp.SerialNumber
                 FlashCfg.UpdateConfig(True)
             End If
             tmp.Dispose()

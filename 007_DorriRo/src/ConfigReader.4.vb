@@ -573,7 +573,7 @@ Partial Public Class ConfigReader
                 SDFilesLst.Sorted = False
                 Dim Indx As Integer = SDFilesLst.TopIndex
                 SDFilesLst.Items.Clear()
-                For Each SDF As SDFiles.SDFile_t In m_SDFileHandler.jt
+                For Each SDF As SDFiles.SDFile_t In m_SDFileHandler.SDFiles
                     ' D3 pads the number so the sorted string order matches numeric order up to
                     ' 999 ("007" before "012"); 1536 bytes shows as "1.5KB".
                     SDFilesLst.Items.Add("SD Log File " & SDF.LogNum.ToString("D3") & " " & (SDF.LogSize / 1024).ToString("F1") & "KB")
@@ -582,7 +582,7 @@ Partial Public Class ConfigReader
                 SDFilesLst.Sorted = True
                 SDFilesLst.TopIndex = Indx
             Else
-                For Each SDF As SDFiles.SDFile_t In m_SDFileHandler.jt
+                For Each SDF As SDFiles.SDFile_t In m_SDFileHandler.SDFiles
                     If SDF.LogLive Then
                         Dim Indx As Integer = SDFilesLst.TopIndex
                         ' Indexes the list by LogNum - 1, so files must be numbered from 1 with no

@@ -227,9 +227,9 @@ Partial Public Class ConfigReader
         Dim SerFrm As SerialNumber
         If Not FlashCfg Is Nothing Then
             SerFrm = New SerialNumber
-            SerFrm.ju = FlashCfg.SerialNumber
+            SerFrm.SerialNumber = FlashCfg.SerialNumber
             If System.Windows.Forms.DialogResult.OK = SerFrm.ShowDialog() Then
-                FlashCfg.SerialNumber = SerFrm.ju
+                FlashCfg.SerialNumber = SerFrm.SerialNumber
                 Threading.Thread.Sleep(100)
                 Button1Click(Me, New EventArgs)
             End If

@@ -188,7 +188,7 @@ Partial Public Class ConfigReader
                 m_DownloadProg.Show()
                 m_DownloadProg.Location = New Point(MainForm.Width \ 2 - m_DownloadProg.Width \ 2, MainForm.Height \ 2 - m_DownloadProg.Height \ 2)
 
-                For Each File As SDFiles.SDFile_t In m_SDFileHandler.jt
+                For Each File As SDFiles.SDFile_t In m_SDFileHandler.SDFiles
                     ' Resets the time-gap tracking so each exported file is measured on its own.
                     m_Delta = 0
                     ' The first record of each file is read before its loop.
@@ -513,7 +513,7 @@ Partial Public Class ConfigReader
         m_LoggerConfCopy = ZalviRio.Cloning.DeepClone(FlashCfg.m_LoggerChans)
         m_BitsConfCopy = ZalviRio.Cloning.DeepClone(FlashCfg.m_BitFields)
 
-        If (m_SDFileHandler.jt.Count <> 0) And (SelIdx <> -1) Then
+        If (m_SDFileHandler.SDFiles.Count <> 0) And (SelIdx <> -1) Then
             CheckInhibit()
             'Ok we gonna download so we need a progress bar now
             m_DownloadProg = New MRAMProgress
@@ -525,7 +525,7 @@ Partial Public Class ConfigReader
                 RemoveHandler CANWrapper.Instance().MRAMDownloadProgress, AddressOf m_DownloadProg.SetProgress
                 AddHandler CANWrapper.Instance().SDLogDataDownloaded, AddressOf HandleSDLogger
                 AddHandler CANWrapper.Instance().MRAMDownloadProgress, AddressOf m_DownloadProg.SetProgress
-                m_DownloadProg.SetMaxSize(m_SDFileHandler.jt(SelIdx).LogSize)
+                m_DownloadProg.SetMaxSize(m_SDFileHandler.SDFiles(SelIdx).LogSize)
                 ' DownloadSingle takes a 1-based file number, while the list index is 0-based.
                 CANWrapper.Instance().DownloadSingle((SelIdx + 1))
                 m_DownloadProg.SetProgTxt("Downloading")
@@ -544,15 +544,15 @@ Partial Public Class ConfigReader
         m_LoggerConfCopy = ZalviRio.Cloning.DeepClone(FlashCfg.m_LoggerChans)
         m_BitsConfCopy = ZalviRio.Cloning.DeepClone(FlashCfg.m_BitFields)
 
-        If m_SDFileHandler.jt.Count <> 0 Then
+        If m_SDFileHandler.SDFiles.Count <> 0 Then
             Dim TotalLength As Integer = 0
             'Ok we gonna download so we need a progress bar now
             m_DownloadProg = New MRAMProgress
             CheckInhibit()
 
             ' The progress maximum is the sum of all file sizes on the card.
-            For Index = 0 To m_SDFileHandler.jt.Count - 1
-                TotalLength += m_SDFileHandler.jt.Item(Index).LogSize
+            For Index = 0 To m_SDFileHandler.SDFiles.Count - 1
+                TotalLength += m_SDFileHandler.SDFiles.Item(Index).LogSize
             Next
             If MessageBox.Show("Download all SD Card Data?", "SD Logger download", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 ' The answer is read later by MakeCSVFromSDAllTempFile to choose auto-numbered

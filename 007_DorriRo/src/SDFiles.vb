@@ -8,7 +8,7 @@ Public Class SDFiles
     Private m_wait As Integer = Environment.TickCount
     Private m_NewSD As Boolean = False
 
-    Public ReadOnly Property jt() As List(Of SDFile_t)
+    Public ReadOnly Property SDFiles() As List(Of SDFile_t)
         Get
             Return m_SDFilesLst
         End Get

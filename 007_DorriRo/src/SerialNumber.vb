@@ -3,7 +3,7 @@ Public Class SerialNumber
     ''' <summary>
     ''' Reads the text box directly, so it returns whatever was typed even after Cancel.
     ''' </summary>
-    Public Property ju As String
+    Public Property SerialNumber As String
         Get
             Return NewSNumtxt.Text
         End Get

@@ -168,7 +168,7 @@ Public Class CalFileTests
         DefaultMainForm().Close()
 
         Dim Seen As New List(Of String)
-        Dim Sn As New SerialNumber With {.ju = "ABCDEFGHIJKL"}
+        Dim Sn As New SerialNumber With {.SerialNumber = "ABCDEFGHIJKL"}
         Using Answer(DialogResult.OK, Seen)
             Sn.OKCmdClick(Nothing, EventArgs.Empty)
         End Using
