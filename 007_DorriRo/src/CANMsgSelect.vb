@@ -168,9 +168,12 @@ Public Class CANMsgSelect
       oSub.NewExtId = bExtId
       oSub.OldID = objId
       oSub.NewID = objId
-      ' A stored detail for this ID and width must exist. With none, Value is Nothing and the next
-      ' line throws.
+      ' A group made by hand has no stored detail: it gets one, with empty names.
       Dim oMD As MessageDetail = m_dicMessageDetails.FirstOrDefault(Function(md) md.Value.ExtendedID = bExtId AndAlso md.Value.MessageID = objId).Value
+      If oMD Is Nothing Then
+         oMD = New MessageDetail With {.NodeName = "", .MessageName = "", .MessageID = objId, .ExtendedID = bExtId}
+         AddMessageDetail(oMD)
+      End If
       ' The old node name is saved before the dialog so the other details with that node can still
       ' be found.
       Dim sOldNode As String = oMD.NodeName
@@ -616,13 +619,12 @@ l1:
             Dim ExtendedId As Boolean = CType(iMsgId And &H80000000UI, ULong) <> 0
             Dim MsgID As Int32 = CType(iMsgId And &H7FFFFFFFUI, Int32)
 
-            ' Every exported ID needs a stored detail. With none, Value is Nothing, reading
-            ' NodeName throws, and the Catch reports the error.
+            ' An ID with no stored detail (parameters added by hand) is written with empty names.
             Dim oMD = m_dicMessageDetails.FirstOrDefault(Function(md As KeyValuePair(Of UInteger, MessageDetail)) md.Value.ExtendedID = ExtendedId AndAlso md.Value.MessageID = MsgID).Value
             ' Every message is written with DLC 8.
             oDBCM.DLC = 8 'For now
-            oDBCM.Node = oMD.NodeName
-            oDBCM.Name = oMD.MessageName
+            oDBCM.Node = If(oMD?.NodeName, "")
+            oDBCM.Name = If(oMD?.MessageName, "")
 
             oDBCM.ExtendedID = ExtendedId
             oDBCM.MessageId = MsgID

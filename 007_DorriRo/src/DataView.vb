@@ -521,11 +521,12 @@ Public Class DataView
 
         If (e.Data.GetDataPresent(GetType(ListViewItem))) Then
 
+            ' The drop point comes in screen coordinates, the lanes' chart areas in the control's.
+            Dim DropPt As Point = ZG1.PointToClient(New Point(e.X, e.Y))
             For Each GP As GraphPane In ZG1.MasterPane.PaneList
-                ' The drop lane is the one whose chart area spans e.Y. Only ListViewItem data is
-                ' accepted, and it is matched to a trace by its text.
-                If (e.Y > (GP.Chart.Rect.Top)) Then
-                    If (e.Y < (GP.Chart.Rect.Bottom)) Then
+                ' The drop lane is the one whose chart area holds the drop point. Only ListViewItem
+                ' data is accepted, and it is matched to a trace by its text.
+                If (GP.Chart.Rect.Contains(DropPt)) Then
                         For Each DT As DataViewType In Curves
                             Dim LVItem As ListViewItem = CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
                             If (DT.Name = LVItem.Text) Then
@@ -534,7 +535,6 @@ Public Class DataView
                             End If
                         Next
 
-                    End If
                 End If
             Next
 

@@ -66,8 +66,6 @@ Partial Public Class ShiftSim
 		Dim t As Threading.Thread
 		m_Cancel = False
 		tsPlaycmd.Enabled = False			
-		' The timer keeps sending m_CANMsg every period. The worker thread only changes its bytes.
-		mmTimer.Start
 		m_GearInd = GearFieldCmb.SelectedIndex
 		m_TimeInd = TimeFieldCmb.SelectedIndex
 		' With Seconds.Milliseconds, 12.345 in the time column becomes 12345 ms.
@@ -95,6 +93,13 @@ Partial Public Class ShiftSim
 			If m_HasFile Then			
 				curGear = CInt(m_SimData(0)(m_GearInd))
 				Call RationaliseGearTimings
+				' No to the warning ends the run before anything is sent.
+				If Not m_RunAnyway Then
+					Me.Invoke(New MethodInvoker(Sub() Me.tsPlaycmd.Enabled = True))
+					Exit Sub
+				End If
+				' The timer keeps sending m_CANMsg every period. The worker thread only changes its bytes.
+				mmTimer.Start
 				Me.LapPgb.Invoke(new MethodInvoker(Sub (  ) Me.LapPgb.Maximum = Me.m_ShiftData.Count() - 1 ))
 				' Each pass lowers the repeat count by one. A count of 0 plays nothing. Text that
 				' will not parse ends the run in the Catch after one pass.

@@ -63,7 +63,7 @@ Public Class CalFileTests
     ''' then presses OK, or Cancel when OK is disabled. Message boxes are closed and their captions
     ''' added to Seen.
     ''' </summary>
-    Private Shared Function Pick(ByVal Paths As String(), Optional ByVal Check As Action(Of Form) = Nothing, Optional ByVal Seen As List(Of String) = Nothing) As IDisposable
+    Friend Shared Function Pick(ByVal Paths As String(), Optional ByVal Check As Action(Of Form) = Nothing, Optional ByVal Seen As List(Of String) = Nothing) As IDisposable
         Dim Queue As New Queue(Of String)(Paths)
         Dim Last As String = Nothing
         Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 100}

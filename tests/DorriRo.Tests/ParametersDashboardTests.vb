@@ -59,7 +59,7 @@ Public Class ParametersDashboardTests
 
     ''' <summary>
     ''' A parameter and one multiplexed by reference to it are added, decode their frame, move to a
-    ''' new message ID with Change Group ID under their message's name, and come back with the
+    ''' new message ID with Change Group ID, which names their message, and come back with the
     ''' layout.
     ''' </summary>
     <Fact>
@@ -68,7 +68,6 @@ Public Class ParametersDashboardTests
         Dim Sel As CANMsgSelect = Main.MainDock.Contents.OfType(Of CANMsgSelect)().Single()
         CANProcessorMessages.Instance.m_CANParameters.Clear()
         Sel.ClearMessageDetails()
-        Sel.SetMessageDetails("ECU:Engine:512:0")
         Using OnDialog(Of CANMessageDescribe)(Sub(D) Describe(D, "Mode", "40", Nothing))
             Sel.AddMessageClick(Nothing, EventArgs.Empty)
         End Using
@@ -89,11 +88,16 @@ Public Class ParametersDashboardTests
         Assert.False(ModeVal.CheckMultiplexState(New Byte() {0, 0, 0, 0, 0, 1, 33, 0}))
 
         Find(Of CheckBox)(Sel, "chkShowMessageDetails").Checked = True
-        Using OnDialog(Of CANAddrChange)(Sub(D)
+        Dim Group As OLVGroup = CType(Find(Of ListView)(Sel, "folv").Groups.Cast(Of ListViewGroup).Single().Tag, OLVGroup)
+        Assert.Equal("11 bit 0x200", Group.Header)
+        Using Dialog = OnDialog(Of CANAddrChange)(Sub(D)
+                                              Assert.Equal({"", ""}, {Find(Of TextBox)(D, "txtMessageNodeName").Text, Find(Of TextBox)(D, "txtMessageName").Text})
+                                              Find(Of TextBox)(D, "txtMessageNodeName").Text = "ECU"
+                                              Find(Of TextBox)(D, "txtMessageName").Text = "Engine"
                                               Find(Of TextBox)(D, "NewIDTxt").Text = "300"
                                               Find(Of Button)(D, "OKCmd").PerformClick()
-                                          End Sub)
-            GetType(CANMsgSelect).GetMethod("GroupClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Sel, {Nothing, New GroupTaskClickedEventArgs(New OLVGroup(Nothing, "ECU Engine 11 bit 0x200"))})
+                                          End Sub), Answers = Answer(DialogResult.No)
+            GetType(CANMsgSelect).GetMethod("GroupClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Sel, {Nothing, New GroupTaskClickedEventArgs(Group)})
         End Using
         Assert.Equal(&H300UI, Param("ModeVal").MsgID)
         Assert.Contains(Find(Of ListView)(Sel, "folv").Groups.Cast(Of ListViewGroup), Function(g) g.Header.StartsWith("ECU Engine 11 bit 0x300"))
@@ -133,32 +137,41 @@ Public Class ParametersDashboardTests
     End Sub
 
     ''' <summary>
-    ''' Two messages, one extended, read from a DBC file are written again the same, as Import
-    ''' and Export DBC File do.
+    ''' Import DBC File reads two messages, one extended; with a parameter added by hand, whose
+    ''' message has no stored detail, Export DBC File writes them all, and importing that file
+    ''' gives the same parameters.
     ''' </summary>
     <Fact>
     Public Sub DbcFileIsWrittenAsItWasRead()
-        Dim Dbc As String = "BO_ 512 Engine: 8 ECU" & vbCrLf &
+        Dim Dir As String = Path.Combine(Path.GetTempPath(), "dbc-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Dir)
+        File.WriteAllText(Path.Combine(Dir, "in.dbc"), "BO_ 512 Engine: 8 ECU" & vbCrLf &
             " SG_ Rpm : 0|16@1+ (0.25,0) [0|8000] ""rpm"" ECU" & vbCrLf &
             " SG_ Throttle : 31|16@0+ (0.1,0) [0|100] ""%"" ECU" & vbCrLf & vbCrLf &
             "BO_ 2566848513 Body: 8 Body" & vbCrLf &
-            " SG_ Temp : 8|8@1- (1,-40) [-40|215] ""degC"" Body" & vbCrLf
-        Dim Read = Function(Text As String)
-                       Dim R As New DBC_ReadWriter.DBCReadWriter()
-                       R.ReadDBC(New StreamReader(New MemoryStream(Text.Select(Function(c) CByte(AscW(c))).ToArray())))
-                       Return R
-                   End Function
-        Dim First As DBC_ReadWriter.DBCReadWriter = Read(Dbc)
-        Dim Out As New MemoryStream()
-        Using W As New StreamWriter(Out)
-            First.WriteDBC(W)
-        End Using
-        Dim Back As DBC_ReadWriter.DBCReadWriter = Read(Text.Encoding.ASCII.GetString(Out.ToArray()))
-        Dim Describe = Function(R As DBC_ReadWriter.DBCReadWriter) String.Join(";", R.Messages.SelectMany(
-            Function(m) m.Signals.Select(Function(s) String.Join(",", m.Name, m.Node, m.MessageId, m.ExtendedID, s.SignalName, s.StartBit, s.Length, s.BigEndian, s.Signed, s.Gain, s.Offset, s.Min, s.Max, s.Unit))))
-        Assert.Equal("Engine,ECU,512,False,Rpm,0,16,False,False,0.25,0,0,8000,rpm;Engine,ECU,512,False,Throttle,24,16,True,False,0.1,0,0,100,%;" &
-                     "Body,Body,419364865,True,Temp,8,8,False,True,1,-40,-40,215,degC", Describe(First))
-        Assert.Equal(Describe(First), Describe(Back))
+            " SG_ Temp : 8|8@1- (1,-40) [-40|215] ""degC"" Body" & vbCrLf)
+        SaveSetting("ZalvaTia", "Directories", "DBCInpDir", Dir)
+        SaveSetting("ZalvaTia", "Directories", "DBCDir", Dir)
+        Dim Sel As New CANMsgSelect("")
+        Sel.Show()
+        Dim Click = Sub(Name As String, FileName As String)
+                        Using Files = CalFileTests.Pick({Path.Combine(Dir, FileName)}), Answers = Answer(DialogResult.Yes)
+                            Find(Of ToolStrip)(Sel, "toolStrip1").Items(Name).PerformClick()
+                        End Using
+                    End Sub
+        Dim Params = Function() String.Join(";", CANProcessorMessages.Instance.m_CANParameters.OrderBy(Function(p) p.Name).Select(
+            Function(p) String.Join(",", p.Name, p.MsgID, p.ExtenedID, p.Position, p.Len, p.Type, p.Signed, p.Gain, p.Offset, p.Min, p.Max, p.Unit)))
+        Click("tsImpDBC", "in.dbc")
+        Assert.Equal("Rpm,512,False,0,16,LITTLE_ENDIAN,False,0.25,0,0,8000,rpm;Temp,419364865,True,8,8,LITTLE_ENDIAN,True,1,-40,-40,215,degC;" &
+                     "Throttle,512,False,24,16,BIG_ENDIAN,False,0.1,0,0,100,%", Params())
+        CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Coolant", .MsgID = &H100, .Type = EndianType.LITTLE_ENDIAN, .Len = 8, .Gain = 1, .Max = 255, .Unit = "C"})
+        Dim Before As String = Params()
+        Click("ExportDBCcmd", "out.dbc")
+        Assert.True(File.Exists(Path.Combine(Dir, "out.dbc")))
+        Click("tsImpDBC", "out.dbc")
+        Assert.Equal(Before, Params())
+        Sel.Close()
+        Directory.Delete(Dir, True)
     End Sub
 
     ''' <summary>
@@ -191,31 +204,38 @@ Public Class ParametersDashboardTests
     End Sub
 
     ''' <summary>
-    ''' A CSV opens in the Data View; a trace dragged into the lane is drawn, the cursor reads its
-    ''' time and value, and the traces come back through the template string.
+    ''' A CSV opens in the Data View; with two lanes added, the second beside the third, a trace
+    ''' dragged into the third lane is drawn there alone, the cursor reads its time and value, and
+    ''' the traces come back through the template string.
     ''' </summary>
     <Fact>
     Public Sub DataViewDrawsDraggedTraceAndKeepsItsTemplate()
         SaveSetting("ZalvaTia", "Dataview", "LastLayout", "")
         Dim Csv As String = Path.GetTempFileName()
         File.WriteAllLines(Csv, {"Ixbedor iFace CAN log", "Time s,Rpm,Temp", "1,1000,20", "2,2000,30", "3,3000,40"})
-        Dim View As New DataView()
+        Dim View As New DataView() With {.Location = New Point(100, 100)}
+        View.Show()
         View.OpenFile(Csv, False)
+        View.TsAddLaneClick(Nothing, EventArgs.Empty)
+        View.TsAddLaneClick(Nothing, EventArgs.Empty)
         Dim Graph As ZedGraph.ZedGraphControl = Find(Of ZedGraph.ZedGraphControl)(View, "ZG1")
-        Dim Lane As ZedGraph.GraphPane = Graph.MasterPane.PaneList(0)
+        Dim Lane As ZedGraph.GraphPane = Graph.MasterPane.PaneList(2)
         Dim Y As Integer = CInt(Lane.Chart.Rect.Top + Lane.Chart.Rect.Height / 2)
-        View.ZG1DragDrop(Graph, New DragEventArgs(New DataObject(New ListViewItem("Rpm")), 0, 0, Y, DragDropEffects.Copy, DragDropEffects.Copy))
-        Assert.Equal({"Rpm"}, Lane.CurveList.Skip(1).Select(Function(c) c.Label.Text))
+        ' A drop gives its point in screen coordinates.
+        Dim Drop As Point = Graph.PointToScreen(New Point(CInt(Lane.Chart.Rect.Left + Lane.Chart.Rect.Width / 2), Y))
+        View.ZG1DragDrop(Graph, New DragEventArgs(New DataObject(New ListViewItem("Rpm")), 0, Drop.X, Drop.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+        Assert.Equal({"", "", "Rpm"}, Graph.MasterPane.PaneList.Select(Function(p) String.Join(" ", p.CurveList.Skip(1).Select(Function(c) c.Label.Text))))
         Assert.Equal(3, Lane.CurveList(1).Points.Count)
 
-        Dim X As Single = Lane.GeneralTransform(2.0, 0, ZedGraph.CoordType.AxisXYScale).X
+        ' The cursor's time is read from the first lane's axis.
+        Dim X As Single = Graph.MasterPane.PaneList(0).GeneralTransform(2.0, 0, ZedGraph.CoordType.AxisXYScale).X
         View.ZG1MouseMove(Graph, New MouseEventArgs(MouseButtons.None, 0, CInt(X), Y, 0))
         Assert.Matches("^Time 00:00:0(1\.99|2\.00)\d$", Find(Of StatusStrip)(View, "statusStrip1").Items(0).Text)
         Assert.Equal(2000.0, Find(Of ListView)(View, "OLV").Items.Cast(Of OLVListItem).Select(Function(i) CType(i.RowObject, DataViewType)).First(Function(t) t.Name = "Rpm").LiveValue)
 
         Dim Template As String = CStr(GetType(DataView).GetMethod("GetPersistString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(View, Nothing))
         Dim Restored As New DataView(Template)
-        Dim Traces = Find(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(0).CurveList.Skip(1)
+        Dim Traces = Find(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(2).CurveList.Skip(1)
         Assert.Equal({"Rpm"}, Traces.Select(Function(c) c.Label.Text))
         Assert.Equal(Lane.CurveList(1).Color, Traces.First().Color)
         View.Dispose()

@@ -285,26 +285,32 @@ Public Class ProductionToolsTests
     End Sub
 
     ''' <summary>
+    ''' The lap simulator with a log's rows (time in seconds, gear) as its browse button leaves them.
+    ''' </summary>
+    Private Shared Function LapSimulator(ByVal ParamArray Rows As String()()) As ShiftSim
+        Dim Sim As New ShiftSim With {.Text = "Lap Simulator"}
+        Sim.Show()
+        Dim Fields As String() = {"Time", "Gear"}
+        GetType(ShiftSim).GetField("m_SimData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, Rows.ToList())
+        GetType(ShiftSim).GetField("m_HasFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, True)
+        For Each Cmb As String In {"TimeFieldCmb", "GearFieldCmb"}
+            Find(Of ComboBox)(Sim, Cmb).Items.AddRange(Fields)
+        Next
+        Find(Of ComboBox)(Sim, "GearFieldCmb").SelectedIndex = 1
+        Find(Of ComboBox)(Sim, "TimeFieldCmb").SelectedIndex = 0
+        Find(Of ComboBox)(Sim, "TimeStyleCmb").Items.AddRange({"Seconds", "Seconds.Milliseconds"})
+        Find(Of ComboBox)(Sim, "TimeStyleCmb").SelectedIndex = 1
+        Return Sim
+    End Function
+
+    ''' <summary>
     ''' The lap simulator replays a log's gear column as paddle pulses on 0x750 (byte 0 low for an
-    ''' upshift, byte 1 low for a downshift); the file is read by its browse button, so its rows are
-    ''' given as that button leaves them.
+    ''' upshift, byte 1 low for a downshift).
     ''' </summary>
     <Fact>
     Public Sub LapSimulatorReplaysGearChangesAsPaddles()
         Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
-            Dim Sim As New ShiftSim With {.Text = "Lap Simulator"}
-            Sim.Show()
-            Dim Fields As String() = {"Time", "Gear"}
-            Dim Rows As New List(Of String()) From {New String() {"0.0", "1"}, New String() {"0.3", "2"}, New String() {"0.6", "1"}, New String() {"0.9", "1"}}
-            GetType(ShiftSim).GetField("m_SimData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, Rows)
-            GetType(ShiftSim).GetField("m_HasFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Sim, True)
-            For Each Cmb As String In {"TimeFieldCmb", "GearFieldCmb"}
-                Find(Of ComboBox)(Sim, Cmb).Items.AddRange(Fields)
-            Next
-            Find(Of ComboBox)(Sim, "GearFieldCmb").SelectedIndex = 1
-            Find(Of ComboBox)(Sim, "TimeFieldCmb").SelectedIndex = 0
-            Find(Of ComboBox)(Sim, "TimeStyleCmb").Items.AddRange({"Seconds", "Seconds.Milliseconds"})
-            Find(Of ComboBox)(Sim, "TimeStyleCmb").SelectedIndex = 1
+            Dim Sim As ShiftSim = LapSimulator({"0.0", "1"}, {"0.3", "2"}, {"0.6", "1"}, {"0.9", "1"})
             Using Feed(Analyser, Function() New Byte()() {})
                 Item(Sim, "tsPlaycmd").PerformClick()
                 ' Pumped without pauses: each tick reads the pulse when the window handles it.
@@ -317,6 +323,26 @@ Public Class ProductionToolsTests
             Dim Paddles As List(Of Byte()) = SentTo(Analyser, &H750)
             Dim Up As Integer = Paddles.FindIndex(Function(d) d(0) = 0 AndAlso d(1) = &HFF)
             Assert.True(Up >= 0 AndAlso Paddles.FindIndex(Up, Function(d) d(0) = &HFF AndAlso d(1) = 0) > Up)
+            Sim.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Shifts closer than the 50 ms paddle hold bring a warning; No ends the run with nothing sent,
+    ''' and Play can be pressed again.
+    ''' </summary>
+    <Fact>
+    Public Sub LapSimulatorAnsweredNoSendsNothing()
+        Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
+            Dim Sim As ShiftSim = LapSimulator({"0.0", "1"}, {"0.3", "2"}, {"0.33", "3"}, {"0.9", "3"})
+            Dim Seen As New List(Of String)
+            Using Feeding = Feed(Analyser, Function() New Byte()() {}), Answers = Answer(Of Form)(DialogResult.No, Nothing, Seen)
+                Item(Sim, "tsPlaycmd").PerformClick()
+                Assert.True(PumpUntil(Function() Seen.Count = 1 AndAlso Item(Sim, "tsPlaycmd").Enabled))
+                PumpUntil(Function() False, 500)
+            End Using
+            Assert.Equal({"Warning"}, Seen)
+            Assert.Empty(SentTo(Analyser, &H750))
             Sim.Close()
         End Using
     End Sub
