@@ -170,8 +170,7 @@ Public Class ParametersDashboardTests
         Assert.True(File.Exists(Path.Combine(Dir, "out.dbc")))
         Click("tsImpDBC", "out.dbc")
         Assert.Equal(Before, Params())
-        Sel.Close()
-        Directory.Delete(Dir, True)
+        Sel.Close() ' Dir stays: Mono's file dialogs open next in the last folder used
     End Sub
 
     ''' <summary>
