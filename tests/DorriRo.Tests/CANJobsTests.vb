@@ -62,14 +62,11 @@ Public Class CANJobsTests
 
     ''' <summary>Runs Act on the program's modal dialog of the named type whenever it shows.</summary>
     Private Shared Function OnDialog(ByVal TypeName As String, ByVal Act As Action(Of Form)) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler Tmr.Tick, Sub()
-                                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                     If F.GetType.Name = TypeName AndAlso F.Modal AndAlso F.Visible Then Act(F)
-                                 Next
-                             End Sub
-        Tmr.Start()
-        Return Tmr
+        Return Every(Sub()
+                         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                             If F.GetType.Name = TypeName AndAlso F.Modal AndAlso F.Visible Then Act(F)
+                         Next
+                     End Sub)
     End Function
 
     ''' <summary>Edits a cell as the user does: a click on it, then, unless it is a check cell, the text and Enter.</summary>

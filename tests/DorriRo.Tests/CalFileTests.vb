@@ -66,32 +66,29 @@ Public Class CalFileTests
     Friend Shared Function Pick(ByVal Paths As String(), Optional ByVal Check As Action(Of Form) = Nothing, Optional ByVal Seen As List(Of String) = Nothing) As IDisposable
         Dim Queue As New Queue(Of String)(Paths)
         Dim Last As String = Nothing
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler Tmr.Tick, Sub()
-                                 Dim Modals As Form() = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray()
-                                 For Each F As Form In Modals
-                                     If F.GetType.Name = "MessageBoxForm" Then
-                                         Seen?.Add(F.Text)
-                                         F.DialogResult = DialogResult.OK
-                                     ElseIf F.GetType.Name = "DialogForm" AndAlso Queue.Count > 0 Then
-                                         Last = Queue.Dequeue()
-                                         All(F).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Last
-                                         Dim Go As Button = All(F).OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save")
-                                         F.BeginInvoke(New Action(AddressOf Go.PerformClick))
-                                     End If
-                                 Next
-                                 If Modals.Any(Function(f) f.GetType.Name = "DialogForm") Then Return
-                                 For Each F As Form In Modals
-                                     If All(F).OfType(Of FileDialogExtenders.FileDialogControlBase).Any() AndAlso F.Controls.OfType(Of TextBox).First().Text = Last Then
-                                         Check?.Invoke(F)
-                                         Dim OK As Button = F.AcceptButton
-                                         F.BeginInvoke(New Action(AddressOf If(OK.Enabled, OK, Button(F, "Cancel")).PerformClick))
-                                         Last = Nothing
-                                     End If
-                                 Next
-                             End Sub
-        Tmr.Start()
-        Return Tmr
+        Return Every(Sub()
+                         Dim Modals As Form() = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray()
+                         For Each F As Form In Modals
+                             If F.GetType.Name = "MessageBoxForm" Then
+                                 Seen?.Add(F.Text)
+                                 F.DialogResult = DialogResult.OK
+                             ElseIf F.GetType.Name = "DialogForm" AndAlso Queue.Count > 0 Then
+                                 Last = Queue.Dequeue()
+                                 All(F).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Last
+                                 Dim Go As Button = All(F).OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save")
+                                 F.BeginInvoke(New Action(AddressOf Go.PerformClick))
+                             End If
+                         Next
+                         If Modals.Any(Function(f) f.GetType.Name = "DialogForm") Then Return
+                         For Each F As Form In Modals
+                             If All(F).OfType(Of FileDialogExtenders.FileDialogControlBase).Any() AndAlso F.Controls.OfType(Of TextBox).First().Text = Last Then
+                                 Check?.Invoke(F)
+                                 Dim OK As Button = F.AcceptButton
+                                 F.BeginInvoke(New Action(AddressOf If(OK.Enabled, OK, Button(F, "Cancel")).PerformClick))
+                                 Last = Nothing
+                             End If
+                         Next
+                     End Sub, 100)
     End Function
 
     ''' <summary>A calibration window as the toolbar opens it, in the program started offline.</summary>

@@ -15,25 +15,20 @@ Public Class ParametersDashboardTests
 
     ''' <summary>Runs Act once on the next modal dialog of type T that shows.</summary>
     Private Shared Function OnDialog(Of T As Form)(ByVal Act As Action(Of T)) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler Tmr.Tick, Sub()
-                                 Dim F As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Modal)
-                                 If F IsNot Nothing Then Tmr.Stop() : Act(F)
-                             End Sub
-        Tmr.Start()
-        Return Tmr
+        Dim Done As Boolean
+        Return Every(Sub()
+                         Dim F As T = If(Done, Nothing, Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Modal))
+                         If F IsNot Nothing Then Done = True : Act(F)
+                     End Sub)
     End Function
 
     ''' <summary>Answers the program's message boxes with the results Left holds, in turn.</summary>
     Private Shared Function AnswerInTurn(ByVal Left As Queue(Of DialogResult)) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler Tmr.Tick, Sub()
-                                 For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "IxbedorMessageFrm" AndAlso x.Modal).ToArray()
-                                     F.DialogResult = Left.Dequeue()
-                                 Next
-                             End Sub
-        Tmr.Start()
-        Return Tmr
+        Return Every(Sub()
+                         For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "IxbedorMessageFrm" AndAlso x.Modal).ToArray()
+                             F.DialogResult = Left.Dequeue()
+                         Next
+                     End Sub)
     End Function
 
     Private Shared Function Param(ByVal Name As String) As CANParameter

@@ -22,21 +22,18 @@ Public Class ProductionToolsTests
 
     ''' <summary>Answers the standard message boxes (Mono's MessageBoxForm) and runs Act on a dialog of type D once.</summary>
     Private Shared Function Answer(Of D As Form)(ByVal Result As DialogResult, Optional ByVal Act As Action(Of D) = Nothing, Optional ByVal Seen As List(Of String) = Nothing) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler Tmr.Tick, Sub()
-                                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                     If F.GetType.Name = "MessageBoxForm" AndAlso F.Visible Then
-                                         Seen?.Add(F.Text)
-                                         F.DialogResult = Result
-                                     ElseIf TypeOf F Is D AndAlso F.Visible AndAlso Act IsNot Nothing Then
-                                         Dim A As Action(Of D) = Act
-                                         Act = Nothing
-                                         A(CType(F, D))
-                                     End If
-                                 Next
-                             End Sub
-        Tmr.Start()
-        Return Tmr
+        Return Every(Sub()
+                         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                             If F.GetType.Name = "MessageBoxForm" AndAlso F.Visible Then
+                                 Seen?.Add(F.Text)
+                                 F.DialogResult = Result
+                             ElseIf TypeOf F Is D AndAlso F.Visible AndAlso Act IsNot Nothing Then
+                                 Dim A As Action(Of D) = Act
+                                 Act = Nothing
+                                 A(CType(F, D))
+                             End If
+                         Next
+                     End Sub)
     End Function
 
     ''' <summary>The data of every frame the program sent to ID (0xCF packets in tx).</summary>

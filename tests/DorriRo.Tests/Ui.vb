@@ -43,21 +43,18 @@ Friend Module Ui
     End Function
 
     ''' <summary>
-    ''' From now on, answers every program message box (IxbedorMessageFrm) and every dialog named
-    ''' in Answers with the result given, and records the message boxes' texts. Dispose stops it.
+    ''' From now on, answers every program message box (IxbedorMessageFrm) with the result given,
+    ''' and records the message boxes' texts. Dispose stops it.
     ''' </summary>
     Public Function Answer(ByVal Result As DialogResult, Optional ByVal Seen As List(Of String) = Nothing) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
-        AddHandler Tmr.Tick, Sub()
-                                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                     If F.GetType.Name = "IxbedorMessageFrm" AndAlso F.Modal Then
-                                         Seen?.Add(String.Join(" ", F.Controls.Cast(Of Control).SelectMany(AddressOf AllText)))
-                                         F.DialogResult = Result
-                                     End If
-                                 Next
-                             End Sub
-        Tmr.Start()
-        Return Tmr
+        Return Every(Sub()
+                         For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                             If F.GetType.Name = "IxbedorMessageFrm" AndAlso F.Modal Then
+                                 Seen?.Add(String.Join(" ", F.Controls.Cast(Of Control).SelectMany(AddressOf AllText)))
+                                 F.DialogResult = Result
+                             End If
+                         Next
+                     End Sub)
     End Function
 
     ''' <summary>The one control named Name among Parent's controls, at any depth.</summary>
@@ -65,9 +62,9 @@ Friend Module Ui
         Return CType(Parent.Controls.Find(Name, True).Single(), T)
     End Function
 
-    ''' <summary>Runs Act every 50 ms on the message loop, also inside modal dialogs, until disposed.</summary>
-    Public Function Every(ByVal Act As Action) As IDisposable
-        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = 50}
+    ''' <summary>Runs Act every Ms ms on the message loop, also inside modal dialogs, until disposed.</summary>
+    Public Function Every(ByVal Act As Action, Optional ByVal Ms As Integer = 50) As IDisposable
+        Dim Tmr As New System.Windows.Forms.Timer With {.Interval = Ms}
         AddHandler Tmr.Tick, Sub() Act()
         Tmr.Start()
         Return Tmr
