@@ -312,8 +312,11 @@ Public Class ParametersDashboardTests
 
         Using Analyser As New StandInAnalyser()
             Analyser.Connect(CANWrapper.enumBaud.BAUD_500k)
-            Analyser.Send(StandInAnalyser.Heartbeat(1000), StandInAnalyser.Frame(&H200, False, &H40, &H1F))
-            Assert.True(PumpUntil(Function() Gauges.All(Function(g) g.ValueText = " 2000 rpm")))
+            Analyser.Send(StandInAnalyser.Heartbeat(1000))
+            Assert.True(PumpUntil(Function() ' the frame repeats as on a bus: a gauge takes frames once the tab's timer has updated it
+                                      Analyser.Send(StandInAnalyser.Frame(&H200, False, &H40, &H1F))
+                                      Return Gauges.All(Function(g) g.ValueText = " 2000 rpm")
+                                  End Function))
             Dim Graph As TimeGraphControl.TimeGraph = Tab.Controls.OfType(Of TimeGraphControl.TimeGraph)().Single()
             Assert.True(PumpUntil(Function() Graph.GraphSeriesList(0).LastValueY = 2000))
         End Using
