@@ -42,12 +42,6 @@ Public Class CANJobsTests
                          End Function, Ms)
     End Function
 
-    ''' <summary>What the program sent: all its packets are 19 bytes long.</summary>
-    Private Shared Function Packets(ByVal A As StandInAnalyser) As Byte()()
-        Dim Tx As Byte() = A.Sent()
-        Return Enumerable.Range(0, Tx.Length \ 19).Select(Function(i) Tx.Skip(i * 19).Take(19).ToArray()).ToArray()
-    End Function
-
     ''' <summary>The 0xCF send packet for a frame, with the interval the analyser repeats it at.</summary>
     Private Shared Function SendPacket(ByVal ID As Integer, ByVal Interval As UInteger, ByVal ParamArray Data As Byte()) As Byte()
         Dim P(18) As Byte
@@ -112,7 +106,7 @@ Public Class CANJobsTests
             End Using
             Assert.Equal(250000, CANWrapper.Instance.BaudRate)
             ' The heartbeat carries the analyser's code for 250k.
-            Assert.True(PumpAlive(A, Function() Packets(A).Any(Function(p) p(0) = &HCE AndAlso p(1) = 15) AndAlso Status("tsBaudRateLbl") = "Baud: 250kBit/s", 7))
+            Assert.True(PumpAlive(A, Function() A.Packets().Any(Function(p) p(0) = &HCE AndAlso p(1) = 15) AndAlso Status("tsBaudRateLbl") = "Baud: 250kBit/s", 7))
             Assert.Equal("Firmware: 1.7", Status("tsFirmLbl"))
             Assert.Equal("Ixbedor CAN Analyser STANDIN1", Status("tsConnNameLbl"))
 
@@ -144,7 +138,7 @@ Public Class CANJobsTests
             Assert.True(PumpAlive(A, Function() List.VirtualListSize = 0))
             ' Reset goes out as bit 0 of the next heartbeat's command byte.
             Rx.TsCANResetClick(Nothing, Nothing)
-            Assert.True(PumpAlive(A, Function() Packets(A).Any(Function(p) p(0) = &HCE AndAlso p(8) = 1)))
+            Assert.True(PumpAlive(A, Function() A.Packets().Any(Function(p) p(0) = &HCE AndAlso p(8) = 1)))
             Main.Close()
         End Using
     End Sub
@@ -244,7 +238,7 @@ Public Class CANJobsTests
             CType(Pv(Simple, "Data3Txt"), TextBox).Text = "G1"
             Simple.TsSendMsgClick(Nothing, Nothing)
             Assert.True(CType(Pv(Simple, "WarnTsLabel"), ToolStripItem).Visible)
-            Assert.DoesNotContain(Packets(A), Function(p) p(0) = &HCF)
+            Assert.DoesNotContain(A.Packets(), Function(p) p(0) = &HCF)
             Main.Close()
         End Using
     End Sub
@@ -263,7 +257,7 @@ Public Class CANJobsTests
             ' Plays the engine: answers each mode-01 request on 0x7DF from 0x7E8.
             Dim Answered As Integer = 0
             Dim Engine = Function()
-                             Dim Requests As Byte()() = Packets(A).Where(Function(p) p(0) = &HCF AndAlso BitConverter.ToInt32(p, 6) = &H7DF AndAlso p(11) = 1).ToArray()
+                             Dim Requests As Byte()() = A.Packets().Where(Function(p) p(0) = &HCF AndAlso BitConverter.ToInt32(p, 6) = &H7DF AndAlso p(11) = 1).ToArray()
                              For Each R As Byte() In Requests.Skip(Answered)
                                  A.Send(StandInAnalyser.Frame(&H7E8, False, 4, &H41, R(12), If(R(12) = &HC, CByte(&H1A), CByte(&H80)), &HF8, 0, 0, 0))
                              Next

@@ -43,6 +43,12 @@ Friend Class StandInAnalyser
         Return If(File.Exists(Tx), File.ReadAllBytes(Tx), New Byte() {})
     End Function
 
+    ''' <summary>What the program sent: all its packets are 19 bytes long.</summary>
+    Public Function Packets() As Byte()()
+        Dim Tx As Byte() = Sent()
+        Return Enumerable.Range(0, Tx.Length \ 19).Select(Function(i) Tx.Skip(i * 19).Take(19).ToArray()).ToArray()
+    End Function
+
     Public Function SentHas(ByVal Packet As Byte()) As Boolean
         Dim Tx As Byte() = Sent()
         For i As Integer = 0 To Tx.Length - Packet.Length

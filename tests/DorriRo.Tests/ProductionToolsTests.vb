@@ -38,11 +38,7 @@ Public Class ProductionToolsTests
 
     ''' <summary>The data of every frame the program sent to ID (0xCF packets in tx).</summary>
     Private Shared Function SentTo(ByVal Analyser As StandInAnalyser, ByVal ID As Integer) As List(Of Byte())
-        Dim Tx As Byte() = Analyser.Sent(), Frames As New List(Of Byte())
-        For i As Integer = 0 To Tx.Length - 19
-            If Tx(i) = &HCF AndAlso StandInAnalyser.Sum(Tx.Skip(i).Take(18)) = Tx(i + 18) AndAlso BitConverter.ToInt32(Tx, i + 6) = ID Then Frames.Add(Tx.Skip(i + 10).Take(8).ToArray())
-        Next
-        Return Frames
+        Return Analyser.Packets().Where(Function(p) p(0) = &HCF AndAlso StandInAnalyser.Sum(p.Take(18)) = p(18) AndAlso BitConverter.ToInt32(p, 6) = ID).Select(Function(p) p.Skip(10).Take(8).ToArray()).ToList()
     End Function
 
     ''' <summary>A fresh offline start: the layout another test left is not restored.</summary>
