@@ -13,9 +13,8 @@ Imports WeifenLuo.WinFormsUI.Docking
 Public Class LayoutTests
 
     Private Shared Function Start() As MainForm
-        File.Delete(Path.Combine(ProgramDir, "LastLayout.lyf"))
         CANProcessorMessages.Instance.m_CANParameters.Clear()
-        Return StartTests.StartOffline()
+        Return StartTests.StartOffline(Fresh:=True)
     End Function
 
     ''' <summary>Calls a method, or reads a property or field, that the main form keeps to itself.</summary>

@@ -276,8 +276,7 @@ Public Class ParametersDashboardTests
     ''' </summary>
     <Fact>
     Public Sub DashboardTabShowsLiveValuesAndIsKeptInTheLayout()
-        File.Delete(Path.Combine(ProgramDir, "LastLayout.lyf"))
-        Dim Main As MainForm = StartTests.StartOffline()
+        Dim Main As MainForm = StartTests.StartOffline(Fresh:=True)
         CANProcessorMessages.Instance.m_CANParameters.Clear()
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Rpm", .MsgID = &H200, .Type = EndianType.LITTLE_ENDIAN, .Len = 16, .Gain = 0.25,
                                                                                  .Max = 8000, .MaxViewable = 8000, .Filter = 1, .Format = "F0", .Unit = "rpm"})

@@ -41,12 +41,6 @@ Public Class ProductionToolsTests
         Return Analyser.Packets().Where(Function(p) p(0) = &HCF AndAlso StandInAnalyser.Sum(p.Take(18)) = p(18) AndAlso BitConverter.ToInt32(p, 6) = ID).Select(Function(p) p.Skip(10).Take(8).ToArray()).ToList()
     End Function
 
-    ''' <summary>A fresh offline start: the layout another test left is not restored.</summary>
-    Private Shared Function Start() As MainForm
-        File.Delete(Path.Combine(ProgramDir, "LastLayout.lyf"))
-        Return StartTests.StartOffline()
-    End Function
-
     Private Shared Function Connected(ByVal Analyser As StandInAnalyser) As StandInAnalyser
         Analyser.Connect(CANWrapper.enumBaud.BAUD_500k)
         Return Analyser
@@ -81,7 +75,7 @@ Public Class ProductionToolsTests
     ''' </summary>
     <Fact>
     Public Sub WasteGateControllerShowsTheUnitAndSendsEdits()
-        Dim Main As MainForm = Start()
+        Dim Main As MainForm = StartTests.StartOffline(Fresh:=True)
         Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
             Dim Wgc As New BoostControlSetup
             Wgc.Show(Main.MainDock, DockState.Document)
@@ -126,7 +120,7 @@ Public Class ProductionToolsTests
 
     <Fact>
     Public Sub ApsConfigurationShowsTheUnitsReadings()
-        Dim Main As MainForm = Start()
+        Dim Main As MainForm = StartTests.StartOffline(Fresh:=True)
         Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
             Dim Aps As New APSConfig
             AddHandler CANWrapper.Instance.CANMessageRcvd, AddressOf Aps.NewCANData
@@ -144,7 +138,7 @@ Public Class ProductionToolsTests
     ''' <summary>Only dashes (type 1) are listed; Configure opens a calibration window connecting to it.</summary>
     <Fact>
     Public Sub DashConfigurationListsDashesAndConnectsToOne()
-        Dim Main As MainForm = Start()
+        Dim Main As MainForm = StartTests.StartOffline(Fresh:=True)
         Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
             Dim Dash As New DashSetup
             Dash.Show(Main.MainDock, DockState.Document)
@@ -174,7 +168,7 @@ Public Class ProductionToolsTests
     <Fact>
     Public Sub ApsProductionTestKeepsItsOptionsAndLogsARun()
         Dim LogDir As String = Path.Combine(Path.GetTempPath(), "aps-" & Guid.NewGuid().ToString("N"))
-        Dim Main As MainForm = Start()
+        Dim Main As MainForm = StartTests.StartOffline(Fresh:=True)
         Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
             Dim First As New APSProdTest
             First.Show(Main.MainDock, DockState.Document)
@@ -244,7 +238,7 @@ Public Class ProductionToolsTests
         Assert.Equal({"Feedback", "0x300", "16", "16", "1", "False", "False", "", "F0", "Feedback"}, Rows.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
         Setup.Close()
 
-        Dim Main As MainForm = Start()
+        Dim Main As MainForm = StartTests.StartOffline(Fresh:=True)
         Using Analyser As StandInAnalyser = Connected(New StandInAnalyser())
             Dim Sign As New Signoff
             Sign.Show(Main.MainDock, DockState.Document)

@@ -10,7 +10,8 @@ Public Class StartTests
     End Function
 
     ''' <summary>Starts MainForm as My.Application does, with no analyser: it asks to run offline.</summary>
-    Friend Shared Function StartOffline() As MainForm
+    Friend Shared Function StartOffline(Optional ByVal Fresh As Boolean = False) As MainForm
+        If Fresh Then File.Delete(Path.Combine(ProgramDir, "LastLayout.lyf")) ' the layout another test left is not restored
         Dim Main As MainForm = DefaultMainForm()
         Using Answer(DialogResult.Yes)
             Main.Show()
