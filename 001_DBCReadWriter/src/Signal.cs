@@ -1,5 +1,6 @@
 using Microsoft.VisualBasic.CompilerServices;
 using System;
+using System.Globalization;
 using System.Reflection;
 using ZalviRio;
 
@@ -109,8 +110,8 @@ namespace DBC_ReadWriter
                 }
 
                 // A big endian start bit is turned around within its byte, so 15 becomes 8 and 7
-                // becomes 0; a start bit of 0 is left as it is.
-                if (m_BigEndian && m_StartBit != 0)
+                // becomes 0; a start bit of 0 becomes 7.
+                if (m_BigEndian)
                 {
                     int qoutient = m_StartBit / 8;
                     int remainder = m_StartBit % 8;
@@ -121,21 +122,21 @@ namespace DBC_ReadWriter
 
                 string[] DSplit = parts[5].Split(',');
                 // A value that does not parse leaves gain, offset, min or max at zero.
-                if (Double.TryParse(DSplit[0].Replace("(", ""), out double result3))
+                if (Double.TryParse(DSplit[0].Replace("(", ""), NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out double result3))
                 {
                     m_Gain = result3;
                 }
-                if (Double.TryParse(DSplit[1].Replace(")", ""), out double result4))
+                if (Double.TryParse(DSplit[1].Replace(")", ""), NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out double result4))
                 {
                     m_Offset = result4;
                 }
 
                 string[] ESplit = parts[6].Split('|');
-                if (Double.TryParse(ESplit[0].Replace("[", ""), out double result5))
+                if (Double.TryParse(ESplit[0].Replace("[", ""), NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out double result5))
                 {
                     m_Min = result5;
                 }
-                if (Double.TryParse(ESplit[1].Replace("]", ""), out double result6))
+                if (Double.TryParse(ESplit[1].Replace("]", ""), NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out double result6))
                 {
                     m_Max = result6;
                 }
