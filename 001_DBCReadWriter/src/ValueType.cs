@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Reflection;
-using System.Text;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using ZalviRio;
@@ -55,7 +54,7 @@ namespace DBC_ReadWriter
                 string[] temp = Strings.Split(ValueTableString, " ");
                 // The line is only parsed if the second word is an integer id; otherwise the
                 // object is left with no name and an empty table.
-                if (int.TryParse(temp[1], out int canId))
+                if (uint.TryParse(temp[1], out uint canId))
                 {
                     m_MsgID = temp[1].Replace(" ", "");
                 }
@@ -66,13 +65,13 @@ namespace DBC_ReadWriter
                 m_Name = temp[2].Replace(" ", "");
 
                 // Parse value table
-                byte[] Bytes = Encoding.Default.GetBytes(ValueTableString);
+                char[] Chars = ValueTableString.ToCharArray();
                 int firstPos = 0;
                 int lastPos = 0;
                 int SpaceCount = 0;
-                for (int j = 0; j < Bytes.Length; j++)
+                for (int j = 0; j < Chars.Length; j++)
                 {
-                    if (Bytes[j] == 32)
+                    if (Chars[j] == 32)
                         SpaceCount++;
 
                     // The table entries begin at the third space, after the keyword, id and name.
@@ -90,26 +89,26 @@ namespace DBC_ReadWriter
                 while (foundItem)
                 {
                     foundItem = false;
-                    for (int k = firstPos + 1; k < Bytes.Length; k++)
+                    for (int k = firstPos + 1; k < Chars.Length; k++)
                     {
-                        if (Bytes[k] == 32)
+                        if (Chars[k] == 32)
                         {
                             lastPos = k;
                             break;
                         }
                     }
 
-                    for (int l = lastPos + 1; l < Bytes.Length && !foundItem; l++)
+                    for (int l = lastPos + 1; l < Chars.Length && !foundItem; l++)
                     {
-                        if (Bytes[l] == 34)
+                        if (Chars[l] == 34)
                         {
                             int firstStrPos = l + 1;
                             l++;
                             // A semicolon before the closing quote ends the search, so a
                             // description holding a semicolon is not read.
-                            while (!(Bytes[l] == 59))
+                            while (!(Chars[l] == 59))
                             {
-                                if (Bytes[l] == 34)
+                                if (Chars[l] == 34)
                                 {
                                     int lastStrPos = l;
 
