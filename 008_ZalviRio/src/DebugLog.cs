@@ -54,13 +54,17 @@ namespace ZalviRio
         {
             try
             {
+                if (!Directory.Exists(sDebugFileDirectory)) Directory.CreateDirectory(sDebugFileDirectory);
                 m_sDebugFileDirectory = sDebugFileDirectory;
                 m_sDebugFileName = sDebugFileName;
-                if (!Directory.Exists(m_sDebugFileDirectory)) Directory.CreateDirectory(m_sDebugFileDirectory);
-                // Each call to Setup starts another worker thread.
-                thread_DoWork_ProcessEventLogs = new Thread(() => { DoWork_ProcessEventLogs(); });
-                thread_end_ProcessEventLogs = new ManualResetEvent(false);
-                thread_DoWork_ProcessEventLogs.Start();
+                // A worker thread is started only if none is already running.
+                if ((thread_DoWork_ProcessEventLogs == null) || (!thread_DoWork_ProcessEventLogs.IsAlive))
+                {
+                    thread_DoWork_ProcessEventLogs = new Thread(() => { DoWork_ProcessEventLogs(); });
+                    thread_DoWork_ProcessEventLogs.IsBackground = true;
+                    thread_end_ProcessEventLogs = new ManualResetEvent(false);
+                    thread_DoWork_ProcessEventLogs.Start();
+                }
             }
             catch (Exception)
             {
