@@ -308,6 +308,7 @@ namespace TimeGraphControl
 
             // Remove all Y axes, as we will be adding more
             m_oLightningChart.ViewXY.YAxes.Clear();
+            m_oLightningChart.ViewXY.PointLineSeries.Clear();
 
             // Setup a new Y axis for each series
             foreach (GraphSeriesProperties gsp in m_lstGraphSeries)
@@ -363,19 +364,27 @@ namespace TimeGraphControl
 
             m_oLightningChart.EndUpdate();
 
+            this.MouseMove -= Chart_MouseMove;
             this.MouseMove += Chart_MouseMove;
+            this.MouseDown -= Chart_MouseDown;
             this.MouseDown += Chart_MouseDown;
+            this.MouseUp -= Chart_MouseUp;
             this.MouseUp += Chart_MouseUp;
+            this.MouseWheel -= Chart_MouseWheel;
             this.MouseWheel += Chart_MouseWheel;
 
+            m_oLightningChart.MouseMove -= Chart_MouseMove;
             m_oLightningChart.MouseMove += Chart_MouseMove;
+            m_oLightningChart.MouseDown -= Chart_MouseDown;
             m_oLightningChart.MouseDown += Chart_MouseDown;
+            m_oLightningChart.MouseUp -= Chart_MouseUp;
             m_oLightningChart.MouseUp += Chart_MouseUp;
+            m_oLightningChart.MouseWheel -= Chart_MouseWheel;
             m_oLightningChart.MouseWheel += Chart_MouseWheel;
 
-            // Each call to CreateGraph adds these handlers again, and Dispose removes only one
-            // copy. Calling CreateGraph again through GraphSeriesString therefore makes each
-            // message and mouse event reach the handlers more than once.
+            // Handlers from an earlier call to CreateGraph are removed before being added again,
+            // so each handler is attached once and Dispose removes it.
+            CANWrapper.Instance().CANMessageRcvd -= new CANWrapper.CANMessageRcvdEventHandler(NewCANData);
             CANWrapper.Instance().CANMessageRcvd += new CANWrapper.CANMessageRcvdEventHandler(NewCANData);
             UpdateTimer.Interval = 100;
             UpdateTimer.Enabled = true;      
@@ -461,7 +470,13 @@ namespace TimeGraphControl
             {
                 // The axes are matched to series by position, so YAxes must be in the same order
                 // as m_lstGraphSeries, as CreateGraph builds them. CANParameter is still null for
-                // a series whose name was not found, and that series throws here.
+                // a series whose name was not found, and that series is skipped here.
+                if (gsp.CANParameter == null)
+                {
+                    i++;
+                    continue;
+                }
+
                 if (m_oLightningChart.ViewXY.YAxes[i].Minimum != gsp.CANParameter.MinViewable)
                     blnUpdate = true;
 
@@ -494,6 +509,11 @@ namespace TimeGraphControl
             int i = 0;
             foreach (TimeGraph.GraphSeriesProperties gsp in m_lstGraphSeries)
             {
+                if (gsp.CANParameter == null)
+                {
+                    i++;
+                    continue;
+                }
                 m_oLightningChart.ViewXY.YAxes[i].SetRange(gsp.CANParameter.MinViewable, gsp.CANParameter.MaxViewable);
                 m_oLightningChart.ViewXY.YAxes[i].Title.Text = gsp.Name + (gsp.CANParameter.Unit != "" ? " (" + gsp.CANParameter.Unit + ")" : "");
                 i++;
@@ -545,7 +565,7 @@ namespace TimeGraphControl
                         {
                             gpPrevPoint = new GraphPoint();
                             gpPrevPoint.Value_X = dblXValue;
-                            gpPrevPoint.Value_Y = gsp.LastValueY;
+                            gpPrevPoint.Value_Y = (gsp.LastValueY >= gsp.CANParameter.MinViewable && gsp.LastValueY <= gsp.CANParameter.MaxViewable) ? gsp.LastValueY : double.NaN;
                         }
 
                         gpNewPoint.Value_X = dblXValue;
@@ -587,6 +607,8 @@ namespace TimeGraphControl
 
         private AxisX m_XAxis;
 
+        private Dictionary<GraphSeriesProperties, Band> m_dictActiveBands = new Dictionary<GraphSeriesProperties, Band>();
+
         private void UpdateTimer_Tick(object sender, EventArgs e)
         {
             if (m_oLightningChart != null)
@@ -625,7 +647,8 @@ namespace TimeGraphControl
                             else if (gsp.PlottingStarted)
                             {
                                 // When no message has arrived for more than 100 ms, the last value
-                                // is repeated 0.1 s after the last X. This keeps the trace moving
+                                // (or a break if it was outside the viewable range) is repeated
+                                // 0.1 s after the last X. This keeps the trace moving
                                 // with the scrolling axis. Example: LastValueX 12.3 gives a filler
                                 // point at 12.4 on each quiet tick.
                                 gsp.TimeSincePointAdded += UpdateTimer.Interval;
@@ -637,7 +660,7 @@ namespace TimeGraphControl
 
                                     seriesPoints = new SeriesPoint[1];
                                     seriesPoints[0].X = dblCalculatedXValue;
-                                    seriesPoints[0].Y = gsp.LastValueY;
+                                    seriesPoints[0].Y = (gsp.LastValueY >= gsp.CANParameter.MinViewable && gsp.LastValueY <= gsp.CANParameter.MaxViewable) ? gsp.LastValueY : double.NaN;
 
                                     gsp.LastValueX = dblCalculatedXValue;
                                     gsp.LastValueY = gsp.LastValueY + 0;
@@ -647,15 +670,15 @@ namespace TimeGraphControl
                                 }
                             }
                             // Active plot band
+                            Band gspBand;
                             if (gsp.IsActiveChanged)
                             {
                                 gsp.IsActiveChanged = false;
                                 if (!gsp.IsActive)
                                 {
-                                    // Bands are linked to series only through the order in
-                                    // ViewXY.Bands. The code always extends the last band added,
-                                    // so when several series are inactive at the same time, only
-                                    // the most recently opened band grows.
+                                    // Each series keeps a reference to its own latest band, so
+                                    // when several series are inactive at the same time, each
+                                    // series extends only its own band.
                                     Band conveyorOffAxisYBand = new Band(m_oLightningChart.ViewXY, m_oLightningChart.ViewXY.XAxes[0], m_oLightningChart.ViewXY.YAxes[iSeriesCount]);
                                     conveyorOffAxisYBand.Behind = true;
                                     conveyorOffAxisYBand.Binding = AxisBinding.XAxis;
@@ -672,18 +695,17 @@ namespace TimeGraphControl
                                     conveyorOffAxisYBand.ShowInLegendBox = false;
                                     conveyorOffAxisYBand.MouseInteraction = false;
                                     m_oLightningChart.ViewXY.Bands.Add(conveyorOffAxisYBand);
+                                    m_dictActiveBands[gsp] = conveyorOffAxisYBand;
                                 }
-                                else if (m_oLightningChart.ViewXY.Bands.Count > 0)
+                                else if (m_dictActiveBands.TryGetValue(gsp, out gspBand))
                                 {
-                                    int iLastBandIndex = m_oLightningChart.ViewXY.Bands.Count - 1;
-                                    m_oLightningChart.ViewXY.Bands[iLastBandIndex].ValueEnd = gsp.LastValueX;
+                                    gspBand.ValueEnd = gsp.LastValueX;
                                 }
                             }
 
-                            if (!gsp.IsActive && m_oLightningChart.ViewXY.Bands.Count > 0)
+                            if (!gsp.IsActive && m_dictActiveBands.TryGetValue(gsp, out gspBand))
                             {
-                                int iLastBandIndex = m_oLightningChart.ViewXY.Bands.Count - 1;
-                                m_oLightningChart.ViewXY.Bands[iLastBandIndex].ValueEnd = gsp.LastValueX;
+                                gspBand.ValueEnd = gsp.LastValueX;
                             }
                         }
 

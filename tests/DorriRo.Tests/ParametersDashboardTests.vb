@@ -280,6 +280,7 @@ Public Class ParametersDashboardTests
         CANProcessorMessages.Instance.m_CANParameters.Clear()
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Rpm", .MsgID = &H200, .Type = EndianType.LITTLE_ENDIAN, .Len = 16, .Gain = 0.25,
                                                                                  .Max = 8000, .MaxViewable = 8000, .Filter = 1, .Format = "F0", .Unit = "rpm"})
+        CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Speed", .MsgID = &H201, .Type = EndianType.LITTLE_ENDIAN, .Len = 8, .Gain = 1, .MaxViewable = 255})
         Dim Named = Function(Name As String) OnDialog(Of TabName)(Sub(D)
                                                                       Find(Of TextBox)(D, "NewTabNameTxt").Text = Name
                                                                       Find(Of Button)(D, "OKCmd").PerformClick()
@@ -300,6 +301,7 @@ Public Class ParametersDashboardTests
         Next
         Using OnDialog(Of TabForm_TimeGraphEdit)(Sub(D)
                                                       Find(Of CheckedListBox)(D, "lstParamsChk").SetItemChecked(0, True)
+                                                      Find(Of CheckedListBox)(D, "lstParamsChk").SetItemChecked(1, True)
                                                       Find(Of Button)(D, "OKCmd").PerformClick()
                                                   End Sub)
             Menu("Add Time Graph")
@@ -312,12 +314,18 @@ Public Class ParametersDashboardTests
         Using Analyser As New StandInAnalyser()
             Analyser.Connect(CANWrapper.enumBaud.BAUD_500k)
             Analyser.Send(StandInAnalyser.Heartbeat(1000))
+            Dim Graph As TimeGraphControl.TimeGraph = Tab.Controls.OfType(Of TimeGraphControl.TimeGraph)().Single()
+            Assert.True(PumpUntil(Function()
+                                      Analyser.Send(StandInAnalyser.Frame(&H200, False, &HFF, &HFF))
+                                      Return Graph.GraphSeriesList(0).LastValueY > 8000
+                                  End Function))
             Assert.True(PumpUntil(Function() ' the frame repeats as on a bus: a gauge takes frames once the tab's timer has updated it
                                       Analyser.Send(StandInAnalyser.Frame(&H200, False, &H40, &H1F))
                                       Return Gauges.All(Function(g) g.ValueText = " 2000 rpm")
                                   End Function))
-            Dim Graph As TimeGraphControl.TimeGraph = Tab.Controls.OfType(Of TimeGraphControl.TimeGraph)().Single()
-            Assert.True(PumpUntil(Function() Graph.GraphSeriesList(0).LastValueY = 2000))
+            Dim Points = Find(Of Arction.WinForms.Charting.LightningChartUltimate)(Graph, Graph.GraphTitle).ViewXY.PointLineSeries(0).Points
+            Assert.True(PumpUntil(Function() Graph.GraphSeriesList(0).LastValueY = 2000 AndAlso Points.Any(Function(p) p.Y = 2000)))
+            Assert.DoesNotContain(Points, Function(p) p.Y > 8000) ' a value past the viewable range is drawn as a break
         End Using
 
         CType(Gauges(0).ContextMenuStrip.Items.Find("propertiesToolStripMenuItem", True).Single(), ToolStripMenuItem).PerformClick()
@@ -334,6 +342,7 @@ Public Class ParametersDashboardTests
         Using Named("Engine Data")
             Menu("Rename Tab")
         End Using
+        CANProcessorMessages.Instance.m_CANParameters.Remove(Param("Speed"))
         Main.Close()
         Dim Again As MainForm = StartTests.StartOffline()
         Tab = Again.MainDock.Contents.OfType(Of TabForm)().Single()
@@ -341,6 +350,7 @@ Public Class ParametersDashboardTests
         Assert.Equal({"SimpleTxtCtrl", "SimpleTxtCtrl", "SimpleTxtCtrl", "TimeGraph", "LiveNotes"}, Tab.Controls.Cast(Of Control).Select(Function(c) c.GetType.Name))
         Dim Note As LiveNotes.LiveNotes = Tab.Controls.OfType(Of LiveNotes.LiveNotes)().Single()
         Assert.Equal({"idle check", "60"}, {Note.Notes, Note.Controls(0).Height.ToString()})
+        Assert.True(PumpUntil(Function() Tab.Controls.OfType(Of TimeGraphControl.TimeGraph)().Single().NumActiveParameters = 1)) ' Speed's series is left out
         Menu("Close Tab")
         Assert.Empty(Again.MainDock.Contents.OfType(Of TabForm)())
         Again.Close()
