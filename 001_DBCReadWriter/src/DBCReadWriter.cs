@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Reflection;
 using Microsoft.VisualBasic.CompilerServices;
@@ -160,10 +161,11 @@ namespace DBC_ReadWriter
                         string SignalLine = " SG_ ";
                         SignalLine = SignalLine + this.ParseSigName(signal.SignalName) + " : ";
                         // For big endian signals the start bit is stored as counted from the top
-                        // of its byte; adding 7 is the reverse of the conversion in Signal.
+                        // of its byte; turning it around within its byte again is the reverse of
+                        // the conversion in Signal.
                         if (signal.BigEndian)
                         {
-                            SignalLine = SignalLine + (signal.StartBit + 7).ToString();
+                            SignalLine = SignalLine + (signal.StartBit / 8 * 8 + 7 - signal.StartBit % 8).ToString();
                         }
                         else
                         {
@@ -188,10 +190,10 @@ namespace DBC_ReadWriter
                         {
                             SignalLine = SignalLine + "+ (";
                         }
-                        SignalLine = SignalLine + signal.Gain.ToString() + ",";
-                        SignalLine = SignalLine + signal.Offset.ToString() + ") [";
-                        SignalLine = SignalLine + signal.Min.ToString() + "|";
-                        SignalLine = SignalLine + signal.Max.ToString() + "] \"";
+                        SignalLine = SignalLine + signal.Gain.ToString(CultureInfo.InvariantCulture) + ",";
+                        SignalLine = SignalLine + signal.Offset.ToString(CultureInfo.InvariantCulture) + ") [";
+                        SignalLine = SignalLine + signal.Min.ToString(CultureInfo.InvariantCulture) + "|";
+                        SignalLine = SignalLine + signal.Max.ToString(CultureInfo.InvariantCulture) + "] \"";
                         SignalLine = SignalLine + signal.Unit;
                         // Every signal is written with the sender of its message as its receiver.
                         SignalLine = SignalLine + string.Format("\" {0}", this.ParseSigName(message.Node));

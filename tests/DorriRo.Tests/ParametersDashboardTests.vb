@@ -142,7 +142,8 @@ Public Class ParametersDashboardTests
         Directory.CreateDirectory(Dir)
         File.WriteAllText(Path.Combine(Dir, "in.dbc"), "BO_ 512 Engine: 8 ECU" & vbCrLf &
             " SG_ Rpm : 0|16@1+ (0.25,0) [0|8000] ""rpm"" ECU" & vbCrLf &
-            " SG_ Throttle : 31|16@0+ (0.1,0) [0|100] ""%"" ECU" & vbCrLf & vbCrLf &
+            " SG_ Throttle : 31|16@0+ (0.1,0) [0|100] ""%"" ECU" & vbCrLf &
+            " SG_ Gear : 0|4@0+ (1,0) [0|15] """" ECU" & vbCrLf & vbCrLf &
             "BO_ 2566848513 Body: 8 Body" & vbCrLf &
             " SG_ Temp : 8|8@1- (1,-40) [-40|215] ""degC"" Body" & vbCrLf)
         SaveSetting("ZalvaTia", "Directories", "DBCInpDir", Dir)
@@ -157,7 +158,7 @@ Public Class ParametersDashboardTests
         Dim Params = Function() String.Join(";", CANProcessorMessages.Instance.m_CANParameters.OrderBy(Function(p) p.Name).Select(
             Function(p) String.Join(",", p.Name, p.MsgID, p.ExtenedID, p.Position, p.Len, p.Type, p.Signed, p.Gain, p.Offset, p.Min, p.Max, p.Unit)))
         Click("tsImpDBC", "in.dbc")
-        Assert.Equal("Rpm,512,False,0,16,LITTLE_ENDIAN,False,0.25,0,0,8000,rpm;Temp,419364865,True,8,8,LITTLE_ENDIAN,True,1,-40,-40,215,degC;" &
+        Assert.Equal("Gear,512,False,7,4,BIG_ENDIAN,False,1,0,0,15,;Rpm,512,False,0,16,LITTLE_ENDIAN,False,0.25,0,0,8000,rpm;Temp,419364865,True,8,8,LITTLE_ENDIAN,True,1,-40,-40,215,degC;" &
                      "Throttle,512,False,24,16,BIG_ENDIAN,False,0.1,0,0,100,%", Params())
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Coolant", .MsgID = &H100, .Type = EndianType.LITTLE_ENDIAN, .Len = 8, .Gain = 1, .Max = 255, .Unit = "C"})
         Dim Before As String = Params()
