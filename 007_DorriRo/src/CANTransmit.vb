@@ -292,8 +292,9 @@ Public Class CANTransmit
     End Sub
 
     Private Sub ListView_ItemUpdated(ByVal sender As Object, ByVal e As EventArgs)
-        ' The list also raises ItemUpdated with a combo box editor as sender (ConfigReader.6.vb reads
-        ' that), which matches no row here; the row's own ItemUpdated follows it.
+        ' The list also raises ItemUpdated with a combo box editor as sender
+        ' (ConfigReader.InputSources.vb reads that), which matches no row here; the row's own
+        ' ItemUpdated follows it.
         Dim oUpdatedListViewItem As ExListBox.EXControls.EXListViewItem = TryCast(sender, ExListBox.EXControls.EXListViewItem)
         Try
             For ix As Integer = 0 To CANTransmitExlv.Items.Count - 1
