@@ -108,8 +108,7 @@ namespace DBC_ReadWriter
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception exception2 = ex;
-                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, exception2);
+                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex);
                 throw;
             }
         }
@@ -205,11 +204,10 @@ namespace DBC_ReadWriter
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception exception2 = ex;
-                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, exception2);
+                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex);
                 // Throwing the caught exception again resets its stack trace, unlike the plain
                 // rethrow in ReadDBC.
-                throw exception2;
+                throw ex;
             }
         }
 
@@ -219,7 +217,7 @@ namespace DBC_ReadWriter
             // The keyword is the text before the first space, lowercased, so "BO_" and "bo_" match
             // the same case.
             string DBCtype = DBCLine.Split(' ')[0].ToLower();
-            switch (DBCtype ?? "")
+            switch (DBCtype)
             {
                 case "version":
                     m_Version = DBCLine.Split(' ')[1].Replace("\"", "").Replace(" ", "");
@@ -313,7 +311,6 @@ namespace DBC_ReadWriter
                 case "val_":
                     ValueType newValueType = new ValueType(DBCLine);
                     m_valueTypes.Add(newValueType);
-                    newValueType = null;
                     break;
 
 

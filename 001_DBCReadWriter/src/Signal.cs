@@ -144,8 +144,7 @@ namespace DBC_ReadWriter
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception exception = ex;
-                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, exception);
+                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex);
                 ProjectData.ClearProjectError();
             }
         }

@@ -118,7 +118,6 @@ namespace DBC_ReadWriter
                                     newItem.Value = ValueTableString.Substring(firstPos, (lastPos - firstPos));
                                     newItem.Description = ValueTableString.Substring(firstStrPos, lastStrPos - firstStrPos);
                                     m_ValTable.Add(newItem);
-                                    newItem = new ValTable_t();
 
                                     // The next entry is searched for just after the closing quote.
                                     firstPos = lastStrPos + 1;
@@ -135,9 +134,8 @@ namespace DBC_ReadWriter
             catch (Exception ex2)
             {
                 ProjectData.SetProjectError(ex2);
-                Exception exception2 = ex2;
-                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, exception2);
-                throw exception2;
+                DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex2);
+                throw ex2;
             }
         }
     }
