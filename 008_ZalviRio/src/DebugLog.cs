@@ -159,7 +159,7 @@ namespace ZalviRio
                     thread_end_ProcessEventLogs = null;
                     thread_DoWork_ProcessEventLogs = null;
                 }
-                if (m_oDebugEventLogQueue != null) m_oDebugEventLogQueue = null;
+                m_oDebugEventLogQueue = null;
                 // Later callers of Instance get a fresh log rather than this emptied one.
                 lock (m_oDebugLogObjectLock) { if (m_oDebugLogInstance == this) m_oDebugLogInstance = null; }
             }
@@ -200,8 +200,8 @@ namespace ZalviRio
                     // need debug symbols; without them the line is 0.
                     var line = st.GetFrame(st.FrameCount - 1).GetFileLineNumber();
                     var Method = st.GetFrame(st.FrameCount - 1).GetMethod().Name;
-                    var Found = Path.GetFileName(st.GetFrame(st.FrameCount - 1).GetFileName());
-                    LogEvent(Application, Found, String.Format("Exception: {0} (Method:{1} Line:{2})", ex.Message, Method, line), enumDebugEventType.Error);
+                    var FileName = Path.GetFileName(st.GetFrame(st.FrameCount - 1).GetFileName());
+                    LogEvent(Application, FileName, String.Format("Exception: {0} (Method:{1} Line:{2})", ex.Message, Method, line), enumDebugEventType.Error);
                 }
             }
             catch (Exception)

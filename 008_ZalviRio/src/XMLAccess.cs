@@ -108,14 +108,14 @@ namespace ZalviRio
 
             try
             {
-                XmlTextWriter xmlNodeVSTWriter = new XmlTextWriter(strFilename, Encoding.UTF8);
-                xmlNodeVSTWriter.Formatting = Formatting.Indented;
-                xmlNodeVSTWriter.WriteStartDocument();
-                xmlNodeVSTWriter.WriteStartElement(m_sDocumentElementName);
-                xmlNodeVSTWriter.WriteEndElement();
-                xmlNodeVSTWriter.WriteEndDocument();
-                xmlNodeVSTWriter.Flush();
-                xmlNodeVSTWriter.Close();
+                XmlTextWriter xmlWriter = new XmlTextWriter(strFilename, Encoding.UTF8);
+                xmlWriter.Formatting = Formatting.Indented;
+                xmlWriter.WriteStartDocument();
+                xmlWriter.WriteStartElement(m_sDocumentElementName);
+                xmlWriter.WriteEndElement();
+                xmlWriter.WriteEndDocument();
+                xmlWriter.Flush();
+                xmlWriter.Close();
             }
             catch (IOException e)
             {
@@ -177,7 +177,7 @@ namespace ZalviRio
                     XmlElement xmlElement = xmlDoc.DocumentElement;
                     XmlAttribute xmlAttr = null;
                     // Older files may lack the flag, so it is created on first access.
-                    xmlAttr = (XmlAttribute)xmlElement.Attributes["AllowAccess"];
+                    xmlAttr = xmlElement.Attributes["AllowAccess"];
                     if (xmlAttr == null){
                         xmlAttr = xmlDoc.CreateAttribute("AllowAccess");
                         xmlElement.SetAttributeNode(xmlAttr);
@@ -231,7 +231,7 @@ namespace ZalviRio
 
                         XmlElement xmlElement = xmlDoc.DocumentElement;
                         XmlAttribute xmlAttr = null;
-                        xmlAttr = (XmlAttribute)xmlElement.Attributes["AllowAccess"];
+                        xmlAttr = xmlElement.Attributes["AllowAccess"];
                         if (xmlAttr != null){
                             // A value other than "True" or "False" throws FormatException, which
                             // is rethrown after the lock is released.
@@ -463,8 +463,7 @@ namespace ZalviRio
                         xmlSelectedNode = xmlDocRoot.SelectSingleNode(sSelectLocation);
                         if (xmlSelectedNode == null)
                         {
-                            string sValue = sLocationParts[i1];
-                            XmlElement xmlNewNode = oXmlDoc.CreateElement(sValue);
+                            XmlElement xmlNewNode = oXmlDoc.CreateElement(sLocationParts[i1]);
                             xmlCurrentNode.AppendChild(xmlNewNode);
                             xmlCurrentNode = xmlNewNode;                          
                         }
@@ -664,8 +663,7 @@ namespace ZalviRio
                         xmlSelectedNode = xmlDocRoot.SelectSingleNode(sSelectLocation);
                         if (xmlSelectedNode == null)
                         {
-                            string sValue = sLocationParts[i1];
-                            XmlElement xmlNewNode = oXmlDoc.CreateElement(sValue);
+                            XmlElement xmlNewNode = oXmlDoc.CreateElement(sLocationParts[i1]);
                             xmlCurrentNode.AppendChild(xmlNewNode);
                             xmlCurrentNode = xmlNewNode;
                         }
