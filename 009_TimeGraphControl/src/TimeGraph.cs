@@ -340,13 +340,13 @@ namespace TimeGraphControl
 
                 // PointLineSeries
                 PointLineSeries pointLineSeries1;
-                pointLineSeries1 = new PointLineSeries(m_oLightningChart.ViewXY, m_XAxis, axisY); ;
+                pointLineSeries1 = new PointLineSeries(m_oLightningChart.ViewXY, m_XAxis, axisY);
                 pointLineSeries1.DataBreaking.Enabled = true;
                 pointLineSeries1.DataBreaking.Value = double.NaN;
 
                 pointLineSeries1.LineStyle.Color = Color.FromArgb(255, 65, 196, 220);
                 pointLineSeries1.LineStyle.AntiAliasing = LineAntialias.Normal;
-                pointLineSeries1.LineStyle.Width = Convert.ToSingle(1);
+                pointLineSeries1.LineStyle.Width = 1f;
                 pointLineSeries1.MouseInteraction = false;
                 
                 m_oLightningChart.ViewXY.PointLineSeries.Add(pointLineSeries1);
@@ -663,7 +663,6 @@ namespace TimeGraphControl
                                     seriesPoints[0].Y = (gsp.LastValueY >= gsp.CANParameter.MinViewable && gsp.LastValueY <= gsp.CANParameter.MaxViewable) ? gsp.LastValueY : double.NaN;
 
                                     gsp.LastValueX = dblCalculatedXValue;
-                                    gsp.LastValueY = gsp.LastValueY + 0;
 
                                     if (dblCalculatedXValue > m_dblLastPointValue)
                                         m_dblLastPointValue = dblCalculatedXValue;
@@ -679,23 +678,23 @@ namespace TimeGraphControl
                                     // Each series keeps a reference to its own latest band, so
                                     // when several series are inactive at the same time, each
                                     // series extends only its own band.
-                                    Band conveyorOffAxisYBand = new Band(m_oLightningChart.ViewXY, m_oLightningChart.ViewXY.XAxes[0], m_oLightningChart.ViewXY.YAxes[iSeriesCount]);
-                                    conveyorOffAxisYBand.Behind = true;
-                                    conveyorOffAxisYBand.Binding = AxisBinding.XAxis;
-                                    conveyorOffAxisYBand.Fill.Color = Color.FromArgb(100, Color.Red);
-                                    conveyorOffAxisYBand.Fill.GradientColor = ChartTools.CalcGradient(conveyorOffAxisYBand.Fill.Color, Color.FromArgb(100, Color.Black), 30);
-                                    conveyorOffAxisYBand.Fill.GradientDirection = 0;
+                                    Band inactiveBand = new Band(m_oLightningChart.ViewXY, m_oLightningChart.ViewXY.XAxes[0], m_oLightningChart.ViewXY.YAxes[iSeriesCount]);
+                                    inactiveBand.Behind = true;
+                                    inactiveBand.Binding = AxisBinding.XAxis;
+                                    inactiveBand.Fill.Color = Color.FromArgb(100, Color.Red);
+                                    inactiveBand.Fill.GradientColor = ChartTools.CalcGradient(inactiveBand.Fill.Color, Color.FromArgb(100, Color.Black), 30);
+                                    inactiveBand.Fill.GradientDirection = 0;
                                     // The band starts with zero width at the last X. Each later
                                     // tick stretches ValueEnd while the series stays inactive, and
                                     // the closing tick sets it one final time when the series
                                     // becomes active again.
-                                    conveyorOffAxisYBand.ValueBegin = gsp.LastValueX;
-                                    conveyorOffAxisYBand.ValueEnd = gsp.LastValueX;
-                                    conveyorOffAxisYBand.Title.Visible = false;
-                                    conveyorOffAxisYBand.ShowInLegendBox = false;
-                                    conveyorOffAxisYBand.MouseInteraction = false;
-                                    m_oLightningChart.ViewXY.Bands.Add(conveyorOffAxisYBand);
-                                    m_dictActiveBands[gsp] = conveyorOffAxisYBand;
+                                    inactiveBand.ValueBegin = gsp.LastValueX;
+                                    inactiveBand.ValueEnd = gsp.LastValueX;
+                                    inactiveBand.Title.Visible = false;
+                                    inactiveBand.ShowInLegendBox = false;
+                                    inactiveBand.MouseInteraction = false;
+                                    m_oLightningChart.ViewXY.Bands.Add(inactiveBand);
+                                    m_dictActiveBands[gsp] = inactiveBand;
                                 }
                                 else if (m_dictActiveBands.TryGetValue(gsp, out gspBand))
                                 {
@@ -967,8 +966,6 @@ namespace TimeGraphControl
 
             int iTmpLeft = this.Left + iX;
             int iTmpTop = this.Top + iY;
-            int iTmpWidth = this.Width;
-            int iTmpHeight = this.Height;
 
             if (iTmpLeft < 0 - ParentForm.HorizontalScroll.Value)
                 iTmpLeft = 0 - ParentForm.HorizontalScroll.Value;
