@@ -402,7 +402,6 @@ Partial Public Class SimpleTxtCtrl
             While m_oQueueCANMessagesRecieved.Count > 0
                 'Process all of the recieved messages
 
-                Canmsg = New CalnoLin.iFaceCANMsg
                 If m_oQueueCANMessagesRecieved.TryDequeue(Canmsg) Then
                     ' m_oCanParameter is always set here, because NewCANData only enqueues once
                     ' UpdateControl has assigned it.
@@ -960,7 +959,7 @@ Partial Public Class SimpleTxtCtrl
 #End Region
 
     ''' <summary>
-    ''' Rounded frame with 10 pixel corner radius. BorderRect reaches Width and Height for the fill
+    ''' Rounded frame with 10 pixel corner radius. RegionPath reaches Width and Height for the fill
     ''' and Region. The outline path ends one pixel in, so its right and bottom edges are not
     ''' clipped by that Region. In text and bar styles the whole background shows the error colour
     ''' when out of range.
@@ -969,38 +968,38 @@ Partial Public Class SimpleTxtCtrl
         ' Draws the whole control frame
         ' as gradient rectangle.
         Try
-            Dim BorderRect As New Drawing2D.GraphicsPath
-            Dim ControlRegion As New Drawing2D.GraphicsPath
-            BorderRect.StartFigure()
-            BorderRect.AddArc(0, 0, 20, 20, 180, 90)
-            BorderRect.AddLine(GRID_SIZE, 0, (ClientRectangle.Width - GRID_SIZE), 0)
-            BorderRect.AddArc((ClientRectangle.Width - 20) - 1, 0, 20, 20, 270, 90)
-            BorderRect.AddLine(ClientRectangle.Width, GRID_SIZE, ClientRectangle.Width, ClientRectangle.Height - GRID_SIZE)
-            BorderRect.AddArc((ClientRectangle.Width - 20) - 1, ClientRectangle.Height - 20, 20, 20, 0, 90)
-            BorderRect.AddLine(GRID_SIZE, ClientRectangle.Height, (ClientRectangle.Width - GRID_SIZE), ClientRectangle.Height)
-            BorderRect.AddArc(0, ClientRectangle.Height - 20, 20, 20, 90, 90)
-            BorderRect.AddLine(0, GRID_SIZE, 0, ClientRectangle.Height - GRID_SIZE)
-            BorderRect.CloseFigure()
+            Dim RegionPath As New Drawing2D.GraphicsPath
+            Dim OutlinePath As New Drawing2D.GraphicsPath
+            RegionPath.StartFigure()
+            RegionPath.AddArc(0, 0, 20, 20, 180, 90)
+            RegionPath.AddLine(GRID_SIZE, 0, (ClientRectangle.Width - GRID_SIZE), 0)
+            RegionPath.AddArc((ClientRectangle.Width - 20) - 1, 0, 20, 20, 270, 90)
+            RegionPath.AddLine(ClientRectangle.Width, GRID_SIZE, ClientRectangle.Width, ClientRectangle.Height - GRID_SIZE)
+            RegionPath.AddArc((ClientRectangle.Width - 20) - 1, ClientRectangle.Height - 20, 20, 20, 0, 90)
+            RegionPath.AddLine(GRID_SIZE, ClientRectangle.Height, (ClientRectangle.Width - GRID_SIZE), ClientRectangle.Height)
+            RegionPath.AddArc(0, ClientRectangle.Height - 20, 20, 20, 90, 90)
+            RegionPath.AddLine(0, GRID_SIZE, 0, ClientRectangle.Height - GRID_SIZE)
+            RegionPath.CloseFigure()
 
-            ControlRegion.StartFigure()
-            ControlRegion.AddArc(0, 0, 20, 20, 180, 90)
-            ControlRegion.AddLine(GRID_SIZE, 0, (ClientRectangle.Width - GRID_SIZE), 0)
-            ControlRegion.AddArc((ClientRectangle.Width - 20) - 1, 0, 20, 20, 270, 90)
-            ControlRegion.AddLine(ClientRectangle.Width - 1, GRID_SIZE, ClientRectangle.Width - 1, ClientRectangle.Height - GRID_SIZE)
-            ControlRegion.AddArc((ClientRectangle.Width - 20) - 1, (ClientRectangle.Height - 20) - 1, 20, 20, 0, 90)
-            ControlRegion.AddLine(GRID_SIZE, ClientRectangle.Height - 1, (ClientRectangle.Width - GRID_SIZE), ClientRectangle.Height - 1)
-            ControlRegion.AddArc(0, (ClientRectangle.Height - 20) - 1, 20, 20, 90, 90)
-            ControlRegion.AddLine(0, GRID_SIZE, 0, ClientRectangle.Height - GRID_SIZE)
-            ControlRegion.CloseFigure()
+            OutlinePath.StartFigure()
+            OutlinePath.AddArc(0, 0, 20, 20, 180, 90)
+            OutlinePath.AddLine(GRID_SIZE, 0, (ClientRectangle.Width - GRID_SIZE), 0)
+            OutlinePath.AddArc((ClientRectangle.Width - 20) - 1, 0, 20, 20, 270, 90)
+            OutlinePath.AddLine(ClientRectangle.Width - 1, GRID_SIZE, ClientRectangle.Width - 1, ClientRectangle.Height - GRID_SIZE)
+            OutlinePath.AddArc((ClientRectangle.Width - 20) - 1, (ClientRectangle.Height - 20) - 1, 20, 20, 0, 90)
+            OutlinePath.AddLine(GRID_SIZE, ClientRectangle.Height - 1, (ClientRectangle.Width - GRID_SIZE), ClientRectangle.Height - 1)
+            OutlinePath.AddArc(0, (ClientRectangle.Height - 20) - 1, 20, 20, 90, 90)
+            OutlinePath.AddLine(0, GRID_SIZE, 0, ClientRectangle.Height - GRID_SIZE)
+            OutlinePath.CloseFigure()
 
             If m_InRange Then
-                grfx.FillPath(New SolidBrush(m_ColourScheme.BackColour), BorderRect)
+                grfx.FillPath(New SolidBrush(m_ColourScheme.BackColour), RegionPath)
             Else
-                grfx.FillPath(New SolidBrush(m_ColourScheme.ErrorColour), BorderRect)
+                grfx.FillPath(New SolidBrush(m_ColourScheme.ErrorColour), RegionPath)
             End If
 
-            grfx.DrawPath(New Pen(Color.Black), ControlRegion)
-            Me.Region = New Region(BorderRect)
+            grfx.DrawPath(New Pen(Color.Black), OutlinePath)
+            Me.Region = New Region(RegionPath)
 
         Catch ex As Exception
             DebugLog.Instance().LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
@@ -1014,40 +1013,40 @@ Partial Public Class SimpleTxtCtrl
     ''' </summary>
     Public Sub SimpleTxtCtrlMouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If Dragging = False Then 'Just determine style of managing
-            If e.Y < 8 AndAlso e.X < 8 Then
+            If e.Y < SIZE_GRIP_MARGIN * 2 AndAlso e.X < SIZE_GRIP_MARGIN * 2 Then
                 Me.Cursor = Cursors.SizeNWSE
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.TOPLEFT
-            ElseIf e.Y < 8 AndAlso e.X > (Me.Width - 8) Then
+            ElseIf e.Y < SIZE_GRIP_MARGIN * 2 AndAlso e.X > (Me.Width - SIZE_GRIP_MARGIN * 2) Then
                 Me.Cursor = Cursors.SizeNESW
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.TOPRIGHT
-            ElseIf e.Y > (Me.Height - 8) AndAlso e.X < 8 Then
+            ElseIf e.Y > (Me.Height - SIZE_GRIP_MARGIN * 2) AndAlso e.X < SIZE_GRIP_MARGIN * 2 Then
                 Me.Cursor = Cursors.SizeNESW
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.BOTTOMLEFT
-            ElseIf e.Y > (Me.Height - 8) AndAlso e.X > (Me.Width - 8) Then
+            ElseIf e.Y > (Me.Height - SIZE_GRIP_MARGIN * 2) AndAlso e.X > (Me.Width - SIZE_GRIP_MARGIN * 2) Then
                 Me.Cursor = Cursors.SizeNWSE
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.BOTTOMRIGHT
-            ElseIf e.X < 4 Then
+            ElseIf e.X < SIZE_GRIP_MARGIN Then
                 Me.Cursor = Cursors.SizeWE
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.LEFT
-            ElseIf e.X > (Me.Width - 4) Then
+            ElseIf e.X > (Me.Width - SIZE_GRIP_MARGIN) Then
                 Me.Cursor = Cursors.SizeWE
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.RIGHT
-            ElseIf e.Y < 4 Then
+            ElseIf e.Y < SIZE_GRIP_MARGIN Then
                 Me.Cursor = Cursors.SizeNS
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.TOP
-            ElseIf e.Y > (Me.Height - 4) Then
+            ElseIf e.Y > (Me.Height - SIZE_GRIP_MARGIN) Then
                 Me.Cursor = Cursors.SizeNS
                 CtrlSizeMove = SizeMove.SIZE
                 CtrlSizePoints = SizePoints.BOTTOM
-            ElseIf (e.X > 4 AndAlso e.X < (Me.Width - 4)) _
-                    And (e.Y > 4 AndAlso e.Y < (Me.Height - 4)) Then
+            ElseIf (e.X > SIZE_GRIP_MARGIN AndAlso e.X < (Me.Width - SIZE_GRIP_MARGIN)) _
+                    And (e.Y > SIZE_GRIP_MARGIN AndAlso e.Y < (Me.Height - SIZE_GRIP_MARGIN)) Then
                 Me.Cursor = Cursors.Arrow
                 CtrlSizeMove = SizeMove.MOVE
             Else
@@ -1093,8 +1092,6 @@ Partial Public Class SimpleTxtCtrl
         Dim triggerY As Integer = ((e.Y - StartY) \ GRID_SIZE) * GRID_SIZE
         Dim newLeft As Integer = Me.Left + triggerX
         Dim newTop As Integer = Me.Top + triggerY
-        Dim newWidth As Integer = Me.Width
-        Dim newHeight As Integer = Me.Height
 
         ' A negative scroll value marks the form's logical origin, and the control cannot move
         ' past it.
@@ -1271,12 +1268,12 @@ Partial Public Class SimpleTxtCtrl
     Public Sub TextControlToolStripMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
         CtlType = CtrlType.TXT_CTRL
         ' Preset sizes are multiples of GRID_SIZE: 120×30 here, 120×50 for the bar.
-        Me.Size = New System.Drawing.Size(120, (3 * 10))
+        Me.Size = New System.Drawing.Size(120, 3 * GRID_SIZE)
         Me.Invalidate()
     End Sub
     Public Sub BarGraphToolStripMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
         CtlType = CtrlType.BAR_CTRL
-        Me.Size = New System.Drawing.Size(120, (5 * 10))
+        Me.Size = New System.Drawing.Size(120, 5 * GRID_SIZE)
         Me.Invalidate()
     End Sub
     Public Sub DialGaugeToolStripMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
