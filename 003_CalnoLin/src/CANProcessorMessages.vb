@@ -472,8 +472,7 @@ Public Class CANProcessorMessages
         End Function
 
         Public Function CalculateOutputValue(ByVal Data() As Byte) As Double
-            Dim iVal As UInt64 = BitConverter.ToUInt64(Data, 0)
-            Return (CalculateOutputValue(iVal))
+            Return (CalculateOutputValue(BitConverter.ToUInt64(Data, 0)))
         End Function
         Public Function CalculateOutputValue(ByVal Data64 As UInt64) As Double
             Dim dblRetVal As Double = 0
@@ -517,8 +516,7 @@ Public Class CANProcessorMessages
         End Function
 
         Public Function CheckMultiplexState(ByVal Data() As Byte) As Boolean
-            Dim iVal As UInt64 = BitConverter.ToUInt64(Data, 0)
-            Return (CheckMultiplexState(iVal))
+            Return (CheckMultiplexState(BitConverter.ToUInt64(Data, 0)))
         End Function
         Public Function CheckMultiplexState(ByVal Data64 As UInt64) As Boolean
             Dim bRetVal As Boolean = False
@@ -654,9 +652,9 @@ Public Class CANProcessorMessages
 
     Public Function GetCANParameterByName(ByVal CPName As String) As CANParameter
         Try
-            For Each AddCANt As CANParameter In m_CANParameters
-                If AddCANt.Name = CPName Then
-                    Return (AddCANt)
+            For Each CANt As CANParameter In m_CANParameters
+                If CANt.Name = CPName Then
+                    Return (CANt)
                 End If
             Next
             Return Nothing
@@ -851,8 +849,7 @@ Public Class CANProcessorMessages
                 If (BitMask And Tester) <> 0 Then
                     nCount += 1
                 End If
-                Tester = (Tester * 2) - 1
-                Tester = Tester + 1
+                Tester = Tester * 2
             Loop While Tester <= 128
             Return nCount
         Catch ex As Exception

@@ -267,19 +267,19 @@ Public Class CANWrapper
             Dim iFace As New IxbedorCAN()
             'Connect settings hardwired
             Select Case BaudRate
-                Case 2000000
-                    iFace.Connect(ConnectString, 1) 'Set 2mbps baudrate 
-                Case 1000000
-                    iFace.Connect(ConnectString, 3) 'Set 1mbps baudrate 
-                Case 500000
-                    iFace.Connect(ConnectString, 7) 'Set 500kps baudrate 
-                Case 250000
-                    iFace.Connect(ConnectString, 15) 'Set 250kps baudrate
-                Case 125000
-                    iFace.Connect(ConnectString, 31) 'Set 125kps baudrate 
+                Case enumBaud.BAUD_2000k
+                    iFace.Connect(ConnectString, IxbedorPacket.BAUD_RATE_1000.Baud2000K) 'Set 2mbps baudrate 
+                Case enumBaud.BAUD_1000k
+                    iFace.Connect(ConnectString, IxbedorPacket.BAUD_RATE_1000.Baud1000K) 'Set 1mbps baudrate 
+                Case enumBaud.BAUD_500k
+                    iFace.Connect(ConnectString, IxbedorPacket.BAUD_RATE_1000.Baud500K) 'Set 500kps baudrate 
+                Case enumBaud.BAUD_250k
+                    iFace.Connect(ConnectString, IxbedorPacket.BAUD_RATE_1000.Baud250K) 'Set 250kps baudrate
+                Case enumBaud.BAUD_125k
+                    iFace.Connect(ConnectString, IxbedorPacket.BAUD_RATE_1000.Baud125K) 'Set 125kps baudrate 
                 ' Any unlisted rate, e.g. 100000, opens with the same setting as 1000000.
                 Case Else
-                    iFace.Connect(ConnectString, 3) 'set 1mbps baudrate
+                    iFace.Connect(ConnectString, IxbedorPacket.BAUD_RATE_1000.Baud1000K) 'set 1mbps baudrate
             End Select
 
             ' Handlers are attached before the reference is stored and CANConnected is raised,

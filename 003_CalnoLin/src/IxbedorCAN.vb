@@ -226,15 +226,14 @@ Public Class IxbedorCAN
     ''' </summary>
     Private ReadOnly Property FirmwareByte As Byte
         Get
-            Return CType(m_FWMaj << 4, Byte) Or m_FWMin
+            Return (m_FWMaj << 4) Or m_FWMin
         End Get
     End Property
 
     Public ReadOnly Property UpTime As String
         Get
             ' The "hh" format shows hours within a day, so the uptime wraps after 24 hours.
-            Dim _time = TimeSpan.FromMilliseconds(m_MsTimeStamp)
-            Return _time.ToString("hh\:mm\:ss")
+            Return TimeSpan.FromMilliseconds(m_MsTimeStamp).ToString("hh\:mm\:ss")
         End Get
     End Property
 
@@ -499,7 +498,7 @@ Public Class IxbedorCAN
                             m_ThreadRunning = True
                             m_DataProcessThr.Start()
                             m_ListenerThr.Start()
-                            AddHandler RemoteConnection.Instance().Server_DataReceived, AddressOf m_oRemoteConnectionRef_Server_DataReceived
+                            AddHandler RemoteConnection.Instance().Server_DataReceived, AddressOf RemoteConnection_Server_DataReceived
 
                             RaiseEvent CANAnalyserConnected()
 
@@ -532,7 +531,7 @@ Public Class IxbedorCAN
             Dim ftStatus As FTDI.FT_STATUS
 
             m_ThreadRunning = False
-            RemoveHandler RemoteConnection.Instance().Server_DataReceived, AddressOf m_oRemoteConnectionRef_Server_DataReceived
+            RemoveHandler RemoteConnection.Instance().Server_DataReceived, AddressOf RemoteConnection_Server_DataReceived
 
             ' Gives both threads, which sleep about 1 ms per loop, time to see the cleared flag
             ' before the queue and port go away.
@@ -920,7 +919,6 @@ Public Class IxbedorCAN
         ' Heartbeat packet, 19 bytes. Byte 0 is 0xCE, byte 1 the CAN baud code, byte 8 the command
         ' flags, byte 9 the log index, and byte 18 the checksum. All other bytes are zero.
         Dim TxBuff(18) As Byte
-        Array.Clear(TxBuff, 0, 19)
 
         'Start Pkt ID
         TxBuff(0) = &HCE
@@ -1142,7 +1140,6 @@ Public Class IxbedorCAN
                     End SyncLock
 
 
-                    LocalRxBytes = Nothing
                     ftAvail = ftAvail - ftReadBytes
 
                 End While
@@ -1183,8 +1180,6 @@ Public Class IxbedorCAN
                 While DataRxQ.Count
 
                     Dim LocalRxBytes As RxData
-
-                    LocalRxBytes = New RxData
 
                     SyncLock QSyncLock
                         LocalRxBytes = DataRxQ.Dequeue
@@ -1228,7 +1223,7 @@ Public Class IxbedorCAN
                             End If
 
                             Exit For
-L1:
+NextByte:
                             x = x + 1
                             ' Each new search starts by assuming a normal 15-byte packet.
                             LLength = CAN_ANALYSER_PACKET_LEN
@@ -1243,7 +1238,7 @@ FullBuffer:
                         ' lets the parser find the next packet again after noise or a checksum
                         ' failure.
                         If LocalRxBytes.Data(x) <> &HC1 And LocalRxBytes.Data(x) <> &HC2 And LocalRxBytes.Data(x) <> &HDA And LocalRxBytes.Data(x) <> &HDB And LocalRxBytes.Data(x) <> &HDC Then
-                            GoTo L1
+                            GoTo NextByte
                         Else
 
                             If m_LargeTransaction Then
@@ -1292,8 +1287,6 @@ FullBuffer:
 
                     Next
 
-                    LocalRxBytes = Nothing
-
                     Me.m_CANReceiveQueueLength = DataRxQ.Count
 NextData:
                 End While
@@ -1318,21 +1311,21 @@ NextData:
 
 
     Public Sub ConnectRemoteMode()
-        AddHandler RemoteConnection.Instance().Client_DataReceived, AddressOf m_oRemoteConnectionRef_Client_DataReceived
+        AddHandler RemoteConnection.Instance().Client_DataReceived, AddressOf RemoteConnection_Client_DataReceived
     End Sub
 
     Public Sub DisconnectRemoteMode()
-        RemoveHandler RemoteConnection.Instance().Client_DataReceived, AddressOf m_oRemoteConnectionRef_Client_DataReceived
+        RemoveHandler RemoteConnection.Instance().Client_DataReceived, AddressOf RemoteConnection_Client_DataReceived
     End Sub
 
-    Private Sub m_oRemoteConnectionRef_Client_DataReceived(ByVal oData() As Byte, ByVal iDataLength As Integer)
+    Private Sub RemoteConnection_Client_DataReceived(ByVal oData() As Byte, ByVal iDataLength As Integer)
         ' Remote data skips the framing in ProcessThread. Each call must pass one whole packet
         ' with its checksum as the last byte.
         Me.ProcessRxData(oData, iDataLength)
     End Sub
 
     ''' <summary>A viewing copy's packet, sent on to this copy's analyser.</summary>
-    Private Sub m_oRemoteConnectionRef_Server_DataReceived(ByVal oData() As Byte, ByVal iDataLength As Integer)
+    Private Sub RemoteConnection_Server_DataReceived(ByVal oData() As Byte, ByVal iDataLength As Integer)
         Me.SendToCANAnalyser(oData)
     End Sub
 
@@ -1363,7 +1356,7 @@ NextData:
 
                 Case &HC2
 
-                    DropCnt = 0
+                    m_NextSDPacketID = 0
                     m_FWMaj = RxBytes(1)
                     m_FWMin = RxBytes(2)
                     m_TxErr = CType(RxBytes(3), Integer)
@@ -1409,23 +1402,23 @@ NextData:
 
                             Case IxbedorPacket.BAUD_RATE_1000.Baud2000K
 
-                                m_Load = CInt(m_BitCount * 100 \ 2000000)
+                                m_Load = CInt(m_BitCount * 100 \ CANWrapper.enumBaud.BAUD_2000k)
 
                             Case IxbedorPacket.BAUD_RATE_1000.Baud1000K
 
-                                m_Load = CInt(m_BitCount * 100 \ 1000000)
+                                m_Load = CInt(m_BitCount * 100 \ CANWrapper.enumBaud.BAUD_1000k)
 
                             Case IxbedorPacket.BAUD_RATE_1000.Baud500K
 
-                                m_Load = CInt(m_BitCount * 100 \ 500000)
+                                m_Load = CInt(m_BitCount * 100 \ CANWrapper.enumBaud.BAUD_500k)
 
                             Case IxbedorPacket.BAUD_RATE_1000.Baud250K
 
-                                m_Load = CInt(m_BitCount * 100 \ 250000)
+                                m_Load = CInt(m_BitCount * 100 \ CANWrapper.enumBaud.BAUD_250k)
 
                             Case IxbedorPacket.BAUD_RATE_1000.Baud125K
 
-                                m_Load = CInt(m_BitCount * 100 \ 125000)
+                                m_Load = CInt(m_BitCount * 100 \ CANWrapper.enumBaud.BAUD_125k)
 
                         End Select
 
@@ -1554,11 +1547,11 @@ NextData:
                     Dim BytesReceived As Integer = (BitConverter.ToUInt16(RxBytes, 1) And &HFFF0) >> 4
                     Dim PacketID As Integer = BitConverter.ToUInt16(RxBytes, 1) And &HF
                     Dim Progress As Integer
-                    ' DropCnt moves on only when the expected sequence number arrives, and it
-                    ' wraps from 15 back to 0. It is reset by each 0xC2 heartbeat reply.
-                    If DropCnt = PacketID Then
-                        DropCnt += 1
-                        If DropCnt > 15 Then DropCnt = 0
+                    ' m_NextSDPacketID moves on only when the expected sequence number arrives, and
+                    ' it wraps from 15 back to 0. It is reset by each 0xC2 heartbeat reply.
+                    If m_NextSDPacketID = PacketID Then
+                        m_NextSDPacketID += 1
+                        If m_NextSDPacketID > 15 Then m_NextSDPacketID = 0
                     End If
                     m_DownloadedData += BytesReceived
                     DataFile.Write(RxBytes, 3, BytesReceived)
@@ -1592,9 +1585,9 @@ NextData:
                         Dim BytesReceived As Integer = (BitConverter.ToUInt16(RxBytes, 1) And &HFFF0) >> 4
                         Dim PacketID As Integer = BitConverter.ToUInt16(RxBytes, 1) And &HF
                         Dim Progress As Integer
-                        If DropCnt = PacketID Then
-                            DropCnt += 1
-                            If DropCnt > 15 Then DropCnt = 0
+                        If m_NextSDPacketID = PacketID Then
+                            m_NextSDPacketID += 1
+                            If m_NextSDPacketID > 15 Then m_NextSDPacketID = 0
                         End If
                         m_DownloadedData += BytesReceived
                         If (m_DownloadedData <> 0 AndAlso (m_DownloadedData Mod (512 * 20)) = 0) Then
@@ -1614,7 +1607,7 @@ NextData:
 
     End Sub
 
-    Dim DropCnt As Integer
+    Dim m_NextSDPacketID As Integer
     Private Sub MakeCSVFromTempFile()
 
         Dim Line(31) As Byte
@@ -1718,19 +1711,19 @@ NextData:
     End Function
 
     'CAN Analyser To CAN iFace
-    Public Function FromIxbedorCANtoIFace(ByVal IxbedorCAN As IxbedorCAN.CANAnalyserMsg) As iFaceCANMsg
+    Public Function FromIxbedorCANtoIFace(ByVal AnalyserMsg As IxbedorCAN.CANAnalyserMsg) As iFaceCANMsg
 
         Dim iFaceCANMsg As New iFaceCANMsg
 
-        iFaceCANMsg.ID = IxbedorCAN.ID
-        If IxbedorCAN.IsEID Then
+        iFaceCANMsg.ID = AnalyserMsg.ID
+        If AnalyserMsg.IsEID Then
             iFaceCANMsg.MsgType = iFaceCANMsgType.IFACE_CAN_MSG_EXT
         Else
             iFaceCANMsg.MsgType = iFaceCANMsgType.IFACE_CAN_MSG_STD
         End If
 
-        iFaceCANMsg.DataLength = CByte(IxbedorCAN.DataLen)
-        iFaceCANMsg.Data = IxbedorCAN.Data
+        iFaceCANMsg.DataLength = CByte(AnalyserMsg.DataLen)
+        iFaceCANMsg.Data = AnalyserMsg.Data
 
         Return iFaceCANMsg
 

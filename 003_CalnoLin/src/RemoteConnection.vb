@@ -26,9 +26,9 @@ Public Class RemoteConnection
 
     Private Const m_sConnectionType As String = "Remote iFace Connection"
     Private ReadOnly m_sUDPBroadcastAddress As String = My.Settings.UDPBroadcastAddress
-    Private Const m_sUDPPort_BroadcastDevice As Integer = 8000
-    Private Const m_sUDPPort_Connection As Integer = 8001
-    Private Const m_sTCPConnectionPort As Integer = 8003
+    Private Const m_iUDPPort_BroadcastDevice As Integer = 8000
+    Private Const m_iUDPPort_Connection As Integer = 8001
+    Private Const m_iTCPConnectionPort As Integer = 8003
     Private WithEvents m_oRemoteConnectionEnable As RemoteConnectionEnable
 
     Private m_sClientConnectionName As String = ""
@@ -126,8 +126,8 @@ Public Class RemoteConnection
     Private Sub DoWork_UDPListen_BroadCastDevice()
         Try
 
-            Dim oUDPClient As New UdpClient(m_sUDPPort_BroadcastDevice)
-            Dim oIPEndPoint As New IPEndPoint(IPAddress.Any, m_sUDPPort_BroadcastDevice)
+            Dim oUDPClient As New UdpClient(m_iUDPPort_BroadcastDevice)
+            Dim oIPEndPoint As New IPEndPoint(IPAddress.Any, m_iUDPPort_BroadcastDevice)
 
             While m_bEnableThread_BroadcastListen
 
@@ -181,8 +181,8 @@ Public Class RemoteConnection
     Private Sub DoWork_UDPListen_Connection()
         Try
 
-            Dim oUDPClient As New UdpClient(m_sUDPPort_Connection)
-            Dim oIPEndPoint As New IPEndPoint(IPAddress.Any, m_sUDPPort_Connection)
+            Dim oUDPClient As New UdpClient(m_iUDPPort_Connection)
+            Dim oIPEndPoint As New IPEndPoint(IPAddress.Any, m_iUDPPort_Connection)
 
             While m_bEnableThread_ConnectionListen
                 Dim oBuf() As Byte = Nothing
@@ -208,7 +208,7 @@ Public Class RemoteConnection
                             For iTry As Integer = 1 To 10
                                 Try
                                     m_oTCPClient = New TcpClient
-                                    m_oTCPClient.Connect(sClientIPAddress, m_sTCPConnectionPort)
+                                    m_oTCPClient.Connect(sClientIPAddress, m_iTCPConnectionPort)
                                     Exit For
                                 Catch ex As SocketException When iTry < 10
                                     Threading.Thread.Sleep(100)
@@ -258,7 +258,7 @@ Public Class RemoteConnection
     Private Sub SendUDPDeviceBroadcastMessage()
 
         If m_oUDPClient_BroadcastDeviceSend Is Nothing Then
-            m_oUDPClient_BroadcastDeviceSend = New UdpClient(m_sUDPBroadcastAddress, m_sUDPPort_BroadcastDevice)
+            m_oUDPClient_BroadcastDeviceSend = New UdpClient(m_sUDPBroadcastAddress, m_iUDPPort_BroadcastDevice)
             m_oUDPClient_BroadcastDeviceSend.EnableBroadcast = True
         End If
 
@@ -270,7 +270,6 @@ Public Class RemoteConnection
             If sIPAddress Like "*.*.*.*" Then
                 sSendString = String.Format("{0}:{1}:{2}", m_sConnectionType, m_sClientConnectionName, sIPAddress)
                 Dim oBuf() As Byte = System.Text.Encoding.ASCII.GetBytes(sSendString)
-                Dim s As String = System.Text.Encoding.ASCII.GetString(oBuf)
 
                 m_oUDPClient_BroadcastDeviceSend.Send(oBuf, oBuf.Length)
             End If
@@ -280,7 +279,7 @@ Public Class RemoteConnection
     Public Sub SendUDPConnectRequestMessage(ByVal oRemoteDevice As RemoteDevice)
 
         If m_oUDPClient_ConnectionSend Is Nothing Then
-            m_oUDPClient_ConnectionSend = New UdpClient(m_sUDPBroadcastAddress, m_sUDPPort_Connection)
+            m_oUDPClient_ConnectionSend = New UdpClient(m_sUDPBroadcastAddress, m_iUDPPort_Connection)
             m_oUDPClient_ConnectionSend.EnableBroadcast = True
         End If
 
@@ -292,7 +291,6 @@ Public Class RemoteConnection
             If sIPAddress Like "*.*.*.*" Then
                 sSendString = String.Format("{0}:{1}:{2}", oRemoteDevice.ConnectionName, oRemoteDevice.IPAddress, sIPAddress)
                 Dim oBuf() As Byte = System.Text.Encoding.ASCII.GetBytes(sSendString)
-                Dim s As String = System.Text.Encoding.ASCII.GetString(oBuf)
 
                 m_oUDPClient_ConnectionSend.Send(oBuf, oBuf.Length)
             End If
@@ -329,7 +327,7 @@ Public Class RemoteConnection
 
 
             Dim oIPAddress As IPAddress = IPAddress.Parse(sIPAddress)
-            Dim oTCPListener As New TcpListener(oIPAddress, m_sTCPConnectionPort)
+            Dim oTCPListener As New TcpListener(oIPAddress, m_iTCPConnectionPort)
             oTCPListener.Start()
             Dim oTCPClient As TcpClient = oTCPListener.AcceptTcpClient
             Dim oTCPNetworkStream As NetworkStream = oTCPClient.GetStream
