@@ -260,7 +260,6 @@ Public Class ConfigTxt
             Next
             ' Drops the trailing comma added after the last cell.
             strTable = strTable.Substring(0, strTable.Length() - 1)
-            Dim index As Integer = CType(sender, TextBox).Tag
             OnDataChanged(New CfgTxtChangedEventArgs(strTable, ParamName))
             e.Handled = True
         End If
@@ -308,11 +307,7 @@ Public Class ConfigTxt
         ' Draw the background of the ComboBox control for each item.
         e.DrawBackground()
 
-        ' Define the default color of the brush as black.
-        Dim myBrush As Brush = Brushes.Black
-
-        Dim LabelFont = ParamCmb.Font
-        e.Graphics.DrawString(ParamCmb.Items(e.Index).ToString, LabelFont, myBrush, e.Bounds, StringFormat.GenericDefault)
+        e.Graphics.DrawString(ParamCmb.Items(e.Index).ToString, ParamCmb.Font, Brushes.Black, e.Bounds, StringFormat.GenericDefault)
 
         ' If the ComboBox has focus, draw a focus rectangle around the selected item.
         e.DrawFocusRectangle()

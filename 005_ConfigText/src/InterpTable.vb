@@ -94,7 +94,6 @@ Public Class InterpTable
 
             CheckBoxes()
             Invalidate()
-            Exit Property
         End Set
     End Property
 
@@ -130,7 +129,6 @@ Public Class InterpTable
             End If
 
             Invalidate()
-            Exit Property
         End Set
     End Property
 
@@ -146,7 +144,6 @@ Public Class InterpTable
         Set(ByVal value As String(,))
             m_Values = value
             Invalidate()
-            Exit Property
         End Set
     End Property
 
@@ -1445,7 +1442,6 @@ Public Class InterpTable
 
 
             If m_Values(0, 0) = "R" Then
-                chart1.ChartAreas(0).AxisX.Interval = 1
                 MinXValue = 0
                 MaxXValue = chart1.Series(0).Points.Count - 1
             End If
@@ -1520,8 +1516,7 @@ Public Class InterpTable
             End If
 
             ' This path always tags the change as STD, unlike the keyboard edits.
-            Dim LineType As InterpChangedEventArgs.InterpType_t = InterpChangedEventArgs.InterpType_t.STD
-            OnInterpChanged(New InterpChangedEventArgs(m_Values, CtlName, LineType))
+            OnInterpChanged(New InterpChangedEventArgs(m_Values, CtlName, InterpChangedEventArgs.InterpType_t.STD))
             Invalidate()
             CtxMenu.Close()
         End If
@@ -1615,13 +1610,12 @@ Public Class InterpTable
     End Sub
 
     Public Sub PasteToolStripMenuItemClick(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim lt As InterpChangedEventArgs.InterpType_t = InterpChangedEventArgs.InterpType_t.STD
         ' The TypeOf test checks both that data exists under this table's shape name and that it
         ' is a String(,). The array then replaces m_Values whole.
         If TypeOf Clipboard.GetData("Interp," + Me.xDimension.ToString + "," + Me.yDimension.ToString + Me.FullSize.ToString) Is String(,) Then
             m_Values = DirectCast(Clipboard.GetData("Interp," + Me.xDimension.ToString + "," + Me.yDimension.ToString + Me.FullSize.ToString), String(,))
             Invalidate()
-            OnInterpChanged(New InterpChangedEventArgs(m_Values, CtlName, lt))
+            OnInterpChanged(New InterpChangedEventArgs(m_Values, CtlName, InterpChangedEventArgs.InterpType_t.STD))
         Else
             Beep()
         End If
