@@ -77,7 +77,7 @@ Public Class CANOutput
     End Property
     Public Property MessageExtended() As Boolean
         Get
-            Return CType(Microsoft.VisualBasic.IIf((Me.m_CANOuput.IsExt <> 0), True, False), Boolean)
+            Return (Me.m_CANOuput.IsExt <> 0)
         End Get
         Set(ByVal Value As Boolean)
             If Value = True Then
@@ -129,7 +129,7 @@ Public Class CANOutput
     End Property
     Public Property MessageIsBigEndian(ByVal i As Integer) As Boolean
         Get
-            Return CType(Microsoft.VisualBasic.IIf((Me.m_CANOuput.DataVals(i).isBigEndian <> 0), True, False), Boolean)
+            Return (Me.m_CANOuput.DataVals(i).isBigEndian <> 0)
         End Get
         Set(ByVal Value As Boolean)
             If Value = True Then

@@ -394,17 +394,17 @@ Public Module DisplayHelper
 
             Dim strFaultString() As String = Nothing
             Dim i As Integer
-            Dim lineLen As String()
+            Dim lineFields As String()
 
             While DiagCodesFile.EndOfStream <> True
 
                 ' Each line is "code,text"; only the part between the first and second comma is
                 ' kept as the text.
-                lineLen = DiagCodesFile.ReadLine.Split(",")
+                lineFields = DiagCodesFile.ReadLine.Split(",")
                 ' Pads skipped codes so the array index equals the code. Lines "3,Overheat" and
                 ' "5,Stall" give "", "1 (Unknown)", "2 (Unknown)", "Overheat", "4 (Unknown)",
                 ' "Stall". Codes must be strictly ascending for i to meet each one.
-                While i <> CInt(lineLen(0))
+                While i <> CInt(lineFields(0))
                     ReDim Preserve strFaultString(i)
                     If i <> 0 Then
                         strFaultString(i) = String.Format("{0} (Unknown)", i.ToString)
@@ -415,7 +415,7 @@ Public Module DisplayHelper
                 End While
 
                 ReDim Preserve strFaultString(i)
-                strFaultString(strFaultString.Length() - 1) = lineLen(1)
+                strFaultString(strFaultString.Length() - 1) = lineFields(1)
                 i += 1
 
             End While

@@ -169,7 +169,7 @@ Public Class InterpolationTable
 
     Public ReadOnly Property AllowInterpMenu() As Boolean
         Get
-            Return IIf((m_InterpTable.DimensionLen And &H8000) <> 0, True, False)
+            Return (m_InterpTable.DimensionLen And &H8000) <> 0
         End Get
     End Property
 

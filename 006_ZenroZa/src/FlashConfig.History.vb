@@ -213,12 +213,11 @@ Partial Public Class FlashConfig
                     'configs we can use the NVM info not that contained within the device. This allows a config to be transfered using ixbedor telemetry from
                     'on gateway to another.
                     'In this section we are updating the NVM with congif data in the cfg file.
-                    Dim Config As Header_t = CType(Cfg, Header_t)
 
                     'Here we will upate the NVM of the this config to the NVM of the config we are opening
                     'So any custom channels will be changed. This is why we need to make sure packet formats do not change
                     'and therefore block recognition dont change.
-                    m_Hdr = Config
+                    m_Hdr = CType(Cfg, Header_t)
 
 
                 ElseIf ObjType Is GetType(CANInput) Then

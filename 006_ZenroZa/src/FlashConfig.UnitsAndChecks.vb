@@ -119,10 +119,6 @@ Partial Public Class FlashConfig
     ''' call it, and function tests never do.
     ''' </summary>
     Public Function UpdateConfigurableFromName(Value As String, Name As String) As String
-        For Each r As Configureable8Bit In m_Confs8bit
-            If r.Name = Name Then
-            End If
-        Next
         For Each r As Configureable16Bit In m_Confs16bit
             If r.Name = Name Then
                 If (r.UpdateValue(Value)) Then
@@ -137,10 +133,6 @@ Partial Public Class FlashConfig
                     UpdateConfig(True)
                 End If
                 Return r.Value
-            End If
-        Next
-        For Each r As ConfigureableFloat In m_ConfsFloat
-            If r.Name = Name Then
             End If
         Next
         For Each r As GearTable In m_GearTables
@@ -258,10 +250,6 @@ Partial Public Class FlashConfig
             End If
         Next
 
-        For Each Conf8 As Configureable8Bit In m_Confs8bit
-            Dim J As UInteger = 0
-        Next
-
         For Each Conf As Configureable16Bit In m_Confs16bit
             If Conf.m_Configurable.ConfigurableInfo.InputLink <> 0 Then
                 Conf.LinkedUnits = m_Inputs(Conf.m_Configurable.ConfigurableInfo.InputLink - 1).Units
@@ -273,10 +261,6 @@ Partial Public Class FlashConfig
                     Conf.MagicGain = m_Inputs(Conf.m_Configurable.ConfigurableInfo.InputLink - 1).Divider
                 End If
             End If
-        Next
-
-        For Each Conf32 As Configureable32Bit In m_Confs32bit
-            Dim J As UInteger = 0
         Next
 
         For Each GearT As GearTable In m_GearTables
@@ -384,21 +368,21 @@ Partial Public Class FlashConfig
                     r.DividerY = m_Inputs(r.m_InterpTable.InputLinkY - 1).Divider
                 End If
 
-                ' maxY starts at Int32.MaxValue and keeps the smallest X point, which is stored as
+                ' minX starts at Int32.MaxValue and keeps the smallest X point, which is stored as
                 ' MinX. MinX and MaxX are recomputed for every table, linked or not. With zero
                 ' points they stay at Int32.MaxValue and Int32.MinValue.
                 Dim maxX As Integer = Int32.MinValue
-                Dim maxY As Integer = Int32.MaxValue
+                Dim minX As Integer = Int32.MaxValue
                 For i As Integer = 0 To (r.m_InterpTable.DimensionLen And 32767) - 1
                     If r.m_InterpTable.TableDims(i) > maxX Then
                         maxX = r.m_InterpTable.TableDims(i)
                     End If
-                    If r.m_InterpTable.TableDims(i) < maxY Then
-                        maxY = r.m_InterpTable.TableDims(i)
+                    If r.m_InterpTable.TableDims(i) < minX Then
+                        minX = r.m_InterpTable.TableDims(i)
                     End If
                 Next
                 r.m_InterpTable.MaxX = maxX
-                r.m_InterpTable.MinX = maxY
+                r.m_InterpTable.MinX = minX
             Next
         End If
     End Sub

@@ -113,11 +113,11 @@ Partial Public Class FlashConfig
             End Select
         Next
 
-        Dim Sorted As Boolean = False
+        Dim Swapped As Boolean = False
         Dim Src1Name As String = ""
         Dim Src2Name As String = ""
         Do
-            Sorted = False
+            Swapped = False
             For i = 1 To ParamList.Count - 1
                 Select Case ParamList(i).GetType
                     Case GetType(Variable)
@@ -163,17 +163,17 @@ Partial Public Class FlashConfig
                     Case GetType(_3DMap)
                         Src2Name = CType(ParamList(i - 1), _3DMap).Name
                 End Select
-                ' This is a bubble sort by name. Sorted records that a swap happened, and passes
+                ' This is a bubble sort by name. Swapped records that a swap happened, and passes
                 ' repeat until a pass makes none. The strict ">" leaves equal names in their
                 ' original order.
                 If Src2Name > Src1Name Then
                     Dim t = ParamList(i)
                     ParamList(i) = ParamList(i - 1)
                     ParamList(i - 1) = t
-                    Sorted = True
+                    Swapped = True
                 End If
             Next
-        Loop While Sorted = True
+        Loop While Swapped = True
 
         ' Collection indexes from 1, not 0.
         For Each Param As Object In ParamList
@@ -247,8 +247,7 @@ Partial Public Class FlashConfig
     End Function
     Public Function GetCANOutputList() As Collection
         Try
-            Dim ReturnCol As New Collection
-            Return ReturnCol
+            Return New Collection
 
         Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
@@ -308,8 +307,6 @@ Partial Public Class FlashConfig
             If Src.VarAddr = Address Then
                 Return Src.Value
             End If
-        Next
-        For Each Input In m_Inputs
         Next
         For Each V In m_Vars
             If V.VarAddr = Address Then
@@ -382,13 +379,13 @@ Partial Public Class FlashConfig
                 ' xLinkedGain, so the lookup changes the map.
                 If Item.xInputLink = 0 Then
                     Select Case Item.xType
-                        Case 30
+                        Case CONFIGURABLE_TYPE.UINT8
                             Item.xLinkedGain = 1
-                        Case 31
+                        Case CONFIGURABLE_TYPE.UINT8TENTHS
                             Item.xLinkedGain = 10
-                        Case 32
+                        Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                             Item.xLinkedGain = 100
-                        Case 33
+                        Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                             Item.xLinkedGain = 1000
                         Case Else
                             Item.xLinkedGain = 1
@@ -425,13 +422,13 @@ Partial Public Class FlashConfig
                 ' Same type-to-divider rule as the x axis, stored into yLinkedGain.
                 If Item.yInputLink = 0 Then
                     Select Case Item.yType
-                        Case 30
+                        Case CONFIGURABLE_TYPE.UINT8
                             Item.yLinkedGain = 1
-                        Case 31
+                        Case CONFIGURABLE_TYPE.UINT8TENTHS
                             Item.yLinkedGain = 10
-                        Case 32
+                        Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                             Item.yLinkedGain = 100
-                        Case 33
+                        Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                             Item.yLinkedGain = 1000
                         Case Else
                             Item.yLinkedGain = 1
@@ -465,13 +462,13 @@ Partial Public Class FlashConfig
                 ' Same type-to-divider rule as the x axis, stored into zLinkedGain.
                 If Item.zInputLink = 0 Then
                     Select Case Item.zType
-                        Case 30
+                        Case CONFIGURABLE_TYPE.UINT8
                             Item.zLinkedGain = 1
-                        Case 31
+                        Case CONFIGURABLE_TYPE.UINT8TENTHS
                             Item.zLinkedGain = 10
-                        Case 32
+                        Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                             Item.zLinkedGain = 100
-                        Case 33
+                        Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                             Item.zLinkedGain = 1000
                         Case Else
                             Item.zLinkedGain = 1

@@ -138,7 +138,7 @@ Partial Public Class FlashConfig
     Public ReadOnly Property CodeLevelByte() As Byte
         Get
             ' Major goes in the high nibble and minor in the low nibble, e.g. 2 and 5 give &H25.
-            Return CByte((CByte(m_Hdr.VersionMajor << 4) Or m_Hdr.VersionMinor))
+            Return (m_Hdr.VersionMajor << 4) Or m_Hdr.VersionMinor
         End Get
     End Property
     Public ReadOnly Property MaxOutputs() As Integer
@@ -551,13 +551,10 @@ Partial Public Class FlashConfig
             ' Checksum is excluded from the check, its at the end of the first block
             ' We are already provided with a copy of the config to check against
             If (m_Hdr.HeaderVersion >= 7 AndAlso (GetConfigChecksum(FlashConfig) <> m_Hdr.CfgCheckSum)) Then
-                Dim Result As Boolean
                 If m_Hdr.CfgCheckSum = &HDEFD Then 'aka display config file was compiled in ifacessetup
-                    Result = CompileTime
-                    Return Result
+                    Return CompileTime
                 Else
-                    Result = MessageBox.Show("File checksum error, config file is corrupt. Continue loading?", "Congfiguration Loader", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = DialogResult.Yes
-                    Return Result
+                    Return MessageBox.Show("File checksum error, config file is corrupt. Continue loading?", "Congfiguration Loader", MessageBoxButtons.YesNo, MessageBoxIcon.Error) = DialogResult.Yes
                 End If
             End If
 

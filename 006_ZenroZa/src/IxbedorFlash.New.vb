@@ -11,7 +11,6 @@ Partial Public Class FlashConfig
     ''' code-level warning.
     ''' </summary>
     Public Function UpdateFromCfg(ByVal compCfg As FlashConfig, ByVal RefreshCal As Boolean) As Boolean
-        Dim ReturnValue As Boolean = False
         Dim GotMatch As Boolean = False
         ' Both lists are cleared first, so GetUnMatchedCollection and GetLostList report only this
         ' merge.
@@ -225,7 +224,7 @@ NextOpt:
                     End If
                     ' Options of type 86 are checked against MaxOutputs. A larger saved value is
                     ' logged and cleared to 0 instead of being copied.
-                    If TempOpt.Type = 86 Then
+                    If TempOpt.Type = CONFIGURABLE_TYPE.VMM_TYPEOUTPUT Then
                         If Opt.m_Configurable.Value > MaxOutputs Then
                             m_LostChanges.Add("Option " & Opt.Name & " was set to an output that isn't available in this device")
                             TempOpt.m_Configurable.Value = 0
@@ -523,7 +522,7 @@ Next3DMap:
         Next
         ' UpdateConfig(False) runs only when RefreshCal is False.
         If RefreshCal = False Then UpdateConfig(False)
-        Return ReturnValue
+        Return False
     End Function
 
 

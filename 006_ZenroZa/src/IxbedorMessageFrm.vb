@@ -124,10 +124,10 @@ Public Class IxbedorMessageFrm
             Dim GraphicsValue As Graphics = frm.CreateGraphics()
             ' Measures at the label's width in the label's font, so the height matches how the
             ' label wraps the text.
-            Dim TextLanboxSize As SizeF = GraphicsValue.MeasureString(Message, New Font("Century Gothic", 9), frm.label1.Size.Width)
+            Dim MeasuredTextSize As SizeF = GraphicsValue.MeasureString(Message, New Font("Century Gothic", 9), frm.label1.Size.Width)
             ' Grows the form 10 pixels at a time. This relies on label1 growing with the form,
             ' because it is anchored on all sides inside docked panels.
-            While TextLanboxSize.Height > frm.label1.Height
+            While MeasuredTextSize.Height > frm.label1.Height
                 frm.Height += 10
             End While
             GraphicsValue.Dispose()

@@ -49,8 +49,6 @@ Public Class XmlHelpTxt
                     Dim xmlDoc As Xml.XmlDocument = New Xml.XmlDocument
                     xmlDoc.Load(My.Application.Info.DirectoryPath & "\Help\" & ProductName & ".xml")
 
-                    Dim tmpSingleNode As Xml.XmlNode
-                    tmpSingleNode = xmlDoc.SelectSingleNode("/HelpContents/HelpNodes")
                     m_HasHelp = True
                 End If
                 Return True

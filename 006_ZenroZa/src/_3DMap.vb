@@ -304,7 +304,7 @@ Public Class _3DMap
     ''' </summary>
     Public Shared Operator =(ByVal a As _3DMap, ByVal b As _3DMap) As Boolean
         If Object.ReferenceEquals(a, b) Then Return True
-        If (TryCast(a, Object) Is Nothing) Or (TryCast(b, Object) Is Nothing) Then Return False
+        If (a Is Nothing) Or (b Is Nothing) Then Return False
         If (a.m_3DMap.Name <> b.m_3DMap.Name) Then Return False
         Return Enumerable.SequenceEqual(a.m_3DMap.MapTable, b.m_3DMap.MapTable)
     End Operator

@@ -291,7 +291,7 @@ Public Class GearTable
             Return True
         End If
         'check special cases
-        If (TryCast(a, Object) Is Nothing) Or (TryCast(b, Object) Is Nothing) Then
+        If (a Is Nothing) Or (b Is Nothing) Then
             Return False
         End If
 
@@ -384,9 +384,9 @@ Public Class GearMap
                         ' goes to DisplayHelper. Example: type 32, raw 1234 shows as 12.34. Types
                         ' other than 30 to 33 leave the header Nothing.
                         Select Case (m_GearMap.xType And 32767)
-                            Case 30   '/* PHYSAL_UNIT_NONE = 30 */
-                                plotPoints(j, 0) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(j) * 1, m_GearMap.xType, 2)
-                            Case 31   '/* PHYSAL_UNIT_TIMES_TEN = 31 */
+                            Case RawUnits_t.PHYSAL_UNIT_NONE   '/* PHYSAL_UNIT_NONE = 30 */
+                                plotPoints(j, 0) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(j), m_GearMap.xType, 2)
+                            Case RawUnits_t.PHYSAL_UNIT_TIMES_TEN   '/* PHYSAL_UNIT_TIMES_TEN = 31 */
                                 plotPoints(j, 0) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(j) * 0.1, m_GearMap.xType, 2)
                             Case 32   '/* PHYSAL_UNIT_TIMES_HUNDRED = 32 */
                                 plotPoints(j, 0) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(j) * 0.01, m_GearMap.xType, 2)
@@ -420,9 +420,9 @@ Public Class GearMap
                             End If
                         Else
                             Select Case (m_GearMap.yType And 32767)
-                                Case 30   '/* PHYSAL_UNIT_NONE = 30 */
-                                    plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i) * 1, m_GearMap.yType, 2)
-                                Case 31   '/* PHYSAL_UNIT_TIMES_TEN = 31 */
+                                Case RawUnits_t.PHYSAL_UNIT_NONE   '/* PHYSAL_UNIT_NONE = 30 */
+                                    plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i), m_GearMap.yType, 2)
+                                Case RawUnits_t.PHYSAL_UNIT_TIMES_TEN   '/* PHYSAL_UNIT_TIMES_TEN = 31 */
                                     plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i) * 0.1, m_GearMap.yType, 2)
                                 Case 32   '/* PHYSAL_UNIT_TIMES_HUNDRED = 32 */
                                     plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i) * 0.01, m_GearMap.yType, 2)
@@ -445,9 +445,9 @@ Public Class GearMap
                             End If
                         Else
                             Select Case (m_GearMap.zType And 32767)
-                                Case 30   '/* PHYSAL_UNIT_NONE = 30 */
-                                    plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i) * 1, m_GearMap.zType, 2)
-                                Case 31   '/* PHYSAL_UNIT_TIMES_TEN = 31 */
+                                Case RawUnits_t.PHYSAL_UNIT_NONE   '/* PHYSAL_UNIT_NONE = 30 */
+                                    plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i), m_GearMap.zType, 2)
+                                Case RawUnits_t.PHYSAL_UNIT_TIMES_TEN   '/* PHYSAL_UNIT_TIMES_TEN = 31 */
                                     plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i) * 0.1, m_GearMap.zType, 2)
                                 Case 32   '/* PHYSAL_UNIT_TIMES_HUNDRED = 32 */
                                     plotPoints(i, j) = DisplayHelper.GetDisplayString(m_GearMap.GearTable(((j - 1) * 11) + i) * 0.01, m_GearMap.zType, 2)
@@ -791,7 +791,7 @@ Public Class GearMap
             Return True
         End If
         'check special cases
-        If (TryCast(a, Object) Is Nothing) Or (TryCast(b, Object) Is Nothing) Then
+        If (a Is Nothing) Or (b Is Nothing) Then
             Return False
         End If
 
