@@ -1117,7 +1117,6 @@ Public Class APSProdTest : Inherits DockContent
                         If (m_TestStopWatch.ElapsedMilliseconds > 1000) Then
                             m_MaxPressState = MaxPres_t.IDLE
                             m_TestStopWatch.Stop()
-                            m_TestStopWatch.Stop()
                             Return TestRep_t.COMPLETE
                         End If
                     End If
@@ -1486,21 +1485,16 @@ Public Class APSProdTest : Inherits DockContent
     End Sub
 
     Private Function LeakTimeDiff(ByVal TestMillis As Long) As String
-        Dim ReturnString As String
-
         ' For example, 125000 ms elapsed leaves 175000 ms, shown as 00:02:55.
         Dim TimeRemaining As Integer = _LEAK_TEST_TIME_MS - TestMillis
         Dim Sec As Integer = (TimeRemaining \ 1000) Mod 60
         Dim Min As Integer = TimeRemaining \ 60000
         Dim Hour As Integer = TimeRemaining \ 3600000
 
-        ReturnString = Hour.ToString("00") + ":" + Min.ToString("00") + ":" + Sec.ToString("00")
-        Return ReturnString
+        Return Hour.ToString("00") + ":" + Min.ToString("00") + ":" + Sec.ToString("00")
     End Function
 
     Private Function DutyTimeDiff(ByVal TestMillis As Long) As String
-        Dim ReturnString As String
-
         ' For example, a 5-minute length with 130000 ms elapsed leaves 170000 ms, shown as
         ' 00:02:50.
         Dim TimeRemaining As Integer = (m_DutyLengthMins * 60000) - TestMillis
@@ -1508,8 +1502,7 @@ Public Class APSProdTest : Inherits DockContent
         Dim Min As Integer = (TimeRemaining \ 60000) Mod 60
         Dim Hour As Integer = TimeRemaining \ 3600000
 
-        ReturnString = Hour.ToString("00") + ":" + Min.ToString("00") + ":" + Sec.ToString("00")
-        Return ReturnString
+        Return Hour.ToString("00") + ":" + Min.ToString("00") + ":" + Sec.ToString("00")
     End Function
 
     Private Sub SetSkipped()
@@ -1527,13 +1520,13 @@ Public Class APSProdTest : Inherits DockContent
     End Sub
 
     Public Sub TsOpenLogCmdClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsOpenLogCmd.Click
-        Dim ThreadProc As New Process
+        Dim OpenLogDirProc As New Process
 
-        ThreadProc.StartInfo = New ProcessStartInfo(m_LogFileDirectory)
+        OpenLogDirProc.StartInfo = New ProcessStartInfo(m_LogFileDirectory)
         ' Mono's shell execute tries to run a folder as a program and fails; xdg-open opens it.
-        If Type.GetType("Mono.Runtime") IsNot Nothing Then ThreadProc.StartInfo = New ProcessStartInfo("xdg-open", """" & IO.Path.GetFullPath(m_LogFileDirectory) & """")
-        ThreadProc.Start()
-        ThreadProc.Dispose()
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then OpenLogDirProc.StartInfo = New ProcessStartInfo("xdg-open", """" & IO.Path.GetFullPath(m_LogFileDirectory) & """")
+        OpenLogDirProc.Start()
+        OpenLogDirProc.Dispose()
     End Sub
 
     Private Sub APSProdTest_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing

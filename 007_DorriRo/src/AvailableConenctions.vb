@@ -139,11 +139,9 @@ Public Class AvailableConenctions
         Do
             DeleteEvent = False
             For Each cconn As ConnType In AvailableConLst
-                Dim curTime As DateTime = Now
-
                 ' LastSeen holds DateTime ticks of 100 ns, so 20000000 ticks is two seconds. A
                 ' unit silent for longer than one timer period is dropped.
-                If curTime.Ticks > (cconn.LastSeen + 20000000) Then
+                If Now.Ticks > (cconn.LastSeen + 20000000) Then
                     'Remove Sensor
                     AvailableConLst.Remove(cconn)
                     DeleteEvent = True

@@ -38,8 +38,7 @@ Partial Public Class BoostControlSetup
         ' The callback is off the UI thread, so the controls are only touched through Invoke.
         ' Invoke throws if the form has no handle yet or is disposed, and those ticks are dropped.
         Try
-            Dim DirtyArgs As New NoCommsDeleg(AddressOf NoComms)
-            Me.Invoke(DirtyArgs)
+            Me.Invoke(New NoCommsDeleg(AddressOf NoComms))
         Catch
         End Try
     End Sub
@@ -88,12 +87,10 @@ Partial Public Class BoostControlSetup
     Private Sub CommsOK()
         HasCommsTmr.Change(1000, 1000)
         If HasComms = False Then
-            If HasComms = False Then
-                ' This enables every tab control, including any ToolStrip that NoComms left alone.
-                For Each ctrl As Control In BoostTabs.Controls
-                    ctrl.Enabled = True
-                Next
-            End If
+            ' This enables every tab control, including any ToolStrip that NoComms left alone.
+            For Each ctrl As Control In BoostTabs.Controls
+                ctrl.Enabled = True
+            Next
             For Each ctrl As ToolStripItem In toolStrip1.Items
                 If Not TypeOf ctrl Is ToolStripComboBox Then
                     ctrl.Enabled = True

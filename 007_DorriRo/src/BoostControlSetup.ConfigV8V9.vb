@@ -215,11 +215,9 @@ Partial Public Class BoostControlSetup
         Public ReadOnly Property OnTime() As String
             Get
                 'OnTime() ticks every 36000 ms.
-                Dim OnT As New TimeSpan
                 ' Each tick is 36 seconds, so 100 ticks make one hour and 250 ticks display as
                 ' "02:30:00".
-                OnT = TimeSpan.FromMilliseconds(m_OBDS.OnTime * 36000)
-                Return OnT.ToString()
+                Return TimeSpan.FromMilliseconds(m_OBDS.OnTime * 36000).ToString()
             End Get
         End Property
 
