@@ -134,7 +134,6 @@ Public Class CANAddrChange
                 ElseIf Answer = Windows.Forms.DialogResult.No Then
                     ChangeAllNodeNames = False
                 End If
-                Me.DialogResult = Windows.Forms.DialogResult.OK
             End If
             ' Setting DialogResult closes the modal form. On a failed parse the form stays open.
             Me.DialogResult = Windows.Forms.DialogResult.OK

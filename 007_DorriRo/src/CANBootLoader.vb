@@ -632,7 +632,7 @@ Public Class CANBootLoader
                     LineLen -= 8
                     LineIdx += 8
                 Else
-                    ThisCANLen = CByte(LineLen)
+                    ThisCANLen = LineLen
                     Buffer.BlockCopy(byteArray, LineIdx, CANMsg, 0, LineLen)
                     LineLen = 0
                 End If

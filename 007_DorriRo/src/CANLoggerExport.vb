@@ -113,7 +113,6 @@ Public Partial Class CANLoggerExport
 			' is case-sensitive, so ".DBC" is skipped silently.
 			If Path.GetExtension(MapFile) = ".dbc" Then
 				Try
-					DBCStore = Nothing
 					DBCStore = New DBCReadWriter() '' new reading tool
 					DBCStore.ReadDBC(New System.IO.StreamReader(MapFile))
 					MapFileTxt.Text = MapFile
@@ -154,7 +153,6 @@ Public Partial Class CANLoggerExport
 			If Not oFD.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
 				MapFileTxt.Text = oFD.FileName
 				Try
-					DBCStore = Nothing
 					DBCStore = New DBCReadWriter() '' new reading tool
 					DBCStore.ReadDBC(New System.IO.StreamReader(oFD.FileName))
 					' Both settings are saved only after the parse succeeds, so a map that fails
@@ -248,14 +246,14 @@ Public Partial Class CANLoggerExport
 								' Bytes 2 to 5 hold the CAN ID, bit 4 of byte 1 marks an extended
 								' ID, and bytes 6 to 13 are the eight data bytes.
 								Dim ID As UInteger = BitConverter.ToUInt32(CurLine, 2)
-								Dim IDX As Byte = CurLine(1)
+								Dim FlagsByte As Byte = CurLine(1)
 								Dim Data(7) As Byte
 								System.Array.Copy(CurLine, 6, Data, 0, 8)
 
 								For Each msg As DBC_ReadWriter.Message In DBCStore.Messages
 									' Every message with a matching ID and frame type is decoded,
 									' not just the first one.
-									If msg.MessageId = ID AndAlso msg.ExtendedID = ((IDX And &H10) <> 0) Then
+									If msg.MessageId = ID AndAlso msg.ExtendedID = ((FlagsByte And &H10) <> 0) Then
 										For Each sg As Signal In msg.Signals
 											ProcessDataLine(sg, Data)
 										Next

@@ -71,8 +71,8 @@ Public Class CANMessageDescribe
             ' Setting this to True raises ExtIDChk_CheckedChanged, which rebuilds CPMUXParamCmb
             ' from the ID and name set above, so those must be assigned first.
             ExtIDChk.Checked = CANParam.ExtenedID
-            BigEndianChk.Checked = CBool(IIf(CANParam.Type = EndianType.BIG_ENDIAN, True, False))
-            OffGainChk.Checked = CBool(IIf(CANParam.OffsetGain, True, False))
+            BigEndianChk.Checked = (CANParam.Type = EndianType.BIG_ENDIAN)
+            OffGainChk.Checked = CANParam.OffsetGain
             IncludeInCSVCreationChk.Checked = CANParam.CSVCreation_Selected
             ' Setting this to True raises MultiplexedChk_CheckedChanged, which shows the multiplex
             ' group and adds back the height removed by the default constructor.

@@ -35,7 +35,7 @@ Public Class CANMsgSelect
             Select Case subParts(0)
                Case "ShowMessageDetails"
                   ' Only "1" checks the box; any other value leaves it unchecked.
-                  chkShowMessageDetails.Checked = Convert.ToBoolean(IIf(subParts(1)="1",True,False))
+                  chkShowMessageDetails.Checked = (subParts(1) = "1")
             End Select
          Next
       End If
@@ -69,7 +69,7 @@ Public Class CANMsgSelect
             oMD.NodeName = subParts(0)
             oMD.MessageName = subParts(1)
             oMD.MessageID = subParts(2)
-            oMD.ExtendedID = Convert.ToBoolean(IIf(subParts(3)="1",True,False))
+            oMD.ExtendedID = (subParts(3) = "1")
             m_dicMessageDetails.Add(oMD.GetSortKey(), oMD)
          Next
       End If
@@ -111,7 +111,7 @@ Public Class CANMsgSelect
       ''' </summary>
       Public Function GetSortKey() As UInteger
          If ExtendedID Then
-            Return CType(MessageID + &H80000000UI, UInteger)
+            Return MessageID + &H80000000UI
          End If
 
          Return MessageID
@@ -217,7 +217,7 @@ Public Class CANMsgSelect
 
       Dim cnd As CANMessageDescribe = New CANMessageDescribe()
       Dim cp As CANProcessorMessages = CANProcessorMessages.Instance()
-      Dim p As New CANParameter
+      Dim p As CANParameter
 
       If cnd.ShowDialog(Me.ParentForm) = DialogResult.OK Then
          p = cnd.CANParam
@@ -283,7 +283,7 @@ Public Class CANMsgSelect
          sNewName = CPar.Name & "_" & cNext.ToString()
       End While
 
-      Dim newCPar As New CANParameter
+      Dim newCPar As CANParameter
       newCPar = CPar.Clone()
       newCPar.Name = sNewName
 
@@ -593,7 +593,7 @@ l1:
          b = False
          For Each id As UInteger In lMsgIds
             If CP.ExtenedID Then
-               If id = (CType(CP.MsgID, UInteger) Or &H80000000UI) Then
+               If id = (CP.MsgID Or &H80000000UI) Then
                   b = True
                   Exit For
                End If
@@ -605,9 +605,9 @@ l1:
 
          If Not b Then
             If (Not CP.ExtenedID) Then
-               lMsgIds.Add(CType(CP.MsgID, UInteger))
+               lMsgIds.Add(CP.MsgID)
             Else
-               lMsgIds.Add(CType(CP.MsgID, UInteger) Or &H80000000UI)
+               lMsgIds.Add(CP.MsgID Or &H80000000UI)
             End If
          End If
       Next CP
@@ -616,7 +616,7 @@ l1:
          Dim oDBCM As DBC_ReadWriter.Message = New DBC_ReadWriter.Message()
 
             ' Reverses the marking: 0x98FF0001 gives extended true and ID 0x18FF0001.
-            Dim ExtendedId As Boolean = CType(iMsgId And &H80000000UI, ULong) <> 0
+            Dim ExtendedId As Boolean = (iMsgId And &H80000000UI) <> 0
             Dim MsgID As Int32 = CType(iMsgId And &H7FFFFFFFUI, Int32)
 
             ' An ID with no stored detail (parameters added by hand) is written with empty names.
@@ -640,7 +640,7 @@ l1:
 
             If (CP.ExtenedID = oDBCM.ExtendedID) AndAlso (CP.MsgID = oDBCM.MessageId) Then
                ' Type 0 is written as big-endian; any other value is written as little-endian.
-               If (CP.Type = 0) Then
+               If (CP.Type = EndianType.BIG_ENDIAN) Then
                   oDBCS.BigEndian = True
                Else
                   oDBCS.BigEndian = False

@@ -64,7 +64,7 @@ Public Partial Class CANParamLookup
     Sub AddNewParamCmdClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim cd As New CANMessageDescribe
         Dim cpm As CANProcessorMessages = CANProcessorMessages.Instance()
-        Dim cp As New CANParameter()
+        Dim cp As CANParameter
 
         If cd.ShowDialog(Me.ParentForm) = DialogResult.OK Then
             cp = cd.CANParam

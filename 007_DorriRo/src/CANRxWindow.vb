@@ -384,11 +384,11 @@ Public Class CANRxWindow
                     Dim LineContent As String = ""
                     LineContent += String.Format("{0}| {1} |", vbNewLine, msg.IdString.PadRight(8, " "c))
                     LineContent += String.Format(" {0} |", msg.CANMsg.DataLength.ToString.PadRight(3, " "c))
-                    LineContent += String.Format(" {0} |", msg.Direction.ToString.PadRight(3, " "c))
+                    LineContent += String.Format(" {0} |", msg.Direction.PadRight(3, " "c))
                     LineContent += String.Format(" {0} |", MessageTypeToString(msg.CANMsg.MsgType).PadRight(8, " "c))
                     LineContent += String.Format(" {0} |", msg.DataString.PadRight(23, " "c))
-                    LineContent += String.Format(" {0} |", (msg.TimeString & "mS").ToString.PadRight(12, " "c))
-                    LineContent += String.Format(" {0} |", (msg.MaxTimeString & "mS").ToString.PadRight(12, " "c))
+                    LineContent += String.Format(" {0} |", (msg.TimeString & "mS").PadRight(12, " "c))
+                    LineContent += String.Format(" {0} |", (msg.MaxTimeString & "mS").PadRight(12, " "c))
                     LineContent += String.Format(" {0} |", msg.Count.ToString.PadRight(10, " "c))
                     LineContent += String.Format(" {0} |", msg.IsActive.ToString.PadRight(6, " "c))
 

@@ -88,12 +88,12 @@ Public Class CANTransmit
         CANTransmitExlv.Columns.Add(EXExtendedIDBoolColumnHeader)
         CANTransmitExlv.Columns.Add(New ExListBox.EXControls.EXEditableColumnHeader("DLC", 60))
         CANTransmitExlv.Columns.Add(New ExListBox.EXControls.EXColumnHeader("Data", 230))
-        Dim m_cmbSendType As New ExListBox.EXControls.EXComboBox
-        m_cmbSendType.Items.Add(New ExListBox.EXControls.EXComboBox.EXItem("Once"))
-        m_cmbSendType.Items.Add(New ExListBox.EXControls.EXComboBox.EXItem("Repeat"))
-        m_cmbSendType.AutoCompleteMode = AutoCompleteMode.SuggestAppend
-        m_cmbSendType.AutoCompleteSource = AutoCompleteSource.ListItems
-        CANTransmitExlv.Columns.Add(New ExListBox.EXControls.EXEditableColumnHeader("Send Type", m_cmbSendType, 80))
+        Dim oSendTypeCombo As New ExListBox.EXControls.EXComboBox
+        oSendTypeCombo.Items.Add(New ExListBox.EXControls.EXComboBox.EXItem("Once"))
+        oSendTypeCombo.Items.Add(New ExListBox.EXControls.EXComboBox.EXItem("Repeat"))
+        oSendTypeCombo.AutoCompleteMode = AutoCompleteMode.SuggestAppend
+        oSendTypeCombo.AutoCompleteSource = AutoCompleteSource.ListItems
+        CANTransmitExlv.Columns.Add(New ExListBox.EXControls.EXEditableColumnHeader("Send Type", oSendTypeCombo, 80))
 
         CANTransmitExlv.Columns.Add(New ExListBox.EXControls.EXEditableColumnHeader("Rate", 60))
         Dim EXEnableBoolColumnHeader As New ExListBox.EXControls.EXBoolColumnHeader("Enable", My.Resources.Go, My.Resources.noGo, 80)
@@ -127,7 +127,7 @@ Public Class CANTransmit
                 oTemp.Name = sTransmitMessage(0)
                 oTemp.Description = sTransmitMessage(1)
                 oTemp.MessageID = CInt(sTransmitMessage(2))
-                oTemp.ExtendedID = Convert.ToBoolean(IIf(sTransmitMessage(3) = "1", True, False))
+                oTemp.ExtendedID = (sTransmitMessage(3) = "1")
                 oTemp.DLC = CInt(sTransmitMessage(4))
                 Dim arrData As String()
                 arrData = sTransmitMessage(5).Split("|")
@@ -138,9 +138,9 @@ Public Class CANTransmit
                 Next iData
                 oTemp.SendType = CInt(sTransmitMessage(6))
                 oTemp.Rate = CInt(sTransmitMessage(7))
-                oTemp.Enabled = Convert.ToBoolean(IIf(sTransmitMessage(8) = "1", True, False))
+                oTemp.Enabled = (sTransmitMessage(8) = "1")
                 oTemp.DecimalDisplayType = CInt(sTransmitMessage(9))
-                oTemp.DecimalSignedValue = Convert.ToBoolean(IIf(sTransmitMessage(10) = "1", True, False))
+                oTemp.DecimalSignedValue = (sTransmitMessage(10) = "1")
 
                 m_lstTransmitMessages.Add(oTemp)
             Next ix
@@ -332,20 +332,20 @@ Public Class CANTransmit
                             If oTransmitMessage.MessageID <> unMessageID OrElse oTransmitMessage.ExtendedID <> bExtendedID Then   'Check that Message ID has been changed
                                 'Check if the Message ID is equal to existing Message ID
                                 'No Parsing of MUXes - Assume that ID and MUXes are unique.
-                                Dim bUniqueID As Boolean = False
+                                Dim bIDInUse As Boolean = False
                                 ' ID 0 skips the duplicate search, so any number of messages may
                                 ' share ID 0, which new messages are created with.
                                 If unMessageID <> 0 Then
                                     For Each tmpMessages As TransmitMessage In m_lstTransmitMessages
-                                        ' bUniqueID becomes True when any message already uses the
+                                        ' bIDInUse becomes True when any message already uses the
                                         ' same ID and Extended ID pair. The same number as a
                                         ' standard ID and as an extended ID counts as two
                                         ' different messages.
-                                        If tmpMessages.MessageID = unMessageID AndAlso tmpMessages.ExtendedID = bExtendedID Then bUniqueID = True
+                                        If tmpMessages.MessageID = unMessageID AndAlso tmpMessages.ExtendedID = bExtendedID Then bIDInUse = True
                                     Next
                                 End If
 
-                                If bUniqueID = False Then                                                       'Message ID does Not exist in Commands
+                                If bIDInUse = False Then                                                       'Message ID does Not exist in Commands
                                     'Stop the Repeating Message
                                     If oTransmitMessage.Enabled AndAlso oTransmitMessage.SendType = enumSendType.Repeat Then
                                         ' The repeating transmission under the old ID is stopped
@@ -537,22 +537,22 @@ Public Class CANTransmit
     End Sub
 
     Private Sub oDataControl_DataChanged(ByVal sender As Object, ByVal Data As Byte())
-        Dim oListItem As TransmitMessage = DirectCast(DirectCast(sender, ByteDataTextControl.UserControl).Tag, TransmitMessage)
-        oListItem.Data = Data
+        Dim oTransmitMessage As TransmitMessage = DirectCast(DirectCast(sender, ByteDataTextControl.UserControl).Tag, TransmitMessage)
+        oTransmitMessage.Data = Data
 
         'If Message is Enabled and SendType is Repeat then immediately send the Updated Message
-        If oListItem.Enabled AndAlso oListItem.SendType = enumSendType.Repeat Then
+        If oTransmitMessage.Enabled AndAlso oTransmitMessage.SendType = enumSendType.Repeat Then
             ' A repeating message is resent at once so the transmission picks up the new bytes.
             ' The last argument is False here because Enabled is True.
-            CANWrapper.Instance.SendCANMsg(oListItem.MessageID, oListItem.Data, oListItem.DLC, oListItem.Rate, oListItem.ExtendedID, Not oListItem.Enabled)
+            CANWrapper.Instance.SendCANMsg(oTransmitMessage.MessageID, oTransmitMessage.Data, oTransmitMessage.DLC, oTransmitMessage.Rate, oTransmitMessage.ExtendedID, Not oTransmitMessage.Enabled)
         End If
     End Sub
 
     Private Sub oDataControl_LinkClicked(ByVal sender As Object)
-        Dim oListItem As TransmitMessage = DirectCast(DirectCast(sender, ByteDataTextControl.UserControl).Tag, TransmitMessage)
+        Dim oTransmitMessage As TransmitMessage = DirectCast(DirectCast(sender, ByteDataTextControl.UserControl).Tag, TransmitMessage)
         ' The dialog is given the list's own TransmitMessage, and its TransmitMessage_Updated
         ' event then refreshes every row from the list.
-        m_oCANTransmit_Edit = New CANTransmit_Edit(oListItem)
+        m_oCANTransmit_Edit = New CANTransmit_Edit(oTransmitMessage)
         m_oCANTransmit_Edit.ShowDialog()
     End Sub
 
@@ -565,14 +565,14 @@ Public Class CANTransmit
         Dim bFound As Boolean = False
         Do Until bFound = True
             sNewName = "New Message " & iCount.ToString
-            Dim m_bNewNameExists As Boolean = False
+            Dim bNewNameExists As Boolean = False
             For Each oListItem As ListViewItem In CANTransmitExlv.Items
                 'Check Name
                 If oListItem.SubItems(0).Text = sNewName Then
-                    m_bNewNameExists = True
+                    bNewNameExists = True
                 End If
             Next
-            If m_bNewNameExists = False Then
+            If bNewNameExists = False Then
                 bFound = True
             Else
                 iCount += 1

@@ -77,7 +77,7 @@ Public Class CANTransmit_Edit
     ' Packs the bytes big-endian. Data 01 02 03 04 05 06 07 08 gives 0x0102030405060708 =
     ' 72623859790382856. A Data(0) of 0x80 or more lands in the sign bit and makes the value
     ' negative.
-    m_i64BitValue = Convert.ToInt64(i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0)
+    m_i64BitValue = i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0
 
     m_iLastMessageID = m_oTransmitMessage.MessageID
     m_iLastDLC = m_oTransmitMessage.DLC
@@ -206,7 +206,7 @@ Public Class CANTransmit_Edit
           Dim i64Byte7 As Int64 = Byte.Parse(txtHexByteValue8.Text.ToLower.Replace("0x", ""), Globalization.NumberStyles.AllowHexSpecifier)
           ' Hex boxes 1 to 8 map to Data(0) to Data(7); FF 00 00 00 00 00 00 01 packs to
           ' -72057594037927935.
-          m_i64BitValue = Convert.ToInt64(i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0)
+          m_i64BitValue = i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0
         End If
       End If
 
@@ -226,7 +226,7 @@ Public Class CANTransmit_Edit
             Dim i64Byte5 As Int64 = Convert.ToInt64(txtDecByteValue6.Text)
             Dim i64Byte6 As Int64 = Convert.ToInt64(txtDecByteValue7.Text)
             Dim i64Byte7 As Int64 = Convert.ToInt64(txtDecByteValue8.Text)
-            m_i64BitValue = Convert.ToInt64(i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0)
+            m_i64BitValue = i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0
           End If
         Else
           ' Set internal Int64 value from signed decimal byte text boxes
@@ -252,7 +252,7 @@ Public Class CANTransmit_Edit
             If i64Byte5 < 0 Then i64Byte5 = i64Byte5 + 256
             If i64Byte6 < 0 Then i64Byte6 = i64Byte6 + 256
             If i64Byte7 < 0 Then i64Byte7 = i64Byte7 + 256
-            m_i64BitValue = Convert.ToInt64(i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0)
+            m_i64BitValue = i64Byte0 << 56 Or i64Byte1 << 48 Or i64Byte2 << 40 Or i64Byte3 << 32 Or i64Byte4 << 24 Or i64Byte5 << 16 Or i64Byte6 << 8 Or i64Byte7 << 0
           End If
 
         End If
@@ -272,7 +272,7 @@ Public Class CANTransmit_Edit
             Dim i64Int16Value1 As Int64 = Convert.ToInt64(txtDecInt16Value2.Text)
             Dim i64Int16Value2 As Int64 = Convert.ToInt64(txtDecInt16Value3.Text)
             Dim i64Int16Value3 As Int64 = Convert.ToInt64(txtDecInt16Value4.Text)
-            m_i64BitValue = Convert.ToInt64((i64Int16Value0 << 48) Or (i64Int16Value1 << 32) Or (i64Int16Value2 << 16) Or (i64Int16Value3 << 0))
+            m_i64BitValue = (i64Int16Value0 << 48) Or (i64Int16Value1 << 32) Or (i64Int16Value2 << 16) Or (i64Int16Value3 << 0)
           End If
         Else
           ' Set internal Int64 value from signed decimal 16 bit text boxes
@@ -288,7 +288,7 @@ Public Class CANTransmit_Edit
             If i64Int16Value1 < 0 Then i64Int16Value1 = i64Int16Value1 + 65536
             If i64Int16Value2 < 0 Then i64Int16Value2 = i64Int16Value2 + 65536
             If i64Int16Value3 < 0 Then i64Int16Value3 = i64Int16Value3 + 65536
-            m_i64BitValue = Convert.ToInt64((i64Int16Value0 << 48) Or (i64Int16Value1 << 32) Or (i64Int16Value2 << 16) Or (i64Int16Value3 << 0))
+            m_i64BitValue = (i64Int16Value0 << 48) Or (i64Int16Value1 << 32) Or (i64Int16Value2 << 16) Or (i64Int16Value3 << 0)
           End If
         End If
 
@@ -304,7 +304,7 @@ Public Class CANTransmit_Edit
           If UInt32.TryParse(sInt32String, iInt32) = True Then
             Dim i64Int32Value0 As Int64 = Convert.ToInt64(txtDecInt32Value1.Text)
             Dim i64Int32Value1 As Int64 = Convert.ToInt64(txtDecInt32Value2.Text)
-            m_i64BitValue = Convert.ToInt64((i64Int32Value0 << 32) Or (i64Int32Value1 << 0))
+            m_i64BitValue = (i64Int32Value0 << 32) Or (i64Int32Value1 << 0)
           End If
         Else
           ' Set internal Int64 value from signed decimal 32 bit text boxes
@@ -316,7 +316,7 @@ Public Class CANTransmit_Edit
             ' -1 becomes 4294967295 = 0xFFFFFFFF before shifting.
             If (i64Int32Value0 < 0) Then i64Int32Value0 += 4294967296
             If (i64Int32Value1 < 0) Then i64Int32Value1 += 4294967296
-            m_i64BitValue = Convert.ToInt64((i64Int32Value0 << 32) Or (i64Int32Value1 << 0))
+            m_i64BitValue = (i64Int32Value0 << 32) Or (i64Int32Value1 << 0)
           End If
         End If
 
@@ -338,23 +338,23 @@ Public Class CANTransmit_Edit
 
 #Region "Set all other values based on internal Int64 value"
     ' Create all other numbers from 64 bit value
-    Dim i64OutByte0 As Int64 = Convert.ToInt64((m_i64BitValue >> 56) And Convert.ToInt64(&HFF))
+    Dim i64OutByte0 As Int64 = (m_i64BitValue >> 56) And &HFFL
     ' Int64 >> copies the sign bit in, so every slice is masked. With -1 stored, >> 48 is still
     ' -1, and And &HFF gives 255.
-    Dim i64OutByte1 As Int64 = Convert.ToInt64((m_i64BitValue >> 48) And Convert.ToInt64(&HFF))
-    Dim i64OutByte2 As Int64 = Convert.ToInt64((m_i64BitValue >> 40) And Convert.ToInt64(&HFF))
-    Dim i64OutByte3 As Int64 = Convert.ToInt64((m_i64BitValue >> 32) And Convert.ToInt64(&HFF))
-    Dim i64OutByte4 As Int64 = Convert.ToInt64((m_i64BitValue >> 24) And Convert.ToInt64(&HFF))
-    Dim i64OutByte5 As Int64 = Convert.ToInt64((m_i64BitValue >> 16) And Convert.ToInt64(&HFF))
-    Dim i64OutByte6 As Int64 = Convert.ToInt64((m_i64BitValue >> 8) And Convert.ToInt64(&HFF))
-    Dim i64OutByte7 As Int64 = Convert.ToInt64((m_i64BitValue >> 0) And Convert.ToInt64(&HFF))
-    Dim i64OutInt16Value0 As Int64 = Convert.ToInt64((m_i64BitValue >> 48) And Convert.ToInt64(65535.0))
-    Dim i64OutInt16Value1 As Int64 = Convert.ToInt64((m_i64BitValue >> 32) And Convert.ToInt64(65535.0))
-    Dim i64OutInt16Value2 As Int64 = Convert.ToInt64((m_i64BitValue >> 16) And Convert.ToInt64(65535.0))
-    Dim i64OutInt16Value3 As Int64 = Convert.ToInt64((m_i64BitValue >> 0) And Convert.ToInt64(65535.0))
+    Dim i64OutByte1 As Int64 = (m_i64BitValue >> 48) And &HFFL
+    Dim i64OutByte2 As Int64 = (m_i64BitValue >> 40) And &HFFL
+    Dim i64OutByte3 As Int64 = (m_i64BitValue >> 32) And &HFFL
+    Dim i64OutByte4 As Int64 = (m_i64BitValue >> 24) And &HFFL
+    Dim i64OutByte5 As Int64 = (m_i64BitValue >> 16) And &HFFL
+    Dim i64OutByte6 As Int64 = (m_i64BitValue >> 8) And &HFFL
+    Dim i64OutByte7 As Int64 = (m_i64BitValue >> 0) And &HFFL
+    Dim i64OutInt16Value0 As Int64 = (m_i64BitValue >> 48) And &HFFFFL
+    Dim i64OutInt16Value1 As Int64 = (m_i64BitValue >> 32) And &HFFFFL
+    Dim i64OutInt16Value2 As Int64 = (m_i64BitValue >> 16) And &HFFFFL
+    Dim i64OutInt16Value3 As Int64 = (m_i64BitValue >> 0) And &HFFFFL
     ' With -1 stored, both 32-bit slices come out as 4294967295.
-    Dim i64OutInt32Value0 As Int64 = Convert.ToInt64((m_i64BitValue >> 32) And Convert.ToInt64(4294967295.0))
-    Dim i64OutInt32Value1 As Int64 = Convert.ToInt64((m_i64BitValue >> 0) And Convert.ToInt64(4294967295.0))
+    Dim i64OutInt32Value0 As Int64 = (m_i64BitValue >> 32) And &HFFFFFFFFL
+    Dim i64OutInt32Value1 As Int64 = (m_i64BitValue >> 0) And &HFFFFFFFFL
 
     ' Set Hex values.
     txtHexByteValue1.Text = i64OutByte0.ToString("X2")
@@ -469,14 +469,14 @@ Public Class CANTransmit_Edit
 
     ' The mask keeps each value in 0 to 255, so Convert.ToByte cannot overflow. Data(0) again
     ' takes the top byte, matching the packing in Load.
-    m_oTransmitMessage.Data(0) = Convert.ToByte((m_i64BitValue >> 56) And Convert.ToInt64(&HFF))
-    m_oTransmitMessage.Data(1) = Convert.ToByte((m_i64BitValue >> 48) And Convert.ToInt64(&HFF))
-    m_oTransmitMessage.Data(2) = Convert.ToByte((m_i64BitValue >> 40) And Convert.ToInt64(&HFF))
-    m_oTransmitMessage.Data(3) = Convert.ToByte((m_i64BitValue >> 32) And Convert.ToInt64(&HFF))
-    m_oTransmitMessage.Data(4) = Convert.ToByte((m_i64BitValue >> 24) And Convert.ToInt64(&HFF))
-    m_oTransmitMessage.Data(5) = Convert.ToByte((m_i64BitValue >> 16) And Convert.ToInt64(&HFF))
-    m_oTransmitMessage.Data(6) = Convert.ToByte((m_i64BitValue >> 8) And Convert.ToInt64(&HFF))
-    m_oTransmitMessage.Data(7) = Convert.ToByte((m_i64BitValue >> 0) And Convert.ToInt64(&HFF))
+    m_oTransmitMessage.Data(0) = Convert.ToByte((m_i64BitValue >> 56) And &HFFL)
+    m_oTransmitMessage.Data(1) = Convert.ToByte((m_i64BitValue >> 48) And &HFFL)
+    m_oTransmitMessage.Data(2) = Convert.ToByte((m_i64BitValue >> 40) And &HFFL)
+    m_oTransmitMessage.Data(3) = Convert.ToByte((m_i64BitValue >> 32) And &HFFL)
+    m_oTransmitMessage.Data(4) = Convert.ToByte((m_i64BitValue >> 24) And &HFFL)
+    m_oTransmitMessage.Data(5) = Convert.ToByte((m_i64BitValue >> 16) And &HFFL)
+    m_oTransmitMessage.Data(6) = Convert.ToByte((m_i64BitValue >> 8) And &HFFL)
+    m_oTransmitMessage.Data(7) = Convert.ToByte((m_i64BitValue >> 0) And &HFFL)
 
     ' Raised last, so handlers see the new Data and display settings.
     RaiseEvent TransmitMessage_Updated(m_oTransmitMessage)
