@@ -252,13 +252,13 @@ Public Partial Class CalCompare
             If (DirectCast(Param, Configureable16Bit)).Type >= 80 AndAlso (DirectCast(Param, Configureable16Bit)).Type <= 110 Then
                 Is16bitList = True
                 strArr = DisplayHelper.GetComboStrings(DirectCast(Param, Configureable16Bit).Type)
-                If (DirectCast(Param, Configureable16Bit)).Type = 86 Then
+                If (DirectCast(Param, Configureable16Bit)).Type = CONFIGURABLE_TYPE.VMM_TYPEOUTPUT Then
                     ' For code 86 the list is resized to MaxOutputs + 1 entries, so MaxOutputs 7
                     ' gives 8. Extra entries are Nothing, and longer lists are cut.
                     ReDim Preserve strArr(Cal.MaxOutputs)
                 End If
             End If
-            If (DirectCast(Param, Configureable16Bit)).Type >= 300 AndAlso (DirectCast(Param, Configureable16Bit)).Type <= 350 Then
+            If (DirectCast(Param, Configureable16Bit)).Type >= ConfigFormats.enumConfigType.eButton AndAlso (DirectCast(Param, Configureable16Bit)).Type <= 350 Then
                 Is16bitToggle = True
                 strArr = DisplayHelper.GetComboStrings(DirectCast(Param, Configureable16Bit).Type)
             End If
@@ -404,13 +404,13 @@ Public Partial Class CalCompare
             ' Any other code gives F0.
             If (DirectCast(Param, _3DMap)).xInputLink = 0 Then
                 Select Case (DirectCast(Param, _3DMap)).xType
-                    Case 30
+                    Case CONFIGURABLE_TYPE.UINT8
                         ctlMap3d.xFormat = "F0"
-                    Case 31
+                    Case CONFIGURABLE_TYPE.UINT8TENTHS
                         ctlMap3d.xFormat = "F1"
-                    Case 32
+                    Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                         ctlMap3d.xFormat = "F2"
-                    Case 33
+                    Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                         ctlMap3d.xFormat = "F3"
                     Case Else
                         ctlMap3d.xFormat = "F0"
@@ -419,13 +419,13 @@ Public Partial Class CalCompare
 
             If (DirectCast(Param, _3DMap)).yInputLink = 0 Then
                 Select Case (DirectCast(Param, _3DMap)).yType
-                    Case 30
+                    Case CONFIGURABLE_TYPE.UINT8
                         ctlMap3d.yFormat = "F0"
-                    Case 31
+                    Case CONFIGURABLE_TYPE.UINT8TENTHS
                         ctlMap3d.yFormat = "F1"
-                    Case 32
+                    Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                         ctlMap3d.yFormat = "F2"
-                    Case 33
+                    Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                         ctlMap3d.yFormat = "F3"
                     Case Else
                         ctlMap3d.yFormat = "F0"
@@ -434,13 +434,13 @@ Public Partial Class CalCompare
 
             If (DirectCast(Param, _3DMap)).zInputLink = 0 Then
                 Select Case (DirectCast(Param, _3DMap)).zType
-                    Case 30
+                    Case CONFIGURABLE_TYPE.UINT8
                         ctlMap3d.zFormat = "F0"
-                    Case 31
+                    Case CONFIGURABLE_TYPE.UINT8TENTHS
                         ctlMap3d.zFormat = "F1"
-                    Case 32
+                    Case CONFIGURABLE_TYPE.UINT8HUNDREDTHS
                         ctlMap3d.zFormat = "F2"
-                    Case 33
+                    Case CONFIGURABLE_TYPE.UINT8THOUSANDTHS
                         ctlMap3d.zFormat = "F3"
                     Case Else
                         ctlMap3d.zFormat = "F0"
@@ -480,7 +480,7 @@ Public Partial Class CalCompare
             AddHandler cfgTxt.DataChanged, AddressOf HandleChange2
         End If
 
-        cfgTxt.ParamValue = CStr(sValue)
+        cfgTxt.ParamValue = sValue
         cfgTxt.Dock = DockStyle.Fill
         Ctrl = cfgTxt
     End Sub
@@ -683,12 +683,12 @@ Public Partial Class CalCompare
                 ' The format comes from the source gain. 0.5 gives F0, 0.1 gives F1, 0.05 gives F2
                 ' and 0.001 gives F3. A gain above 1 fails the first test and gets F1. The result
                 ' is written into the Input object itself.
-                Dim SrcInput As Single = Cal.GetSourceGain(Cal.GetSourceNameFromAddress(CType(Param, Input).Source), False)
-                If (SrcInput <= 1) AndAlso (SrcInput >= 0.2) Then
+                Dim SrcGain As Single = Cal.GetSourceGain(Cal.GetSourceNameFromAddress(CType(Param, Input).Source), False)
+                If (SrcGain <= 1) AndAlso (SrcGain >= 0.2) Then
                     CType(Param, Input).XType = "F0"
-                ElseIf (SrcInput >= 0.099) Then
+                ElseIf (SrcGain >= 0.099) Then
                     CType(Param, Input).XType = "F1"
-                ElseIf (SrcInput >= 0.0099) Then
+                ElseIf (SrcGain >= 0.0099) Then
                     CType(Param, Input).XType = "F2"
                 Else
                     CType(Param, Input).XType = "F3"
@@ -720,7 +720,7 @@ Public Partial Class CalCompare
                 End If
                 Item.SubItems.Add(CType(Param, Input).Units)
                 ' The filter is stored in 128ths, so 64 shows as "0.50".
-                Item.SubItems.Add(CType(CType(Param, Input).Filter / 128, Double).ToString("F2"))
+                Item.SubItems.Add((CType(Param, Input).Filter / 128).ToString("F2"))
                 SrcList.Items.Add(Item)
 
                 Dim ctlInputTbl As New InterpTable
@@ -730,14 +730,14 @@ Public Partial Class CalCompare
                 ctlInputTbl.xDimension = 11
                 ctlInputTbl.yDimension = 2
 
-                SrcInput = Cal.GetSourceGain(Cal.GetSourceNameFromAddress(CType(Param, Input).Source), False)
-                If (SrcInput <= 1) AndAlso (SrcInput >= 0.2) Then
+                SrcGain = Cal.GetSourceGain(Cal.GetSourceNameFromAddress(CType(Param, Input).Source), False)
+                If (SrcGain <= 1) AndAlso (SrcGain >= 0.2) Then
                     ctlInputTbl.xFormat = "F0"
                     CType(Param, Input).XType = "F0"
-                ElseIf (SrcInput >= 0.099) Then
+                ElseIf (SrcGain >= 0.099) Then
                     ctlInputTbl.xFormat = "F1"
                     CType(Param, Input).XType = "F1"
-                ElseIf (SrcInput >= 0.0099) Then
+                ElseIf (SrcGain >= 0.0099) Then
                     ctlInputTbl.xFormat = "F2"
                     CType(Param, Input).XType = "F2"
                 Else
@@ -958,9 +958,9 @@ Public Partial Class CalCompare
                         ' at 16.
                         If Not m_Cal1.CANTxAdv Then
                             Select Case FCVar.Type
-                                Case 0
+                                Case Variable.SizeType.SIZE_BYTE
                                     iBitLen = 8
-                                Case 1
+                                Case Variable.SizeType.SIZE_WORD
                                     iBitLen = 16
                             End Select
                         Else
@@ -1025,9 +1025,9 @@ Public Partial Class CalCompare
                     If FCVar.Name = Item.SubItems(0).Text Then
                         If Not m_Cal2.CANTxAdv Then
                             Select Case FCVar.Type
-                                Case 0
+                                Case Variable.SizeType.SIZE_BYTE
                                     iBitLen = 8
-                                Case 1
+                                Case Variable.SizeType.SIZE_WORD
                                     iBitLen = 16
                             End Select
                         Else
@@ -1723,7 +1723,7 @@ Public Partial Class CalCompare
                 If (CmbObj.Name = "ErrType") Then
                     ' The combo is tied to its input through the first row's name in the parent
                     ' list.
-                    If (CType(CType(CmbObj, Control).Parent, EXListView).Items(0).Text = lInput.Name()) Then
+                    If (CType(CmbObj.Parent, EXListView).Items(0).Text = lInput.Name()) Then
                         lInput.ErrorType = CUShort(CmbObj.SelectedIndex)
                         Cal.UpdateConfig(False)
                         UpdateButtonsLabels()

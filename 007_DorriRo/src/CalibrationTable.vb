@@ -101,7 +101,6 @@ Public Class CalibrationTable
             For Each i As Input In DirectCast(Owner, ConfigReader).FlashCfg.m_Inputs
                 If i.Name = TargetTable.CtlName Then
                     Dim ConfigStr As String = ""
-                    Dim TempS(e.Value.GetLength(0) - 1, e.Value.GetLength(1) - 1) As String
                     ' The grid is written row by row: all top values, then all bottom values, the
                     ' same order the invert handlers pass to UpdateValues. A 2 x 2 table gives
                     ' "a00,a10,a01,a11".
@@ -131,7 +130,7 @@ Public Class CalibrationTable
     ''' intervals. The labels, the live point and SetValue are updated only for MainTable.
     ''' </summary>
     Public Sub ReloadChart(ByVal oTable As InterpTable, ByVal oChart As Charting.Chart)
-        Dim ErrorXVal As Integer
+        Dim OutDivider As Integer
         Dim Msg As String = ""
         Dim minY As Double = Double.MaxValue
         Dim maxY As Double = Double.MinValue
@@ -144,23 +143,23 @@ Public Class CalibrationTable
         oChart.Annotations.Clear()
 
         If DirectCast(Owner, ConfigReader).FlashCfg IsNot Nothing Then
-            For Each e As ZenroZa.Input In DirectCast(Owner, ConfigReader).FlashCfg.m_Inputs
-                If e.Name = oTable.CtlName Then
+            For Each inp As ZenroZa.Input In DirectCast(Owner, ConfigReader).FlashCfg.m_Inputs
+                If inp.Name = oTable.CtlName Then
                     If oTable.Name = "MainTable" Then
-                        CalTableLbl.Text = e.Name & CStr(IIf(e.AliasName <> "", " (" & e.AliasName & ")", ""))
+                        CalTableLbl.Text = inp.Name & CStr(IIf(inp.AliasName <> "", " (" & inp.AliasName & ")", ""))
                     End If
                     ' This value is kept for the CAN range check. If no input matches the table,
                     ' it stays 0, every scaled value becomes 0, and no range message is raised.
-                    ErrorXVal = e.Divider
+                    OutDivider = inp.Divider
                     For i As Integer = 0 To 10
-                        oChart.Series(0).Points.AddXY(CDbl(e.Values(i, 0)), CDbl(e.Values(i, 1)))
+                        oChart.Series(0).Points.AddXY(CDbl(inp.Values(i, 0)), CDbl(inp.Values(i, 1)))
                         Dim va As New Charting.VerticalLineAnnotation
                         va.IsInfinitive = True
                         va.ClipToChartArea = oChart.ChartAreas(0).Name
                         va.LineColor = Color.Gray
                         va.LineDashStyle = Charting.ChartDashStyle.Solid
                         va.AxisX = oChart.ChartAreas(0).AxisX
-                        va.X = e.Values(i, 0)
+                        va.X = inp.Values(i, 0)
                         va.Width = 1
                         oChart.Annotations.Add(va)
                         Dim ha As New Charting.HorizontalLineAnnotation
@@ -169,52 +168,52 @@ Public Class CalibrationTable
                         ha.LineColor = Color.Gray
                         ha.LineDashStyle = Charting.ChartDashStyle.Solid
                         ha.AxisY = oChart.ChartAreas(0).AxisY
-                        ha.Y = e.Values(i, 1)
+                        ha.Y = inp.Values(i, 1)
                         ha.Width = 1
                         oChart.Annotations.Add(ha)
 
-                        If (minX > e.Values(i, 0)) Then
-                            minX = e.Values(i, 0)
+                        If (minX > inp.Values(i, 0)) Then
+                            minX = inp.Values(i, 0)
                         End If
-                        If (maxX < e.Values(i, 0)) Then
-                            maxX = e.Values(i, 0)
+                        If (maxX < inp.Values(i, 0)) Then
+                            maxX = inp.Values(i, 0)
                         End If
-                        If (minY > e.Values(i, 1)) Then
-                            minY = e.Values(i, 1)
+                        If (minY > inp.Values(i, 1)) Then
+                            minY = inp.Values(i, 1)
                         End If
-                        If (maxY < e.Values(i, 1)) Then
-                            maxY = e.Values(i, 1)
+                        If (maxY < inp.Values(i, 1)) Then
+                            maxY = inp.Values(i, 1)
                         End If
 
                     Next
                     ' This is the live reading in raw units. It is compared against the integer
                     ' CalTable, while the interpolation uses the scaled Values.
-                    Dim RawValue As Double = e.RawData
+                    Dim RawValue As Double = inp.RawData
                     Dim y As Double
                     ' CalTable holds 22 raw integers. Indices 0-10 are the top row and 11-21 the
                     ' bottom row, so Length / 2 - 1 is 10. Reaching index 10 means no segment held
                     ' the reading, and the last bottom value is used.
                     For i As Integer = 0 To 10
-                        If i = e.m_Input.CalTable.Length / 2 - 1 Then
-                            y = e.Values(i, 1)
+                        If i = inp.m_Input.CalTable.Length / 2 - 1 Then
+                            y = inp.Values(i, 1)
                             Exit For
                         End If
                         ' Each segment is tested in its own direction, so ascending and descending
                         ' top rows both work. Two equal neighbours match neither branch and the
                         ' loop moves on, which keeps the division below from hitting a zero-width
                         ' segment.
-                        If e.m_Input.CalTable(i) < e.m_Input.CalTable(i + 1) Then
+                        If inp.m_Input.CalTable(i) < inp.m_Input.CalTable(i + 1) Then
 
                             ' The range is half-open, so a reading exactly on a breakpoint belongs
                             ' to the segment starting there. A reading below the first breakpoint
                             ' takes the first output value.
-                            If (RawValue >= e.m_Input.CalTable(i) AndAlso RawValue < e.m_Input.CalTable(i + 1)) Then
-                                Dim dTemp As Double = CDbl(RawValue)
+                            If (RawValue >= inp.m_Input.CalTable(i) AndAlso RawValue < inp.m_Input.CalTable(i + 1)) Then
+                                Dim dTemp As Double = RawValue
                                 ' The raw reading is an integer, and XType gives the top row's
                                 ' decimal places. Scaling puts it in the same units as Values
                                 ' before interpolating: with "F1", raw 1234 becomes 123.4. Any
                                 ' other XType leaves it unscaled.
-                                Select Case e.XType
+                                Select Case inp.XType
                                     Case "F0"
                                     Case "F1"
                                         dTemp = dTemp / 10.0
@@ -227,22 +226,22 @@ Public Class CalibrationTable
                                 ' This is straight-line interpolation between columns i and i+1.
                                 ' With (100, 0) and (200, 50) and dTemp 150, y = (150 - 100) * 50
                                 ' / 100 + 0 = 25.
-                                y = ((dTemp - e.Values(i, 0)) * (e.Values(i + 1, 1) - e.Values(i, 1)) / (e.Values(i + 1, 0) - e.Values(i, 0))) + e.Values(i, 1)
+                                y = ((dTemp - inp.Values(i, 0)) * (inp.Values(i + 1, 1) - inp.Values(i, 1)) / (inp.Values(i + 1, 0) - inp.Values(i, 0))) + inp.Values(i, 1)
                                 Exit For
-                            ElseIf RawValue < e.m_Input.CalTable(i) Then
+                            ElseIf RawValue < inp.m_Input.CalTable(i) Then
                                 'beyond last point
-                                y = e.Values(i, 1)
+                                y = inp.Values(i, 1)
                                 Exit For
                             End If
-                        ElseIf e.m_Input.CalTable(i) > e.m_Input.CalTable(i + 1) Then
+                        ElseIf inp.m_Input.CalTable(i) > inp.m_Input.CalTable(i + 1) Then
                             ' For a descending top row, readings above this breakpoint clamp to
                             ' its output, and readings in (next, this] are interpolated.
-                            If RawValue > e.m_Input.CalTable(i) Then
-                                y = e.Values(i, 1)
+                            If RawValue > inp.m_Input.CalTable(i) Then
+                                y = inp.Values(i, 1)
                                 Exit For
-                            ElseIf RawValue <= e.m_Input.CalTable(i) AndAlso RawValue > e.m_Input.CalTable(i + 1) Then
-                                Dim dTemp As Double = CDbl(RawValue)
-                                Select Case e.XType
+                            ElseIf RawValue <= inp.m_Input.CalTable(i) AndAlso RawValue > inp.m_Input.CalTable(i + 1) Then
+                                Dim dTemp As Double = RawValue
+                                Select Case inp.XType
                                     Case "F0"
                                     Case "F1"
                                         dTemp = dTemp / 10.0
@@ -252,7 +251,7 @@ Public Class CalibrationTable
                                         dTemp = dTemp / 1000.0
                                 End Select
 
-                                y = ((dTemp - e.Values(i, 0)) * (e.Values(i + 1, 1) - e.Values(i, 1)) / (e.Values(i + 1, 0) - e.Values(i, 0))) + e.Values(i, 1)
+                                y = ((dTemp - inp.Values(i, 0)) * (inp.Values(i + 1, 1) - inp.Values(i, 1)) / (inp.Values(i + 1, 0) - inp.Values(i, 0))) + inp.Values(i, 1)
                                 Exit For
                             End If
                         End If
@@ -298,7 +297,7 @@ Public Class CalibrationTable
                         End Select
                         With ValueYLbl
                             ' Dividers 1, 10, 100 and 1000 show 0 to 3 decimals.
-                            Select Case e.Divider
+                            Select Case inp.Divider
                                 Case 1
                                     ValueYLbl.Text = y.ToString("F0")
                                 Case 10
@@ -308,7 +307,7 @@ Public Class CalibrationTable
                                 Case 1000
                                     ValueYLbl.Text = y.ToString("F3")
                             End Select
-                            .Text = .Text & " " & e.Units
+                            .Text = .Text & " " & inp.Units
                             oChart.Series(1).Points.AddXY(RawValue, y)
                             ' The raw, unscaled reading is stored for the "s" key shortcut.
                             SetValue = RawValue
@@ -331,8 +330,8 @@ Public Class CalibrationTable
             ' Divider 10 with outputs -5.0 to 3300.0 gives -50 and 33000, which is outside -32768
             ' to 32767. Only the extremes need checking, because every other value lies between
             ' them.
-            Dim minCanX As Integer = CInt(minY * ErrorXVal)
-            Dim maxCanX As Integer = CInt(maxY * ErrorXVal)
+            Dim minCanX As Integer = CInt(minY * OutDivider)
+            Dim maxCanX As Integer = CInt(maxY * OutDivider)
 
             If minCanX < 0 Then
                 Negative = True
@@ -349,7 +348,7 @@ Public Class CalibrationTable
             ' other than 1, 10, 100 and 1000 produce no range text.
             If Not RangeOK Then
                 If Negative Then
-                    Select Case ErrorXVal
+                    Select Case OutDivider
                         Case 1
                             Msg = "Values must be between -32768 and 32767 for CAN Tx"
                         Case 10
@@ -360,7 +359,7 @@ Public Class CalibrationTable
                             Msg = "Values must be between -32.768 and 32.767 for CAN Tx"
                     End Select
                 Else
-                    Select Case ErrorXVal
+                    Select Case OutDivider
                         Case 1
                             Msg = "Values must be between 0 and 65535 for CAN Tx"
                         Case 10
@@ -416,15 +415,15 @@ Public Class CalibrationTable
         m_InvBot_Main.Tag = "MainTable"
         For Each i As Input In DirectCast(Owner, ConfigReader).FlashCfg.m_Inputs
             If i.Name <> MainTable.CtlName Then
-                Dim m_MirrorLRInp As ToolStripItem
-                Dim m_MirrorRLInp As ToolStripItem
-                m_MirrorLRInp = DirectCast(m_CpyFrom_Main, ToolStripMenuItem).DropDownItems.Add(i.Name)
-                m_MirrorLRInp.Tag = "MainTable"
-                AddHandler m_MirrorLRInp.Click, AddressOf Me.HandleCopyFrom
-                m_MirrorRLInp = DirectCast(m_CpyTo_Main, ToolStripMenuItem).DropDownItems.Add(i.Name)
-                m_MirrorRLInp.Tag = "MainTable"
+                Dim copyFromItem As ToolStripItem
+                Dim copyToItem As ToolStripItem
+                copyFromItem = DirectCast(m_CpyFrom_Main, ToolStripMenuItem).DropDownItems.Add(i.Name)
+                copyFromItem.Tag = "MainTable"
+                AddHandler copyFromItem.Click, AddressOf Me.HandleCopyFrom
+                copyToItem = DirectCast(m_CpyTo_Main, ToolStripMenuItem).DropDownItems.Add(i.Name)
+                copyToItem.Tag = "MainTable"
 
-                AddHandler m_MirrorRLInp.Click, AddressOf Me.HandleCopyTo
+                AddHandler copyToItem.Click, AddressOf Me.HandleCopyTo
             End If
         Next
         AddHandler m_InvTop_Main.Click, AddressOf Me.HandleInvTop
@@ -443,15 +442,15 @@ Public Class CalibrationTable
         m_InvBot_Comp.Tag = "CompTable"
         For Each i As Input In DirectCast(Owner, ConfigReader).FlashCfg.m_Inputs
             If i.Name <> CompTable.CtlName Then
-                Dim m_MirrorLRInp As ToolStripItem
-                Dim m_MirrorRLInp As ToolStripItem
-                m_MirrorLRInp = DirectCast(m_CpyFrom_Comp, ToolStripMenuItem).DropDownItems.Add(i.Name)
-                m_MirrorLRInp.Tag = "CompTable"
-                AddHandler m_MirrorLRInp.Click, AddressOf Me.HandleCopyFrom
-                m_MirrorRLInp = DirectCast(m_CpyTo_Comp, ToolStripMenuItem).DropDownItems.Add(i.Name)
-                m_MirrorRLInp.Tag = "CompTable"
+                Dim copyFromItem As ToolStripItem
+                Dim copyToItem As ToolStripItem
+                copyFromItem = DirectCast(m_CpyFrom_Comp, ToolStripMenuItem).DropDownItems.Add(i.Name)
+                copyFromItem.Tag = "CompTable"
+                AddHandler copyFromItem.Click, AddressOf Me.HandleCopyFrom
+                copyToItem = DirectCast(m_CpyTo_Comp, ToolStripMenuItem).DropDownItems.Add(i.Name)
+                copyToItem.Tag = "CompTable"
 
-                AddHandler m_MirrorRLInp.Click, AddressOf Me.HandleCopyTo
+                AddHandler copyToItem.Click, AddressOf Me.HandleCopyTo
             End If
         Next
         AddHandler m_InvTop_Comp.Click, AddressOf Me.HandleInvTop
@@ -859,18 +858,18 @@ Public Class CalibrationTable
     Private Function CheckMonotonic(ByVal oTable As InterpTable) As Boolean
 
 
-        Dim m_actOp As Integer = 0 ' 0 eq, 1 less, 2 great
+        Dim direction As Integer = 0 ' 0 eq, 1 less, 2 great
         For x As Integer = 0 To 9
-            If m_actOp = 0 Then
+            If direction = 0 Then
                 If CDbl(oTable.Values(x, 0)) <> CDbl(oTable.Values(x + 1, 0)) Then
                     If CDbl(oTable.Values(x, 0)) < CDbl(oTable.Values(x + 1, 0)) Then
-                        m_actOp = 1
+                        direction = 1
                     Else
-                        m_actOp = 2
+                        direction = 2
                     End If
                 End If
             Else
-                If m_actOp = 1 Then
+                If direction = 1 Then
                     If Not (CDbl(oTable.Values(x, 0)) < CDbl(oTable.Values(x + 1, 0))) Then
                         CheckMonotonic = False
                         Exit Function
@@ -988,7 +987,6 @@ Public Class CalibrationTable
                         CompTable.xFormat = "F3"
                         inp.XType = "F3"
                     End If
-                    Dim div As UInt16 = inp.Divider
                     ' Dividers above 9999 leave yFormat as it was.
                     If inp.Divider <= 1 Then
                         CompTable.yFormat = "F0"

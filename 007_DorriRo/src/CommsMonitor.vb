@@ -38,12 +38,12 @@ Public Class CommsMonitor
             ' With no monitor open, the message is dropped.
             If Not GetInstance(RetFrom) Then Return
 
-            Dim AmUp As New ListViewItem()
+            Dim entry As New ListViewItem()
             ' Milliseconds since system start.
-            AmUp.Text = System.Environment.TickCount.ToString()
-            AmUp.SubItems.Add(CommsString)
+            entry.Text = System.Environment.TickCount.ToString()
+            entry.SubItems.Add(CommsString)
             SyncLock RetFrom.m_ColSync
-                RetFrom.m_Col.Add(AmUp)
+                RetFrom.m_Col.Add(entry)
             End SyncLock
 
         Catch ex As Exception
@@ -52,9 +52,9 @@ Public Class CommsMonitor
     End Sub
 
     Private Shared Function GetInstance(ByRef RetFrom As CommsMonitor) As Boolean
-        For Each AmForm As Form In Application.OpenForms
-            If TypeOf (AmForm) Is CommsMonitor Then
-                RetFrom = CType(AmForm, CommsMonitor)
+        For Each openForm As Form In Application.OpenForms
+            If TypeOf (openForm) Is CommsMonitor Then
+                RetFrom = CType(openForm, CommsMonitor)
                 Return True
             End If
         Next
@@ -70,7 +70,7 @@ Public Class CommsMonitor
                 For Each Ind As ListViewItem In RetFrom.m_Col
                     ' Each queued item goes to index 0 in queue order, so queued A, B, C shows as
                     ' C, B, A with the newest on top.
-                    ComsLst.Items.Insert(0, CType(Ind, ListViewItem))
+                    ComsLst.Items.Insert(0, Ind)
                 Next
                 ' Clearing under the same lock means nothing added during the drain is lost.
                 m_Col.Clear()

@@ -405,7 +405,6 @@ Partial Public Class ConfigReader
     ''' when no output is selected or all ten slots are in use.
     ''' </summary>
     Private Sub AddCANTxOptClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddCANTxOpt.Click
-        Dim nCount As Integer
         For index = 0 To FlashCfg.m_CANOutputs.Count - 1 Step 1
             If CANTxOptExlv.Tag Is Nothing Then
                 Exit Sub 'Do nothing
@@ -417,14 +416,13 @@ Partial Public Class ConfigReader
                     If FlashCfg.m_CANOutputs(index).MessageSource(s) = 0UI Then
                         'A new line to be added..... start with none
                         FlashCfg.m_CANOutputs(index).MessageSource(s) = FlashCfg.GetVariables()(0).VarAddr
-                        nCount = CInt(FlashCfg.GetVariables()(0).Type)
                         ' Type 0 gets 8 bits and type 1 gets 16 bits; any other type leaves the
                         ' stored length as it was.
-                        Select Case nCount
-                            Case 0
+                        Select Case FlashCfg.GetVariables()(0).Type
+                            Case Variable.SizeType.SIZE_BYTE
                                 FlashCfg.m_CANOutputs(index).MessageLengthBits(s) = 8US
 
-                            Case 1
+                            Case Variable.SizeType.SIZE_WORD
                                 FlashCfg.m_CANOutputs(index).MessageLengthBits(s) = 16US
                         End Select
                         Dim item = New EXControls.EXListViewItem(FlashCfg.GetVariables()(0).Name)

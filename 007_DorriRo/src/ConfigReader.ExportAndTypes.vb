@@ -61,7 +61,7 @@ Partial Public Class ConfigReader
 
         Try
             Dim tmpCanParam As New CalnoLin.CANProcessorMessages.CANParameter
-            Dim NumParams As Integer = 0
+            Dim bitProbe As Integer = 0
             Dim AddToExisting As Boolean = False
             ' Yes clears every stored CAN parameter. No leads to a merge question, and No to
             ' both leaves everything unchanged.
@@ -124,20 +124,20 @@ Partial Public Class ConfigReader
                                 tmpCanParam.Name = bm.Name
                                 tmpCanParam.MsgID = item.m_CANOuput.SID
                                 tmpCanParam.ExtenedID = item.MessageExtended
-                                NumParams = 1
-                                Dim startBit As Integer = 0
-                                ' NumParams is used as a single-bit probe (1, 2, 4 ...) and
-                                ' startBit counts the set bits from bit 0 of the shifted mask,
+                                bitProbe = 1
+                                Dim bitLen As Integer = 0
+                                ' bitProbe is used as a single-bit probe (1, 2, 4 ...) and
+                                ' bitLen counts the set bits from bit 0 of the shifted mask,
                                 ' stopping at the first clear bit. Mask &HF0 with Shift 4
                                 ' gives 4; bits above a gap are not counted.
-                                While NumParams <= Integer.MaxValue
-                                    If ((bm.Mask >> bm.Shift) And NumParams) = 0 Then
+                                While bitProbe <= Integer.MaxValue
+                                    If ((bm.Mask >> bm.Shift) And bitProbe) = 0 Then
                                         Exit While
                                     End If
-                                    startBit += 1
-                                    NumParams *= 2
+                                    bitLen += 1
+                                    bitProbe *= 2
                                 End While
-                                tmpCanParam.Len = startBit
+                                tmpCanParam.Len = bitLen
                                 If item.MessageIsBigEndian(i) Then
                                     Dim UsedBytes As Integer = bm.Shift \ 8
                                     ' The / gives a Double that is rounded when stored in an
@@ -153,7 +153,7 @@ Partial Public Class ConfigReader
                                     ' byte.
                                     Dim NewPosition As Integer = item.MessageStartBit(i) + ((TotalBytes - UsedBytes - 1) * 8)
                                     Dim SnewPosition As Integer = bm.Shift Mod 8
-                                    tmpCanParam.Position = NewPosition + (8 - SnewPosition - startBit)
+                                    tmpCanParam.Position = NewPosition + (8 - SnewPosition - bitLen)
                                     tmpCanParam.Type = CalnoLin.CANProcessorMessages.EndianType.BIG_ENDIAN
                                 Else
                                     ' For little-endian signals the position is the field's
@@ -193,7 +193,6 @@ Partial Public Class ConfigReader
                                 CalnoLin.CANProcessorMessages.Instance.AddNewCANParameter(tmpCanParam)
                                 ' A fresh object is started so that no field set for this
                                 ' bitfield carries into the next parameter.
-                                tmpCanParam = Nothing
                                 tmpCanParam = New CalnoLin.CANProcessorMessages.CANParameter
                             End If
                         Next
@@ -221,18 +220,18 @@ Partial Public Class ConfigReader
                         tmpCanParam.Unit = FlashCfg.GetUnitFromName(tmpCanParam.Name)
                         tmpCanParam.Max = 100
                         tmpCanParam.MaxViewable = 100
-                        NumParams = 1
-                        While NumParams <= Integer.MaxValue
+                        bitProbe = 1
+                        While bitProbe <= Integer.MaxValue
                             ' This counts the contiguous set bits from bit 0 of the source
                             ' mask, so &HFF adds 8 to Len and &H0F adds 4. Comparing with
                             ' False compares with zero.
-                            If (item.MessageMask(i) And NumParams) = False Then
+                            If (item.MessageMask(i) And bitProbe) = False Then
                                 Exit While
                             End If
                             ' Len is incremented from the value of the freshly created object,
                             ' so a new CANParameter is needed for every signal added.
                             tmpCanParam.Len += 1
-                            NumParams *= 2
+                            bitProbe *= 2
                         End While
                         tmpCanParam.Signed = True
                         tmpCanParam.Min = -100
@@ -251,7 +250,6 @@ Partial Public Class ConfigReader
                             Exit While
                         End While
                         CalnoLin.CANProcessorMessages.Instance.AddNewCANParameter(tmpCanParam)
-                        tmpCanParam = Nothing
                         tmpCanParam = New CalnoLin.CANProcessorMessages.CANParameter
                     End If
                 Next
@@ -336,16 +334,16 @@ Partial Public Class ConfigReader
         Dim FileNameNoExt As String = ""
         Dim calHistoryPath As String = FlashCfg.GetSaveHistoryFilePath(FileNameNoExt)
 
-        Dim isvalidName As Boolean = False
-        ' isvalidName becomes True when the name holds a character not allowed in a file name,
+        Dim hasInvalidChar As Boolean = False
+        ' hasInvalidChar becomes True when the name holds a character not allowed in a file name,
         ' and True blocks the history window.
         For Each item As Char In System.IO.Path.GetInvalidFileNameChars
             If FileNameNoExt.Contains(item) Then
-                isvalidName = True
+                hasInvalidChar = True
             End If
         Next
 
-        If isvalidName = False Then
+        If hasInvalidChar = False Then
             m_ofrmCalibrationHistory = New CalibrationHistory(calHistoryPath, FlashCfg, True)
             m_ofrmCalibrationHistory.ShowDialog(Me)
         Else

@@ -203,13 +203,11 @@ Partial Public Class ConfigReader
                 'To solve the scaling issues with trigger threshold we need to loop through all the outputs and for each output which plots this input we will
                 'adjust the scaling accordingly
                 'Get the input index 
-                Dim inpIndex As Integer
                 For index As Integer = 0 To FlashCfg.m_Inputs.Count - 1
                     If FlashCfg.m_Inputs(index).Name = inp.Name Then
-                        inpIndex = index
                         For Each item In FlashCfg.GetVariables
                             ' InputLink is compared with index + 1, so the first input is link 1.
-                            If item.m_Variable.VaribleInfo.InputLink = inpIndex + 1 Then
+                            If item.m_Variable.VaribleInfo.InputLink = index + 1 Then
                                 'We have a match
                                 For Each LogChan As LoggerChannels In FlashCfg.m_LoggerChans
                                     If LogChan.Source = item.VarAddr Then
@@ -293,57 +291,56 @@ Partial Public Class ConfigReader
         Dim OptComboBox As EXControls.EXComboBox
         Dim HasChangedFilter As Boolean = False
         Try
-            For Each book As Input In FlashCfg.m_Inputs
+            For Each inp As Input In FlashCfg.m_Inputs
                 ' The sender is either an edited row or the Error Action combo box.
                 If TypeOf (sender) Is EXControls.EXListViewItem Then
                     lvItem = sender
 
-                    If book.Name <> lvItem.Text Then
+                    If inp.Name <> lvItem.Text Then
                         Continue For 'Try and find the correct input
                     End If
-                    Dim lvItemAlias As String = lvItem.Text
-                    ' The unit is read before book.Source is reassigned, so the old source's unit
+                    ' The unit is read before inp.Source is reassigned, so the old source's unit
                     ' suffix is what gets stripped from the Fail Min/Max text. An empty unit
                     ' becomes " " because String.Replace throws on an empty search string; the
                     ' space also removes the separator.
-                    Dim unit As String = FlashCfg.GetSourceUnit(FlashCfg.GetSourceNameFromAddress(book.Source), False)
+                    Dim unit As String = FlashCfg.GetSourceUnit(FlashCfg.GetSourceNameFromAddress(inp.Source), False)
                     If unit.Length = 0 Then
                         unit = " "
                     End If
 
-                    book.Source = FlashCfg.GetSourceAddressFromName(lvItem.SubItems(1).Text)
-                    book.SourceName = FlashCfg.GetSourceNameFromAddress(book.Source)
+                    inp.Source = FlashCfg.GetSourceAddressFromName(lvItem.SubItems(1).Text)
+                    inp.SourceName = FlashCfg.GetSourceNameFromAddress(inp.Source)
 
-                    book.AliasName = lvItem.SubItems(2).Text
+                    inp.AliasName = lvItem.SubItems(2).Text
 
-                    book.CANTimeoutPos = 0
+                    inp.CANTimeoutPos = 0
                     For pos As Integer = 0 To FlashCfg.m_CANInputs.Count - 1
-                        If FlashCfg.m_CANInputs(pos).m_CANInput.DataAddr = book.Source Then
+                        If FlashCfg.m_CANInputs(pos).m_CANInput.DataAddr = inp.Source Then
                             ' One bit marks the position of the matching CAN input. For example,
                             ' position 3 gives 8. The mask stays 0 when the source is not a CAN
                             ' input.
-                            book.CANTimeoutPos = 1 << pos
+                            inp.CANTimeoutPos = 1 << pos
                             Exit For
                         End If
                     Next
 
                     Dim oldunit As String
                     ' The old unit is kept because the Default and Alarm cells still carry the
-                    ' suffix from before this edit. It is captured before book.Units is
+                    ' suffix from before this edit. It is captured before inp.Units is
                     ' overwritten.
-                    oldunit = IIf(Not book.Units Is Nothing, book.Units, "").ToString
+                    oldunit = IIf(Not inp.Units Is Nothing, inp.Units, "").ToString
 
                     If FlashCfg.ProductName.ToLower.Contains("ddu") Then
-                        book.Units = lvItem.SubItems(10).Text
+                        inp.Units = lvItem.SubItems(10).Text
                     Else
-                        book.Units = lvItem.SubItems(8).Text
+                        inp.Units = lvItem.SubItems(8).Text
                         ' A nonzero MasterGain groups inputs. Every input sharing it takes the
                         ' same units, which needs a full list reload afterwards.
-                        If CULng(book.MasterGain) <> 0 Then
+                        If CULng(inp.MasterGain) <> 0 Then
                             'Update all the other MasterGain Outputs
                             For Each item In FlashCfg.m_Inputs
-                                If item.MasterGain = book.MasterGain Then
-                                    item.Units = book.Units
+                                If item.MasterGain = inp.MasterGain Then
+                                    item.Units = inp.Units
                                     HasChangedFilter = True
                                 End If
                             Next
@@ -355,15 +352,15 @@ Partial Public Class ConfigReader
                     End If
 
                     If FlashCfg.ProductName.ToLower.Contains("ddu") Then
-                        book.AlarmMin = lvItem.SubItems(8).Text.Replace(oldunit, "")
-                        book.AlarmMax = lvItem.SubItems(9).Text.Replace(oldunit, "")
+                        inp.AlarmMin = lvItem.SubItems(8).Text.Replace(oldunit, "")
+                        inp.AlarmMax = lvItem.SubItems(9).Text.Replace(oldunit, "")
                     Else
-                        book.DefaultValue = lvItem.SubItems(7).Text.Replace(oldunit, "")
+                        inp.DefaultValue = lvItem.SubItems(7).Text.Replace(oldunit, "")
                     End If
                     ' Non-numeric text throws here. The catch below logs it and undoes the edit in
                     ' the list.
-                    book.ErrorMin = Integer.Parse(lvItem.SubItems(4).Text.Replace(unit, ""))
-                    book.ErrorMax = Integer.Parse(lvItem.SubItems(5).Text.Replace(unit, ""))
+                    inp.ErrorMin = Integer.Parse(lvItem.SubItems(4).Text.Replace(unit, ""))
+                    inp.ErrorMax = Integer.Parse(lvItem.SubItems(5).Text.Replace(unit, ""))
                     Dim testval As Double
                     If FlashCfg.ProductName.ToLower.Contains("ddu") Then
                         testval = Double.Parse(lvItem.SubItems(11).Text)
@@ -374,24 +371,24 @@ Partial Public Class ConfigReader
                     ' stored as 64, and 0.005 is raised to 0.01 and stored as 1.28.
                     If testval > 1.0 Then testval = 1.0
                     If testval <= 0.01 Then testval = 0.01
-                    book.Filter = testval * 128
+                    inp.Filter = testval * 128
 
                     If FlashCfg.ProductName.ToLower.Contains("ddu") Then
                         ' The clamped value is written back so the cell shows what was actually
                         ' stored.
-                        lvItem.SubItems(11).Text = (book.Filter / 128).ToString("F2")
+                        lvItem.SubItems(11).Text = (inp.Filter / 128).ToString("F2")
                     Else
-                        lvItem.SubItems(9).Text = (book.Filter / 128).ToString("F2")
+                        lvItem.SubItems(9).Text = (inp.Filter / 128).ToString("F2")
                     End If
 
 
-                    lvItem.SubItems(4).Text = book.ErrorMin.ToString & " " & FlashCfg.GetSourceUnit(FlashCfg.GetSourceNameFromAddress(book.Source), False)
-                    lvItem.SubItems(5).Text = book.ErrorMax.ToString & " " & FlashCfg.GetSourceUnit(FlashCfg.GetSourceNameFromAddress(book.Source), False)
+                    lvItem.SubItems(4).Text = inp.ErrorMin.ToString & " " & FlashCfg.GetSourceUnit(FlashCfg.GetSourceNameFromAddress(inp.Source), False)
+                    lvItem.SubItems(5).Text = inp.ErrorMax.ToString & " " & FlashCfg.GetSourceUnit(FlashCfg.GetSourceNameFromAddress(inp.Source), False)
                     If FlashCfg.ProductName.ToLower.Contains("ddu") Then
-                        lvItem.SubItems(8).Text = (book.AlarmMin & " " & book.Units)
-                        lvItem.SubItems(9).Text = (book.AlarmMax & " " & book.Units)
+                        lvItem.SubItems(8).Text = (inp.AlarmMin & " " & inp.Units)
+                        lvItem.SubItems(9).Text = (inp.AlarmMax & " " & inp.Units)
                     Else
-                        lvItem.SubItems(7).Text = book.DefaultValue & " " & book.Units
+                        lvItem.SubItems(7).Text = inp.DefaultValue & " " & inp.Units
                     End If
 
                     Exit For
@@ -399,13 +396,12 @@ Partial Public Class ConfigReader
 
                 If TypeOf (sender) Is EXControls.EXComboBox Then
                     OptComboBox = sender
-                    Dim text As String = OptComboBox.Text
                     If OptComboBox.Name = "ErrType" Then
                         For Each selItem As ListViewItem In InputSrcExlV.SelectedItems
-                            If selItem.Text = book.Name Then
+                            If selItem.Text = inp.Name Then
                                 ' SelectedIndex 0, 1 and 2 match the None, Warn and Halt items
                                 ' added in LoadInputSrcColumns.
-                                book.ErrorType = OptComboBox.SelectedIndex
+                                inp.ErrorType = OptComboBox.SelectedIndex
                                 Exit For
                             End If
                         Next

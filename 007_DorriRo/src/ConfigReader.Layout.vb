@@ -244,7 +244,7 @@ Partial Public Class ConfigReader
                             Dim cVarAddr As UInteger 'Live address
                             ' This starts as a zero-length two-dimensional array. Only the table
                             ' and map Cases fill it.
-                            Dim cDPs(-1, -1) As String
+                            Dim cTblValues(-1, -1) As String
                             Dim cTLen As UInt16
 
                             ' Matching is on the exact runtime type, so a derived type matches no
@@ -274,7 +274,7 @@ Partial Public Class ConfigReader
                                     If DirectCast(param, ZenroZa.Configureable16Bit).Type >= 80 AndAlso DirectCast(param, ZenroZa.Configureable16Bit).Type <= 110 Then ' IO/State, do an enum list box
                                         cIsEnum = True
                                         cTxtList = ZenroZa.DisplayHelper.GetComboStrings(DirectCast(param, ZenroZa.Configureable16Bit).Type)
-                                        If DirectCast(param, ZenroZa.Configureable16Bit).Type = 86 Then
+                                        If DirectCast(param, ZenroZa.Configureable16Bit).Type = CONFIGURABLE_TYPE.VMM_TYPEOUTPUT Then
                                             ' Type 86 lists are resized to exactly MaxOutputs + 1
                                             ' entries (indices 0..MaxOutputs). A longer list from
                                             ' GetComboStrings is cut, and a shorter one is padded
@@ -283,7 +283,7 @@ Partial Public Class ConfigReader
                                             ReDim Preserve cTxtList(Me.FlashCfg.MaxOutputs)
                                         End If
                                     End If
-                                    If DirectCast(param, ZenroZa.Configureable16Bit).Type >= 300 AndAlso DirectCast(param, ZenroZa.Configureable16Bit).Type <= 350 Then 'Function test toggle
+                                    If DirectCast(param, ZenroZa.Configureable16Bit).Type >= ConfigFormats.enumConfigType.eButton AndAlso DirectCast(param, ZenroZa.Configureable16Bit).Type <= 350 Then 'Function test toggle
                                         cIsToggle = True
                                         cTxtList = ZenroZa.DisplayHelper.GetComboStrings(DirectCast(param, ZenroZa.Configureable16Bit).Type)
                                     End If
@@ -297,7 +297,7 @@ Partial Public Class ConfigReader
                                 Case GetType(GearTable)
                                     'Gear table
                                     cName = DirectCast(param, ZenroZa.GearTable).Name
-                                    cDPs = DirectCast(param, ZenroZa.GearTable).Values
+                                    cTblValues = DirectCast(param, ZenroZa.GearTable).Values
                                     cTLen = DirectCast(param, ZenroZa.GearTable).TableLen
                                     Dim cTxt As New ConfigText.InterpTable()
                                     nGroup.Controls.Add(cTxt)
@@ -307,7 +307,7 @@ Partial Public Class ConfigReader
                                     cTxt.xFormat = "F0"
                                     cTxt.FixedTopAxis = True
                                     cTxt.yFormat = "F0"
-                                    cTxt.Values = cDPs
+                                    cTxt.Values = cTblValues
                                     cTxt.xDimension = cTLen
                                     cTxt.XLabel = "Gear"
                                     cTxt.YLabel = DirectCast(param, ZenroZa.GearTable).LinkedUnit
@@ -341,7 +341,7 @@ Partial Public Class ConfigReader
                                 Case GetType(GearMap)
                                     'Gear map
                                     cName = DirectCast(param, ZenroZa.GearMap).Name
-                                    cDPs = DirectCast(param, ZenroZa.GearMap).Values
+                                    cTblValues = DirectCast(param, ZenroZa.GearMap).Values
                                     Dim cTxt As New ConfigText.InterpTable()
                                     nGroup.Controls.Add(cTxt)
                                     cTxt.Location = New System.Drawing.Point(5, txtTop)
@@ -350,7 +350,7 @@ Partial Public Class ConfigReader
                                     cTxt.xFormat = "F0"
                                     cTxt.FixedTopAxis = True
                                     cTxt.yFormat = "F0"
-                                    cTxt.Values = cDPs
+                                    cTxt.Values = cTblValues
                                     ' The grid is one larger than the stored length in each
                                     ' direction. For example, xTableLen = 5 gives xDimension = 6.
                                     cTxt.xDimension = DirectCast(param, ZenroZa.GearMap).xTableLen + 1
@@ -375,7 +375,7 @@ Partial Public Class ConfigReader
                                     Continue For
                                 Case GetType(ZenroZa.InterpolationTable)
                                     cName = DirectCast(param, ZenroZa.InterpolationTable).Name
-                                    cDPs = DirectCast(param, ZenroZa.InterpolationTable).Values
+                                    cTblValues = DirectCast(param, ZenroZa.InterpolationTable).Values
                                     cTLen = DirectCast(param, ZenroZa.InterpolationTable).TableLen
                                     'Interpolation table
                                     Dim cTxt As New ConfigText.InterpTable()
@@ -409,7 +409,7 @@ Partial Public Class ConfigReader
                                     If DirectCast(param, ZenroZa.InterpolationTable).AllowInterpMenu Then
                                         cTxt.AllowMenu = True
                                     End If
-                                    cTxt.Values = cDPs
+                                    cTxt.Values = cTblValues
                                     cTxt.xDimension = cTLen
                                     cTxt.yDimension = 2
                                     cTxt.XLabel = DirectCast(param, ZenroZa.InterpolationTable).UnitX
@@ -426,7 +426,7 @@ Partial Public Class ConfigReader
                                 Case GetType(_3DMap)
                                     'Three Axis Map
                                     cName = DirectCast(param, ZenroZa._3DMap).Name
-                                    cDPs = DirectCast(param, ZenroZa._3DMap).Values
+                                    cTblValues = DirectCast(param, ZenroZa._3DMap).Values
                                     Dim cTxt As New ConfigText.InterpTable()
                                     nGroup.Controls.Add(cTxt)
                                     cTxt.Location = New System.Drawing.Point(5, txtTop)
@@ -435,7 +435,7 @@ Partial Public Class ConfigReader
                                     cTxt.xFormat = "F0"
                                     cTxt.FixedTopAxis = False
                                     cTxt.yFormat = "F0"
-                                    cTxt.Values = cDPs
+                                    cTxt.Values = cTblValues
                                     ' Bit 15 is masked off, leaving 0..32767. For example, a
                                     ' stored &H8006 gives 6 columns.
                                     cTxt.xDimension = DirectCast(param, ZenroZa._3DMap).xTableLen And &H7FFF 'Remove top bit to avoid problem with cast

@@ -335,12 +335,12 @@ Partial Public Class ConfigReader
     End Sub
 
     Public Sub UpdateTmrTick(ByVal sender As System.Object, ByVal e As EventArgs) Handles UpdateTmr.Tick
-        Static TabCount As Integer = 0
+        Static LiveRefreshTick As Integer = 0
 
-        TabCount += 1
-        ' TabCount cycles 0 to 4 and advances even when the tick exits early, so the input sources
-        ' refresh on every fifth tick.
-        TabCount = TabCount Mod 5
+        LiveRefreshTick += 1
+        ' LiveRefreshTick cycles 0 to 4 and advances even when the tick exits early, so the input
+        ' sources refresh on every fifth tick.
+        LiveRefreshTick = LiveRefreshTick Mod 5
 
         ' While the bootloader is live nothing is polled or sent over CAN.
         If BootLoaderHelper.BootloaderLive Then
@@ -366,8 +366,7 @@ Partial Public Class ConfigReader
 
             ' With header version 1 or lower there is no link check, and polling always continues.
             If FlashCfg.HeaderVersion > 1 Then
-                Dim TickCount As DateTime = Now
-                Dim TickDiff As TimeSpan = TimeSpan.FromTicks(TickCount.Ticks - m_LastRxTick)
+                Dim TickDiff As TimeSpan = TimeSpan.FromTicks(Now.Ticks - m_LastRxTick)
                 ' Ticks are 100 ns units, so 20000000 is 2 seconds; nothing received for longer
                 ' than that counts as disconnected.
                 If TickDiff.Ticks > 20000000 Then
@@ -531,7 +530,7 @@ Partial Public Class ConfigReader
                             ' little-endian Windows), and bytes 6-7 the fixed value 22354.
                             Buffer.BlockCopy(BitConverter.GetBytes(upd.Offset), 0, sendData, 2, 2)
                             Buffer.BlockCopy(BitConverter.GetBytes(upd.Value), 0, sendData, 4, 2)
-                            Buffer.BlockCopy(BitConverter.GetBytes(CInt(22354)), 0, sendData, 6, 2)
+                            Buffer.BlockCopy(BitConverter.GetBytes(22354), 0, sendData, 6, 2)
                             CANWrapper.Instance.SendCANMsg(m_CfgID, sendData, 8, 0, False, False)
                         End If
                     Next
@@ -558,7 +557,7 @@ Partial Public Class ConfigReader
                 End If
             End If
 
-            If TabCount = 0 Then
+            If LiveRefreshTick = 0 Then
                 InputSrcUpdateLive()
                 CANInputUpdateLive()
             End If

@@ -611,19 +611,19 @@ Partial Public Class ConfigReader
 
 
         ' The bootloader receives on m_CfgID and transmits on m_CfgID - 1.
-        Dim m_Bootloader As New CANBootLoader(FlashCfg.ProductName) With {.CANRxID = m_CfgID, .CANTxID = m_CfgID - 1, .IsFlashCfg = True}
-        m_Bootloader.ControllerName = AvailConnsLst.SelectedItem
-        m_Bootloader.FlashCal = Me.FlashCfg
+        Dim bootloader As New CANBootLoader(FlashCfg.ProductName) With {.CANRxID = m_CfgID, .CANTxID = m_CfgID - 1, .IsFlashCfg = True}
+        bootloader.ControllerName = AvailConnsLst.SelectedItem
+        bootloader.FlashCal = Me.FlashCfg
         ' Polling and live updates are stopped while the bootloader dialog is open and restored
         ' after it closes.
         UpdateTmr.Enabled = False
         FlashCfg.Live = False
 
-        m_Bootloader.USBDirect = m_IsUSBLink
+        bootloader.USBDirect = m_IsUSBLink
 
         ' Holding Ctrl when clicking sets AllFiles on the bootloader.
         If (Control.ModifierKeys = Keys.Control) Then
-            m_Bootloader.AllFiles = True
+            bootloader.AllFiles = True
         End If
 
         If (IxbedorMessageFrm.Show(Me, "Save current calibration", "It is highly recommend to save the current calibration as this will be lost during a firmware upgrade. Click yes to save the current calibration to disk", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, 0) = Windows.Forms.DialogResult.Yes) Then
@@ -649,7 +649,7 @@ Partial Public Class ConfigReader
 
         ' Set before the bootloader dialog runs, whatever its outcome.
         m_HasFWUpdated = True
-        m_Bootloader.ShowDialog(Me)
+        bootloader.ShowDialog(Me)
 
         If (Not FlashCfg Is Nothing) Then
             FlashCfg.Live = True

@@ -407,10 +407,7 @@ Partial Public Class ConfigReader
         LoadWin.FileDlgInitialDirectory = GetSetting("ZalvaTia", "Directories", "CalDir", "C:\")
         LoadWin.FileDlgFilter = "Ixbedor iFace Calibration File (*.sic)|*.sic|Legacy Calibration Files (*.scf)|*.scf"
 
-        Dim sfxn As DialogResult
-        sfxn = LoadWin.ShowDialog()
-
-        If sfxn = System.Windows.Forms.DialogResult.OK Then
+        If LoadWin.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             m_LoadSaveLock = True
 
             SaveSetting("ZalvaTia", "Directories", "CalDir", Path.GetDirectoryName(LoadWin.FileDlgFileName))
@@ -448,9 +445,8 @@ Partial Public Class ConfigReader
                         Dim SaveEntry As New FlashConfig.SaveConfigHistoryEntry
                         SaveEntry.DateTimeOffset = Now
                         SaveEntry.Description = $"Calibration Loaded From File {LoadWin.FileDlgFileName}"
-                        Dim dnsInfo = Dns.GetHostName()
                         SaveEntry.UserName = Environment.UserName
-                        SaveEntry.MachineName = dnsInfo
+                        SaveEntry.MachineName = Dns.GetHostName()
                         SaveEntry.CalibrationData = NewCal.FlashCfgBytes
                         FlashCfg.SaveConfigChangeToHistoryFile(SaveEntry)
                         LoadNewCalFromCompare(cc)
@@ -496,8 +492,7 @@ Partial Public Class ConfigReader
             FlashCfg.GetLostList(LostChanges)
             nOrphans.LoadOprhans(Orphans)
             nOrphans.LoadLostChanges(LostChanges)
-            Dim ans As DialogResult = IxbedorMessageFrm.Show(Me, "Calibration differences", "Some calibration options are not available in the selected device. Do you want to see a list of them?", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, 0)
-            If (ans = DialogResult.Yes) Then
+            If (IxbedorMessageFrm.Show(Me, "Calibration differences", "Some calibration options are not available in the selected device. Do you want to see a list of them?", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, 0) = DialogResult.Yes) Then
                 nOrphans.Show()
             End If
 

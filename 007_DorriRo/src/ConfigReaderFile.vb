@@ -150,28 +150,28 @@ Partial Public Class ConfigReader
             ' Only channels with a name or a nonzero source get a row. i counts shown rows only,
             ' so labels stay consecutive even when channels are skipped.
             If loggerChan.Name <> "" Or loggerChan.Source Then
-                Dim pid As New ExListBox.EXControls.EXListViewItem("Channel " & i)
+                Dim row As New ExListBox.EXControls.EXListViewItem("Channel " & i)
 
 
                 i += 1
-                pid.SubItems.Add(loggerChan.Name)
+                row.SubItems.Add(loggerChan.Name)
                 Dim HasSetVar As Boolean = False
                 If loggerChan.Source Then
                     For Each newvar As ZenroZa.Variable In FlashCfg.GetVariables()
                         If newvar.VarAddr = loggerChan.Source Then
-                            pid.SubItems.Add(newvar.Name)
+                            row.SubItems.Add(newvar.Name)
                             HasSetVar = True
                             Exit For
                         End If
                     Next
                 End If
                 If HasSetVar = False Then
-                    pid.SubItems.Add("None")
+                    row.SubItems.Add("None")
                 End If
 
-                pid.SubItems.Add(New ExListBox.EXControls.EXBoolListViewSubItem(loggerChan.Trigger))
+                row.SubItems.Add(New ExListBox.EXControls.EXBoolListViewSubItem(loggerChan.Trigger))
                 If FlashCfg.HeaderVersion >= 12 Then
-                    pid.SubItems.Add(New ExListBox.EXControls.EXBoolListViewSubItem(loggerChan.Burst))
+                    row.SubItems.Add(New ExListBox.EXControls.EXBoolListViewSubItem(loggerChan.Burst))
                 End If
                 Dim dFormat As String = ""
                 ' Gain sets the decimals shown: a stored 1234 with gain 100 displays as "12.34"
@@ -189,9 +189,9 @@ Partial Public Class ConfigReader
                         Gain = 1
                         dFormat = "F0"
                 End Select
-                pid.SubItems.Add(((loggerChan.TriggerMin / Gain)).ToString(dFormat) & " " & FlashCfg.GetUnitFromName(FlashCfg.GetSourceNameFromAddress(loggerChan.Source)))
-                pid.SubItems.Add(((loggerChan.TriggerMax / Gain)).ToString(dFormat) & " " & FlashCfg.GetUnitFromName(FlashCfg.GetSourceNameFromAddress(loggerChan.Source)))
-                Loggerexlst.Items.Add(pid)
+                row.SubItems.Add(((loggerChan.TriggerMin / Gain)).ToString(dFormat) & " " & FlashCfg.GetUnitFromName(FlashCfg.GetSourceNameFromAddress(loggerChan.Source)))
+                row.SubItems.Add(((loggerChan.TriggerMax / Gain)).ToString(dFormat) & " " & FlashCfg.GetUnitFromName(FlashCfg.GetSourceNameFromAddress(loggerChan.Source)))
+                Loggerexlst.Items.Add(row)
             End If
         Next
     End Sub
@@ -201,7 +201,7 @@ Partial Public Class ConfigReader
         Dim Gain As Single
         Try
             Dim indLogger As Integer = 1
-            Dim heightInt As Integer
+            Dim minCell As Integer
             For Each logger As ZenroZa.LoggerChannels In FlashCfg.m_LoggerChans
                 For Each newvar As ZenroZa.Variable In FlashCfg.GetVariables()
                     If newvar.VarAddr = logger.Source Then
@@ -252,28 +252,28 @@ Partial Public Class ConfigReader
                                     logger.SourceName = FlashCfg.GetSourceNameFromAddress(logger.Source)
                                     logger.Name = itm.SubItems(1).Text
                                     logger.Trigger = CType(itm.SubItems(3), ExListBox.EXControls.EXBoolListViewSubItem).BoolValue
-                                    ' heightInt is the index of the "Trigger min" cell, and
+                                    ' minCell is the index of the "Trigger min" cell, and
                                     ' "Trigger max" follows it.
                                     If FlashCfg.HeaderVersion < 12 Then
-                                        heightInt = 4
+                                        minCell = 4
                                     Else
                                         logger.Burst = CType(itm.SubItems(4), ExListBox.EXControls.EXBoolListViewSubItem).BoolValue
-                                        heightInt = 5
+                                        minCell = 5
                                     End If
                                     ' Cells show the value followed by a space and the unit, e.g.
                                     ' "12.5 V", so only the text before the first space is parsed.
                                     ' A cell without a space is parsed whole. Double.Parse follows
                                     ' the current culture's decimal separator, and text that is
                                     ' not a number throws, which undoes the edit.
-                                    If itm.SubItems(heightInt).Text.IndexOf(CType(" ", Char)) <> -1 Then
-                                        MinVal = Double.Parse(itm.SubItems(heightInt).Text.Substring(0, itm.SubItems(heightInt).Text.IndexOf(CType(" ", Char))))
+                                    If itm.SubItems(minCell).Text.IndexOf(CType(" ", Char)) <> -1 Then
+                                        MinVal = Double.Parse(itm.SubItems(minCell).Text.Substring(0, itm.SubItems(minCell).Text.IndexOf(CType(" ", Char))))
                                     Else
-                                        MinVal = Double.Parse(itm.SubItems(heightInt).Text)
+                                        MinVal = Double.Parse(itm.SubItems(minCell).Text)
                                     End If
-                                    If itm.SubItems(heightInt + 1).Text.IndexOf(CType(" ", Char)) <> -1 Then
-                                        MaxVal = Double.Parse(itm.SubItems(heightInt + 1).Text.Substring(0, itm.SubItems(heightInt + 1).Text.IndexOf(CType(" ", Char))))
+                                    If itm.SubItems(minCell + 1).Text.IndexOf(CType(" ", Char)) <> -1 Then
+                                        MaxVal = Double.Parse(itm.SubItems(minCell + 1).Text.Substring(0, itm.SubItems(minCell + 1).Text.IndexOf(CType(" ", Char))))
                                     Else
-                                        MaxVal = Double.Parse(itm.SubItems(heightInt + 1).Text)
+                                        MaxVal = Double.Parse(itm.SubItems(minCell + 1).Text)
                                     End If
 
                                     UnitName = FlashCfg.GetSourceUnit(newvar.Name, True)
@@ -309,8 +309,8 @@ Partial Public Class ConfigReader
                                     logger.TriggerMin = CInt(MinVal)
                                     logger.TriggerMax = CInt(MaxVal)
                                     logger.SourceType = CType(newvar.Type, UShort)
-                                    itm.SubItems(heightInt).Text = ((logger.TriggerMin / Gain)).ToString(dFormat) & " " & UnitName
-                                    itm.SubItems(heightInt + 1).Text = ((logger.TriggerMax / Gain)).ToString(dFormat) & " " & UnitName
+                                    itm.SubItems(minCell).Text = ((logger.TriggerMin / Gain)).ToString(dFormat) & " " & UnitName
+                                    itm.SubItems(minCell + 1).Text = ((logger.TriggerMax / Gain)).ToString(dFormat) & " " & UnitName
                                     Exit For
                                 End If
                             Next
