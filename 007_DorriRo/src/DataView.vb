@@ -506,8 +506,6 @@ Public Class DataView
     ''' <param name="e">Event arguments</param>
     ''' <remarks></remarks>
     Public Sub ChannelLVSelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-        For Each DT As DataViewType In Curves
-        Next
 
     End Sub
 
@@ -782,24 +780,24 @@ Public Class DataView
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     '' Quick Search For Data Points
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private Function QuickSearch(ByVal DataType As DataViewType, ByVal xPos As Double) As Double
+    Private Function QuickSearch(ByVal Trace As DataViewType, ByVal xPos As Double) As Double
         ' Halving search over Points, which must be in ascending X order. With 8 points the probes
         ' are index 4, then 6 or 2, then 7, 5, 3 or 1; the last pass moves by 1 \ 2 = 0. It
         ' returns the Y at the index where the halving stops, not an interpolated value. Any
         ' exception, such as on an empty trace, yields 0.
         Try
-            Dim Current As Integer = DataType.Points.Count
+            Dim Current As Integer = Trace.Points.Count
             Dim Jump As Integer = Current \ 2
             Current = Jump
             While Jump <> 0
-                If xPos > DataType.Points(Current).X Then
+                If xPos > Trace.Points(Current).X Then
                     Current = Current + Jump \ 2
                 Else
                     Current = Current - Jump \ 2
                 End If
                 Jump = Jump \ 2
             End While
-            Return DataType.Points(Current).Y
+            Return Trace.Points(Current).Y
         Catch
             Return 0
         End Try
@@ -872,16 +870,16 @@ Public Class DataView
 
         cms.Items.Add(New ToolStripSeparator())
 
-        Dim s As ToolStripItem = cms.Items.Add("Add Lane")
-        AddHandler s.Click, AddressOf TsAddLaneClick
+        Dim AddLaneItem As ToolStripItem = cms.Items.Add("Add Lane")
+        AddHandler AddLaneItem.Click, AddressOf TsAddLaneClick
 
-        Dim g As ToolStripItem = cms.Items.Add("Remove Lane")
-        AddHandler g.Click, AddressOf TsRemoveLaneClick
+        Dim RemoveLaneItem As ToolStripItem = cms.Items.Add("Remove Lane")
+        AddHandler RemoveLaneItem.Click, AddressOf TsRemoveLaneClick
 
         cms.Items.Add(New ToolStripSeparator())
 
-        Dim h As ToolStripItem = cms.Items.Add("1:1")
-        AddHandler h.Click, AddressOf ZoomOneToOne
+        Dim OneToOneItem As ToolStripItem = cms.Items.Add("1:1")
+        AddHandler OneToOneItem.Click, AddressOf ZoomOneToOne
     End Sub
 
     ''' <summary>
@@ -977,12 +975,12 @@ Public Class DataView
     ''' <remarks></remarks>
     Public Sub ZG1KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ZG1.KeyUp
         Dim DblXPos As Double
-        Dim DbyYPos As Double
+        Dim DblYPos As Double
         ' R toggles a reference time; while it is set, the status bar also shows the cursor's
         ' distance from it. Keys.Add and Keys.Subtract are the numeric keypad plus and minus.
         If e.KeyData = Keys.R Then
             For Each GP As GraphPane In ZG1.MasterPane.PaneList
-                GP.ReverseTransform(ZG1.PointToClient(Cursor.Position), DblXPos, DbyYPos)
+                GP.ReverseTransform(ZG1.PointToClient(Cursor.Position), DblXPos, DblYPos)
                 Exit For
             Next
             If RefSet Then
@@ -1352,13 +1350,13 @@ Public Class DataView
             SFD.Filter = FILE_FILTER
             If SFD.ShowDialog = Windows.Forms.DialogResult.OK Then
                 SaveSetting("ZalvaTia", "Directories", "Dtemplate", IO.Path.GetDirectoryName(SFD.FileName))
-                Dim Str As New System.IO.StreamWriter(SFD.FileName)
+                Dim Writer As New System.IO.StreamWriter(SFD.FileName)
                 ' Writes the same trace string that GetPersistString appends, without file name or
                 ' range.
-                Str.WriteLine(GetTracePersistentString())
-                Str.Flush()
-                Str.Close()
-                Str.Dispose()
+                Writer.WriteLine(GetTracePersistentString())
+                Writer.Flush()
+                Writer.Close()
+                Writer.Dispose()
                 SaveSetting("ZalvaTia", "Dataview", "LastLayout", GetTracePersistentString())
                 ' Only cleared when a file was chosen; a cancelled dialog leaves the template
                 ' dirty.

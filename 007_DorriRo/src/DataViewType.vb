@@ -117,13 +117,13 @@ Public Class DataViewType
         ' Redraws while every channel is within 50 of 169.
         Do
             red = Int(Rnd() * 255)
-            blue = Int(Rnd() * 255)
             green = Int(Rnd() * 255)
+            blue = Int(Rnd() * 255)
         Loop While Math.Abs(red - 169) < diff AndAlso _
-         Math.Abs(blue - 169) < diff AndAlso
-         Math.Abs(green - 169) < diff
+         Math.Abs(green - 169) < diff AndAlso
+         Math.Abs(blue - 169) < diff
 
-        Me.LineColor = Color.FromArgb(alpha, red, blue, green)
+        Me.LineColor = Color.FromArgb(alpha, red, green, blue)
     End Sub
 
 End Class

@@ -72,7 +72,7 @@ Public Class FlashProtectedWrite
 
     Public Sub ProtectedCalibrationWrite(ByVal TxAddress As Integer)
         Dim TxMsg(7) As Byte
-        Dim RxdCount As Integer
+        Dim TxdCount As Integer
 
         ' Byte 0 is the command, bytes 2–3 are the address, bytes 4–5 are the data (both in
         ' BitConverter order), and bytes 6–7 are fixed.
@@ -109,10 +109,10 @@ Public Class FlashProtectedWrite
                         Buffer.BlockCopy(BitConverter.GetBytes(NewData.Data), 0, TxMsg, 4, 2)
                         ' From the 256th value on, the index divided by 256 is added to the
                         ' command byte. Below that, the first-send command stays &HDA.
-                        If (RxdCount \ 256) Then
-                            TxMsg(0) = &HE9 + RxdCount \ 256
+                        If (TxdCount \ 256) Then
+                            TxMsg(0) = &HE9 + TxdCount \ 256
                         End If
-                        TxMsg(1) = RxdCount
+                        TxMsg(1) = TxdCount
                         ' This adds 10 ms before every frame, so a batch of n values takes at
                         ' least 10·n ms.
                         Threading.Thread.Sleep(10)
@@ -124,7 +124,7 @@ Public Class FlashProtectedWrite
                         TransitionList.Add(NewData)
                         CommsMonitor.AddCommsString("Tx: For 0x" + BitConverter.ToUInt16(TxMsg, 2).ToString("X4") + " With 0x" + BitConverter.ToUInt16(TxMsg, 4).ToString("X4"))
                         DataTxCnt += 4
-                        RxdCount += 1
+                        TxdCount += 1
                     End If
                 Next
             Else
@@ -153,7 +153,7 @@ Public Class FlashProtectedWrite
     End Sub
 
     Public Function ProtectWriteRecieved(ByVal Address As UInt16, ByVal Data As UInt16) As Boolean
-        Dim RxdCount As Integer
+        Dim TxdCount As Integer
         Try
             SyncLock TranListSync
                 For Each TLData As FlashWriteData_t In TransitionList
@@ -177,12 +177,12 @@ Public Class FlashProtectedWrite
                     End If
                 Next
                 ' This counts queued values already sent at least once.
-                RxdCount = NewCalData.FindAll(Function(d) d.Txd = True).Count
+                TxdCount = NewCalData.FindAll(Function(d) d.Txd = True).Count
                 Dim AddData As Boolean = False
-                If ((DataTxCnt < MaxWriteSize) AndAlso (NewCalData.Count > RxdCount)) Then
+                If ((DataTxCnt < MaxWriteSize) AndAlso (NewCalData.Count > TxdCount)) Then
                     AddData = True
                 End If
-                If (RxdCount > TransitionList.Count) OrElse (AddData = True) Then
+                If (TxdCount > TransitionList.Count) OrElse (AddData = True) Then
                     Return False
                 End If
             End SyncLock

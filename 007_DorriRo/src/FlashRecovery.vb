@@ -17,11 +17,11 @@ Public Class FlashRecovery
         Try
             If Not Me.IsDisposed Then
                 If CANMsg.ID = m_CANRxID Then
-                    Dim IDStr As Byte() = New Byte() {&HFA, Asc("M"), Asc("R"), Asc("A"), Asc("M"), &HFA, &H11, &H32}
+                    Dim IDBytes As Byte() = New Byte() {&HFA, Asc("M"), Asc("R"), Asc("A"), Asc("M"), &HFA, &H11, &H32}
 
                     ' Only an exact eight-byte match counts as confirmation; other frames on
                     ' this ID are ignored.
-                    If CompareByte(CANMsg.Data, IDStr) Then
+                    If CompareByte(CANMsg.Data, IDBytes) Then
                         ' Unsubscribe before setting DialogResult so a repeated confirmation
                         ' does not act on a closing form.
                         RemoveHandler CANProcRef.CANMessageRcvd, AddressOf NewCANData

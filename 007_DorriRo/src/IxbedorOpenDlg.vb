@@ -55,7 +55,7 @@ Public Class IxbedorOpenDlg
         End If
     End Sub
 
-    Private Sub FileSelected(ByVal Sender As IWin32Window, ByVal FileSelected As String)
+    Private Sub FileSelected(ByVal Sender As IWin32Window, ByVal FilePath As String)
 
         Try
 
@@ -68,10 +68,10 @@ Public Class IxbedorOpenDlg
             CalNotesTxt.Text = ""
             SWBuildLbl.Text = "SW Build: "
 
-            If FileSelected = "" Or Path.GetExtension(FileSelected) = "" Then Exit Sub
+            If FilePath = "" Or Path.GetExtension(FilePath) = "" Then Exit Sub
 
             ' If this throws, the catch logs the error and the OK button keeps its previous state.
-            m_FlashCfg = New FlashConfig(FileSelected, My.Forms.MainForm)
+            m_FlashCfg = New FlashConfig(FilePath, My.Forms.MainForm)
 
             If Not m_FlashCfg Is Nothing Then
 

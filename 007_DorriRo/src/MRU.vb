@@ -23,12 +23,12 @@ Public Class MRU
             For Each sLine In lines
                 If Not String.IsNullOrEmpty(sLine) Then
                     ' Blank lines and files that no longer exist are dropped on load.
-                    If File.Exists(sLine) Then m_clsMRU.Add(sLine)
+                    If File.Exists(sLine) Then m_RecentFiles.Add(sLine)
                 End If
             Next
         End If
 
-        If m_clsMRU.Count > 0 Then Call UpdateMRU()
+        If m_RecentFiles.Count > 0 Then Call UpdateMRU()
     End Sub
 #End Region
 
@@ -40,7 +40,7 @@ Public Class MRU
             ' AppendAllText only appends, so the old file is deleted first; an empty list leaves
             ' no file.
             If File.Exists(MRUPath) Then System.IO.File.Delete(MRUPath)
-            For Each li In m_clsMRU
+            For Each li In m_RecentFiles
                 System.IO.File.AppendAllText(MRUPath, li & vbCrLf)
             Next
         End If
@@ -55,7 +55,7 @@ Public Class MRU
 #End Region
 
 #Region " Globals "
-    Private m_clsMRU As New List(Of String)
+    Private m_RecentFiles As New List(Of String)
     Private m_MenuItem As ToolStripMenuItem
 
     Private ReadOnly Property MRUPath As String
@@ -78,11 +78,11 @@ Public Class MRU
     Public Sub AddToMRU(Path As String)
         ' The list keeps the newest entry last; a repeat moves to the end, and past five entries
         ' the oldest are dropped.
-        If m_clsMRU.Contains(Path) Then m_clsMRU.Remove(Path)
-        m_clsMRU.Add(Path)
+        If m_RecentFiles.Contains(Path) Then m_RecentFiles.Remove(Path)
+        m_RecentFiles.Add(Path)
 
-        While m_clsMRU.Count > 5
-            m_clsMRU.RemoveAt(0)
+        While m_RecentFiles.Count > 5
+            m_RecentFiles.RemoveAt(0)
         End While
 
         Call UpdateMRU()
@@ -106,8 +106,8 @@ Public Class MRU
         Next
 
         ' Insert new items
-        For i = (m_clsMRU.Count - 1) To 0 Step -1
-            Dim strPath As String = m_clsMRU(i)
+        For i = (m_RecentFiles.Count - 1) To 0 Step -1
+            Dim strPath As String = m_RecentFiles(i)
             Dim miNew As New ToolStripMenuItem(Path.GetFileName(strPath))
             miNew.Tag = "MRU:" & strPath
             AddHandler miNew.Click, AddressOf mnuFileMRU_Click

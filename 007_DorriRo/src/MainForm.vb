@@ -69,7 +69,7 @@ Public Class MainForm
 
     Public Sub New()
 
-        Dim VersionString() As String = Me.GetType.Assembly.GetName.Version.ToString.Split(CChar("."))
+        Dim VersionString() As String = Me.GetType.Assembly.GetName.Version.ToString.Split("."c)
         Dim sCalVersion As String = String.Format("V{0}.{1}.{2}", VersionString(0), VersionString(1), VersionString(2))
         m_sFormTitle = String.Format("Ixbedor iFace {0}", sCalVersion)
         'Create a debug log
@@ -463,9 +463,7 @@ Public Class MainForm
             ElseIf _ListOfAvailableDevices.Length > 1 Then
                 'show list
                 Dim _SearchForm As New CANSelection
-                Dim res As DialogResult
-                res = _SearchForm.ShowDialog(Me)
-                If res = Windows.Forms.DialogResult.OK Then
+                If _SearchForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                     'Connect to the analyser
                     Select Case _SearchForm.SelectedHWBaud.ToLower
 
@@ -490,9 +488,7 @@ Public Class MainForm
             ' selection dialog, which can also choose a remote connection.
             If Windows.Forms.DialogResult.Yes <> IxbedorMessageFrm.Show(Me, "No analysers detected", "No analysers were detected, do you want to run in offline mode?", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, IxbedorMessageFrm.IxbedorMessageIconStyle.NONE) Then
                 Dim _SearchForm As New CANSelection
-                Dim res As DialogResult
-                res = _SearchForm.ShowDialog(Me)
-                If res = Windows.Forms.DialogResult.OK Then
+                If _SearchForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                     'Connect to the analyser
 
                     AddHandler m_CANWrapping.CANDisconnected, AddressOf Me.DisconnectedAnalyser
@@ -554,13 +550,10 @@ Public Class MainForm
     ''' </summary>
     Public Sub CANConnectcmdClick(ByVal sender As Object, ByVal e As EventArgs)
         Dim _SearchForm As New CANSelection
-        Dim res As DialogResult
         CANAliveTmr.Enabled = False
         SaveandDisconnectCAN()
 
-        res = _SearchForm.ShowDialog(Me)
-
-        If res = Windows.Forms.DialogResult.OK Then
+        If _SearchForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             'Connect to the analyser
             AddHandler m_CANWrapping.CANDisconnected, AddressOf Me.DisconnectedAnalyser
             AddHandler m_CANWrapping.CANConnected, AddressOf Me.ConnectedAnalyser
@@ -783,7 +776,7 @@ Public Class MainForm
         For Each Entry As ZipEntry In ZippedFiles
             'Create the zip entries in memory
             If Entry.IsFile Then
-                Dim sData(4095) As Byte
+                Dim buffer(4095) As Byte
                 PathToFiles = PathToFiles & Entry.Name
 
                 ' Every entry must resolve inside the layout's own folder. Names with "..\" or
@@ -797,8 +790,8 @@ Public Class MainForm
 
                 Dim s As Stream = ZippedFiles.GetInputStream(Entry)
 
-                Using streamWriter As FileStream = File.Create(PathToFiles)
-                    ICSharpCode.SharpZipLib.Core.StreamUtils.Copy(s, streamWriter, sData)
+                Using EntryFile As FileStream = File.Create(PathToFiles)
+                    ICSharpCode.SharpZipLib.Core.StreamUtils.Copy(s, EntryFile, buffer)
                 End Using
             End If
         Next
@@ -818,8 +811,7 @@ Public Class MainForm
         ' Any floating windows the restored layout created are closed. The loop runs in reverse
         ' because Close removes them from FloatWindows.
         For i As Integer = Me.m_mainDock.FloatWindows.Count - 1 To 0 Step -1
-            Dim floatForm As Form = CType(m_mainDock.FloatWindows(i), Form)
-            floatForm.Close()
+            m_mainDock.FloatWindows(i).Close()
         Next
         File.Delete(PathToFiles)
     End Sub
@@ -985,9 +977,9 @@ Public Class MainForm
     ''' </summary>
     Public Sub TsCANTransmitClick(ByVal sender As Object, ByVal e As EventArgs) Handles TsCANTransmit.Click
         If CANWrapper.Instance.DeviceType = enumDeviceType.Ixbedor_Analyser Then
-            Dim iFirmware As Single = 0.0
-            If Single.TryParse(CANWrapper.Instance.Firmware, iFirmware) Then
-                If iFirmware >= CANTransmit_SupportRevision Then
+            Dim FirmwareRev As Single = 0.0
+            If Single.TryParse(CANWrapper.Instance.Firmware, FirmwareRev) Then
+                If FirmwareRev >= CANTransmit_SupportRevision Then
 
                     Dim NewForm As New CANTransmit
                     NewForm.Show(m_mainDock, DockState.Document)
@@ -1136,9 +1128,9 @@ Public Class MainForm
     '*******************************************************************************************************************************
     Private Sub LayoutFavouritesComboBox_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
         Dim ctrlTSCB As ToolStripComboBox = sender
-        Dim sLayoutFavouriteName As String = String.Format("{0}\LayoutFavourites\{1}.slf", Path.GetDirectoryName(Application.ExecutablePath), ctrlTSCB.Text)
+        Dim sFileName As String = String.Format("{0}\LayoutFavourites\{1}.slf", Path.GetDirectoryName(Application.ExecutablePath), ctrlTSCB.Text)
         ' Loads LayoutFavourites\<name>.slf, then rebuilds the lists with it selected.
-        LoadProjectFromFile(sLayoutFavouriteName)
+        LoadProjectFromFile(sFileName)
         UpdateFavouriteLayouts(ctrlTSCB.Text)
     End Sub
 
@@ -1380,7 +1372,6 @@ Public Class MainForm
     Private Sub DisconnectedAnalyser()
         m_Disconnected = True
         m_ReconnectName = CANWrapper.Instance.DeviceName
-        Exit Sub
     End Sub
     ''' <summary>
     ''' Restores 250 ms polling after the 5000 ms disconnected rate.
@@ -1595,7 +1586,7 @@ Public Class MainForm
     Public Sub TsDataViewClick(ByVal sender As Object, ByVal e As EventArgs) Handles tsDataView.Click
 
         Dim newTab As New DataView
-        newTab.Show((MainDock), DockState.Document)
+        newTab.Show(MainDock, DockState.Document)
 
     End Sub
 
@@ -1619,8 +1610,7 @@ Public Class MainForm
     Public Sub CommsMonitorToolStripMenuItemClick(ByVal sender As Object, ByVal e As EventArgs) Handles commsMonitorToolStripMenuItem.Click
         Try
 
-            Dim FC As FormCollection = Application.OpenForms
-            For Each openForm As Form In FC
+            For Each openForm As Form In Application.OpenForms
                 If TypeOf (openForm) Is CommsMonitor Then
                     Exit Sub
                 End If
@@ -1673,7 +1663,7 @@ Public Class MainForm
         Dim SRecReader As SRecReader
         Dim CalibData As StreamReader
         Dim Config As FlashConfig
-        Dim ForSim As Boolean
+        Dim LoadedOK As Boolean
 
         OpenFirmwareFile.Filter = "Ixbedor Firmware files(*.suf;*.sff)|*.suf;*.sff|All Files (*.*)|*.*"
         OpenFirmwareFile.InitialDirectory = GetSetting("ZalvaTia", "Directories", "EXTCAL", "c:\")
@@ -1685,8 +1675,8 @@ Public Class MainForm
             CalibData = New StreamReader(OpenFirmwareFile.FileName)
             SRecReader.ReadAndParseFile(CalibData)
 
-            ' ForSim is never assigned here, so FlashConfig receives False.
-            Config = New FlashConfig(SRecReader.FwFlashCfg, ForSim, Me)
+            ' LoadedOK is never assigned here, so FlashConfig receives False.
+            Config = New FlashConfig(SRecReader.FwFlashCfg, LoadedOK, Me)
 
             CalibData.Close()
 
