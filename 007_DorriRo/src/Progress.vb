@@ -64,13 +64,13 @@ Public Class MyPB
     ''' </summary>
     Protected Overrides Sub CreateHandle()
         If Application.RenderWithVisualStyles Then
-            Dim DoNotUse = Application.VisualStyleState
+            Dim PrevStyleState = Application.VisualStyleState
 
             Application.VisualStyleState =
                VisualStyles.VisualStyleState.NoneEnabled
             MyBase.CreateHandle()
             ' Restores the previous state so controls created later keep their styles.
-            Application.VisualStyleState = DoNotUse
+            Application.VisualStyleState = PrevStyleState
         Else
             MyBase.CreateHandle()
         End If

@@ -85,16 +85,16 @@ Public Module ShiftLogging
             If Item(2) = "Blank" Then
                 ListViewItem.BackColor = System.Drawing.Color.LightGray
             Else
-                Dim STimeDif As String = ""
+                Dim FromState As String = ""
                 If oListView.Items.Count <> 0 Then
                     ' Only a full row has 9 subitems, so this copies the previous state text from
                     ' the newest non-blank row.
                     If oListView.Items.Item(0).SubItems.Count = 9 Then
-                        STimeDif = oListView.Items.Item(0).SubItems(2).Text
+                        FromState = oListView.Items.Item(0).SubItems(2).Text
                     End If
                 End If
                 ListViewItem.Text = Item(0)
-                ListViewItem.SubItems.Add(STimeDif)
+                ListViewItem.SubItems.Add(FromState)
                 ListViewItem.SubItems.Add(Item(2))
                 ListViewItem.SubItems.Add(Item(3))
                 ListViewItem.SubItems.Add(Item(4))

@@ -69,7 +69,7 @@ Partial Public Class ShiftSim
 		m_GearInd = GearFieldCmb.SelectedIndex
 		m_TimeInd = TimeFieldCmb.SelectedIndex
 		' With Seconds.Milliseconds, 12.345 in the time column becomes 12345 ms.
-		m_DoMillis = IIf( TimeStyleCmb.Text.Contains(".Milli"), True,False)
+		m_DoMillis = TimeStyleCmb.Text.Contains(".Milli")
 		' Replay runs off the UI thread, and controls are updated through Invoke.
 		t = New Threading.Thread(New Threading.ThreadStart(AddressOf RunSimulation))
 		t.Start
@@ -86,7 +86,7 @@ Partial Public Class ShiftSim
 	
 	Private Sub RunSimulation()
 		Dim curGear As Integer
-		Dim retVal As Integer
+		Dim shiftDir As Integer
 		Dim startTime As Integer
 		Dim waitStart As Integer
 		Try	
@@ -121,18 +121,18 @@ Partial Public Class ShiftSim
 						Loop
 						' Only the direction counts, so going from 3 to 5 sends one upshift pulse.
 						If curGear = m_ShiftData(i)(1) Then
-							retVal = 0
+							shiftDir = 0
 						ElseIf curGear > m_ShiftData(i)(1) Then
-							retVal = -1
+							shiftDir = -1
 						ElseIf curGear < m_ShiftData(i)(1) Then
-							retVal = 1
+							shiftDir = 1
 						End If
 						curGear = m_ShiftData(i)(1)
 						Me.GearNumLbl.Invoke(New MethodInvoker(Sub() Me.GearNumLbl.Text = "Gear: " & curGear.ToString()))
-						If retVal > 0 Then
+						If shiftDir > 0 Then
 							m_CANMsg.Data(0) = &H00
 							m_CANMsg.Data(1) = &HFF	
-						ElseIf retVal < 0 Then
+						ElseIf shiftDir < 0 Then
 							m_CANMsg.Data(0) = &HFF
 							m_CANMsg.Data(1) = &H00	
 						Else

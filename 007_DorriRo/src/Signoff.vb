@@ -73,11 +73,11 @@ Public Class Signoff
         ' Add any initialization after the InitializeComponent() call.
         ' This code is kinda mental, it just gets all the CAN identifier data from the settings, deserialises it and 
         ' hands it to the data array used for display and file writing
-        Dim XMLStr As String = GetSetting("ZalvaTia", "Directories", "Signoff", "")
+        Dim SetupFileName As String = GetSetting("ZalvaTia", "Directories", "Signoff", "")
         ' An empty setting leaves m_DataArray empty, and Run then refuses to start.
-        If XMLStr <> "" Then
+        If SetupFileName <> "" Then
             Dim SignOffDataVec As New ArrayList
-            SignOffHelper.DeSerialise(SignOffDataVec, XMLStr)
+            SignOffHelper.DeSerialise(SignOffDataVec, SetupFileName)
             m_DataArray = SignOffDataVec
         End If
 
@@ -142,9 +142,9 @@ Public Class Signoff
                     Else
                         'Code for little endian.
                         'Isolate start bit pos
-                        Dim TempULng As ULong = (CULng(Math.Pow(2, Dataob.Length) - 1)) << Dataob.Startbit
+                        Dim BitMask As ULong = (CULng(Math.Pow(2, Dataob.Length) - 1)) << Dataob.Startbit
                         'Mask with tempulong so now just start bit pos
-                        TempUint16 = (TempULong And TempULng) >> Dataob.Startbit
+                        TempUint16 = (TempULong And BitMask) >> Dataob.Startbit
                     End If
 
                     ' The 16 bits are read as two's complement, so a value only goes negative when
@@ -322,7 +322,7 @@ Public Class Signoff
         End Try
     End Sub
 
-    Private Sub LeakTest_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub Signoff_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         ' A due time of 2000 ms with period 0 gives one callback, 2 s after the form first shows.
         DelTmr = New System.Threading.Timer(AddressOf StartGraph, Nothing, 2000, 0)
     End Sub

@@ -81,7 +81,7 @@ Public Class SignoffSetup
             ExDispCmb.Name = "DisplayType"
 
             ' Column order fixes the SubItems indices used in LoadRowsFromList, AddRowCmd_Click,
-            ' SetupExList_ItemUpdated and SaveToFile; all of them must change together.
+            ' SetupExList_ItemUpdated and FillListFromRows; all of them must change together.
             SetupExList.Columns.Clear()
             ' Setup the coloumns of the IxbedorListView that will display the various items.
             SetupExList.Columns.Add(New ExListBox.EXControls.EXEditableColumnHeader("Name", 150))
@@ -113,7 +113,7 @@ Public Class SignoffSetup
 
                 Dim datarow As New ExListBox.EXControls.EXListViewItem(q.Name)
                 ' The ID is shown as hex, padded to at least 3 digits, so 256 becomes "0x100";
-                ' SaveToFile strips "0x" and parses it back as hex.
+                ' FillListFromRows strips "0x" and parses it back as hex.
                 datarow.SubItems.Add("0x" & q.ID.ToString("X3"))
                 datarow.SubItems.Add(q.Startbit.ToString())
                 datarow.SubItems.Add(q.Length.ToString())
@@ -144,7 +144,7 @@ Public Class SignoffSetup
             row.SubItems.Add(New ExListBox.EXControls.EXBoolListViewSubItem(False))
             row.SubItems.Add("")
             row.SubItems.Add("F0")
-            ' This text must match an ExCmb item so SaveToFile can resolve it to an index, here 6.
+            ' This text must match an ExCmb item so FillListFromRows can resolve it to an index, here 6.
             row.SubItems.Add("Logged")    ' set default option to be logged.
             SetupExList.Items.Add(row)
             m_IsDirty = True
@@ -159,9 +159,9 @@ Public Class SignoffSetup
             If SetupExList.SelectedItems.Count <> 0 Then
                 If IxbedorMessageFrm.Show(Me, "Confirm delete", "Are you sure you want to delete the items", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, 0) = Windows.Forms.DialogResult.Yes Then
                     ' The loop walks backwards because each Remove shrinks SelectedItems.
-                    For xxx As Integer = SetupExList.SelectedItems.Count - 1 To 0 Step -1
+                    For i As Integer = SetupExList.SelectedItems.Count - 1 To 0 Step -1
 
-                        SetupExList.SelectedItems(xxx).Remove()
+                        SetupExList.SelectedItems(i).Remove()
                     Next
                 End If
             End If
@@ -189,7 +189,7 @@ Public Class SignoffSetup
                 itm.SubItems.Item(0).Text = "Logger Item"
             End If
 
-            ' This keeps the "0x" prefix that SaveToFile strips before hex parsing, so "1A"
+            ' This keeps the "0x" prefix that FillListFromRows strips before hex parsing, so "1A"
             ' becomes "0x1A".
             If itm.SubItems.Item(1).Text.Contains("0x") = False Then
                 itm.SubItems.Item(1).Text = "0x" & itm.SubItems.Item(1).Text
@@ -241,7 +241,7 @@ Public Class SignoffSetup
         Me.Close()
     End Sub
 
-    Private Sub SaveToFile(ByVal Al As ArrayList)
+    Private Sub FillListFromRows(ByVal Al As ArrayList)
         Try
             ' A new SignOffData is made for each row, so every list entry is a separate object
             ' rather than the same one added repeatedly.
@@ -256,10 +256,10 @@ Public Class SignoffSetup
                 q.Startbit = CInt(itm.SubItems.Item(2).Text)
                 q.Length = CInt(itm.SubItems.Item(3).Text)
                 q.Gain = CDbl(itm.SubItems.Item(4).Text)
-                q.BigEndian = CBool(DirectCast(itm.SubItems(5), ExListBox.EXControls.EXBoolListViewSubItem).MyValue)
-                q.Signed = CBool(DirectCast(itm.SubItems(6), ExListBox.EXControls.EXBoolListViewSubItem).MyValue)
-                q.Unit = CStr(itm.SubItems.Item(7).Text)
-                q.Format = CStr(itm.SubItems.Item(8).Text)
+                q.BigEndian = DirectCast(itm.SubItems(5), ExListBox.EXControls.EXBoolListViewSubItem).MyValue
+                q.Signed = DirectCast(itm.SubItems(6), ExListBox.EXControls.EXBoolListViewSubItem).MyValue
+                q.Unit = itm.SubItems.Item(7).Text
+                q.Format = itm.SubItems.Item(8).Text
 
                 ' This maps the Style text back to its ExCmb index. If nothing matches,
                 ' LoggerStyle keeps whatever a new SignOffData holds.
@@ -298,10 +298,9 @@ Public Class SignoffSetup
                         ' fill out the new signoff list.
                         Dim newAl As New ArrayList
                         ' This will fill the Newal arraylist with the current setup
-                        SaveToFile(newAl)
+                        FillListFromRows(newAl)
                         ' Serialize it.
                         SignOffHelper.Serialise(newAl, dlg.FileName)
-                        mDataTypesAL = Nothing
                         mDataTypesAL = newAl
                         SaveSetting("ZalvaTia", "Directories", "Signoff", dlg.FileName)
                     End If

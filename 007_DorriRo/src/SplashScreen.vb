@@ -231,27 +231,26 @@ Public Class SplashScreen
             ReDim surrondingcolors(0)
 
             ' Determine shaded colour
-            Dim iR As Integer = 255
+            Dim iAlpha As Integer = 255
             ' Each shade channel is taken from the next channel of m_oSplashScreenColour and
             ' darkened: with (0, 47, 53, 59) and 35 this gives 12, 18 and 24.
-            Dim iG As Integer = m_oSplashScreenColour.R - m_iShadeDarken
-            Dim iB As Integer = m_oSplashScreenColour.G - m_iShadeDarken
-            Dim iA As Integer = m_oSplashScreenColour.B - m_iShadeDarken
+            Dim iRed As Integer = m_oSplashScreenColour.R - m_iShadeDarken
+            Dim iGreen As Integer = m_oSplashScreenColour.G - m_iShadeDarken
+            Dim iBlue As Integer = m_oSplashScreenColour.B - m_iShadeDarken
 
             ' Keeps every channel in 0 to 255; a negative m_iShadeDarken lightens and could pass
             ' 255.
-            If iR > 255 Then iR = 255
-            If iR < 0 Then iR = 0
-            If iG > 255 Then iG = 255
-            If iG < 0 Then iG = 0
-            If iB > 255 Then iB = 255
-            If iB < 0 Then iB = 0
-            If iA > 255 Then iA = 255
-            If iA < 0 Then iA = 0
+            If iAlpha > 255 Then iAlpha = 255
+            If iAlpha < 0 Then iAlpha = 0
+            If iRed > 255 Then iRed = 255
+            If iRed < 0 Then iRed = 0
+            If iGreen > 255 Then iGreen = 255
+            If iGreen < 0 Then iGreen = 0
+            If iBlue > 255 Then iBlue = 255
+            If iBlue < 0 Then iBlue = 0
 
-            ' FromArgb takes alpha first, so iR is the alpha: the edge colour is opaque (12, 18,
-            ' 24).
-            colorblend = Color.FromArgb(iR, iG, iB, iA)
+            ' FromArgb takes alpha first: the edge colour is opaque (12, 18, 24).
+            colorblend = Color.FromArgb(iAlpha, iRed, iGreen, iBlue)
 
             ' create the inner color
             Dim innercolor As Color = m_oSplashScreenColour
@@ -327,12 +326,10 @@ Public Class SplashScreen
             ' Self padding has been removed so that rounded corners and shadow offset
             ' are not impeded. This is instead handled through updating moFormGraphicsPath
             ' and moShadowGraphicsPath values
-            Dim iFormShadowOffsetX As Integer = m_ptShadowOffset.X
-            Dim iFormShadowOffsetY As Integer = m_ptShadowOffset.Y
 
             ' Create form region graphics paths and rounded rectangles for both background and shadow
             Dim rectForm As Rectangle = New Rectangle(0, 0, m_iSplashScreenWidth, m_iSplashScreenHeight)
-            Dim rectShadow As Rectangle = New Rectangle(0 + iFormShadowOffsetX, 0 + iFormShadowOffsetY, m_iSplashScreenWidth, m_iSplashScreenHeight)
+            Dim rectShadow As Rectangle = New Rectangle(m_ptShadowOffset.X, m_ptShadowOffset.Y, m_iSplashScreenWidth, m_iSplashScreenHeight)
             DrawRoundRectangle(moFormGraphicsPath, rectForm, m_iRadius)
             DrawRoundRectangle(moShadowGraphicsPath, rectShadow, m_iRadius)
 

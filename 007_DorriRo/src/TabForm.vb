@@ -126,8 +126,6 @@ Public Class TabForm
 
         If bFoundActive Then
 
-            bFoundActive = False
-
             For Each c As Control In MyBase.Controls
                 If TypeOf c Is SimpleTextControl.SimpleTxtCtrl Then
                     Dim Tcontrol As SimpleTextControl.SimpleTxtCtrl = CType(c, SimpleTextControl.SimpleTxtCtrl)
@@ -257,7 +255,7 @@ Public Class TabForm
 
         Try
             Dim Ctrl As Control
-            Dim txtTemp As Xml.XmlNode
+            Dim typeNode As Xml.XmlNode
             Dim GraphColourScheme As New SimpleTextControl.ColourScheme
 
             LoadScheme(GraphColourScheme)
@@ -265,8 +263,8 @@ Public Class TabForm
             For Each ChildNode As Xml.XmlNode In XMLNode.ChildNodes()
                 Select Case (ChildNode.Name)
                     Case ("ControlV2")   ' Version 2 controls
-                        txtTemp = ChildNode.SelectSingleNode("Type")
-                        Dim sCtrlName As String = txtTemp.InnerText
+                        typeNode = ChildNode.SelectSingleNode("Type")
+                        Dim sCtrlName As String = typeNode.InnerText
 
                         Select Case sCtrlName
                             Case ("SimpleTextControl.SimpleTxtCtrl")
@@ -284,37 +282,36 @@ Public Class TabForm
                         End Select
 
                         For Each PropNode As Xml.XmlNode In ChildNode.ChildNodes()
-                            txtTemp = PropNode
                             Dim Properties As System.Reflection.PropertyInfo() = Ctrl.GetType().GetProperties()
                             For Each Prop As System.Reflection.PropertyInfo In Properties
                                 ' Each XML element is matched to a property by its element name.
                                 ' Property types not listed below, such as Integer or Size, are
                                 ' silently left at their defaults.
-                                If Prop.Name = txtTemp.Name Then
+                                If Prop.Name = PropNode.Name Then
                                     If Prop.PropertyType Is GetType(System.String) Then
-                                        Prop.SetValue(Ctrl, txtTemp.InnerText, Nothing)
+                                        Prop.SetValue(Ctrl, PropNode.InnerText, Nothing)
                                     ElseIf Prop.PropertyType Is GetType(UInt32) Then
-                                        Prop.SetValue(Ctrl, UInt32.Parse(txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, UInt32.Parse(PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(Byte) Then
-                                        Prop.SetValue(Ctrl, Byte.Parse(txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, Byte.Parse(PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(Boolean) Then
-                                        Prop.SetValue(Ctrl, Boolean.Parse(txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, Boolean.Parse(PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(Double) Then
-                                        Prop.SetValue(Ctrl, Double.Parse(txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, Double.Parse(PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(System.Drawing.Color) Then
                                         ' Color.ToString yields text such as "Color [Red]". The
                                         ' bracket is at index 6 and the length is 11, so
                                         ' Substring(7, 11 - 6 - 2) gives "Red", which FromName
                                         ' turns back into a colour.
-                                        Prop.SetValue(Ctrl, Drawing.Color.FromName((txtTemp.InnerText.Substring(txtTemp.InnerText.IndexOf("["c) + 1, txtTemp.InnerText.Length - txtTemp.InnerText.IndexOf("["c) - 2))), Nothing)
+                                        Prop.SetValue(Ctrl, Drawing.Color.FromName((PropNode.InnerText.Substring(PropNode.InnerText.IndexOf("["c) + 1, PropNode.InnerText.Length - PropNode.InnerText.IndexOf("["c) - 2))), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(CANProcessorMessages.EndianType) Then
-                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(CANProcessorMessages.EndianType), txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(CANProcessorMessages.EndianType), PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(SimpleTextControl.SimpleTxtCtrl.CtrlType) Then
-                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(SimpleTextControl.SimpleTxtCtrl.CtrlType), txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(SimpleTextControl.SimpleTxtCtrl.CtrlType), PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(TimeGraphControl.TimeGraph.enumGraphType) Then
-                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(TimeGraphControl.TimeGraph.enumGraphType), txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(TimeGraphControl.TimeGraph.enumGraphType), PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(TimeGraphControl.TimeGraph.enumGraphTimespan) Then
-                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(TimeGraphControl.TimeGraph.enumGraphTimespan), txtTemp.InnerText), Nothing)
+                                        Prop.SetValue(Ctrl, System.Enum.Parse(GetType(TimeGraphControl.TimeGraph.enumGraphTimespan), PropNode.InnerText), Nothing)
                                     End If
                                     Exit For
                                 End If
@@ -372,17 +369,17 @@ Public Class TabForm
                     ' afterwards means the parameter is replaced under its old name rather than
                     ' edited in place. If PropName no longer resolves, cpm is Nothing; the
                     ' exception is logged and nothing is edited.
-                    Dim sManuallyEnteredName As String = cpm.Name
+                    Dim sOriginalName As String = cpm.Name
 
                     Dim frmMsgDesc As New CANMessageDescribe(cpm)
 
                     frmMsgDesc.ShowDialog(MyBase.ParentForm)
                     cpm = frmMsgDesc.CANParam
 
-                    If (sManuallyEnteredName = cpm.Name) Then
+                    If (sOriginalName = cpm.Name) Then
                         cp.EditCANParameter(cpm)
                     Else
-                        cp.ReplaceCANParameter(cpm, sManuallyEnteredName)
+                        cp.ReplaceCANParameter(cpm, sOriginalName)
 
                         ' After a rename, the gauge must follow the new name or the next timer
                         ' tick will find no parameter and remove it.
@@ -500,39 +497,39 @@ Public Class TabForm
         Dim sType As String
         Dim sNotes As String
 
-        Dim txtTemp As Xml.XmlNode
+        Dim valueNode As Xml.XmlNode
 
         ' Legacy Loc and Size are stored as "x,y" and "w,h". A missing element leaves the value at
         ' 0,0.
-        txtTemp = xNode.SelectSingleNode("Loc")
-        If Not txtTemp Is Nothing Then
-            sValue = txtTemp.InnerText
+        valueNode = xNode.SelectSingleNode("Loc")
+        If Not valueNode Is Nothing Then
+            sValue = valueNode.InnerText
             pLoc = New Point(Integer.Parse(sValue.Split(","c)(0)), Integer.Parse(sValue.Split(","c)(1)))
         End If
-        txtTemp = xNode.SelectSingleNode("Size")
-        If Not txtTemp Is Nothing Then
-            sValue = txtTemp.InnerText
+        valueNode = xNode.SelectSingleNode("Size")
+        If Not valueNode Is Nothing Then
+            sValue = valueNode.InnerText
             pSize = New Size(Integer.Parse(sValue.Split(","c)(0)), Integer.Parse(sValue.Split(","c)(1)))
         End If
-        txtTemp = xNode.SelectSingleNode("Name")
-        If Not txtTemp Is Nothing Then
-            sName = txtTemp.InnerText
+        valueNode = xNode.SelectSingleNode("Name")
+        If Not valueNode Is Nothing Then
+            sName = valueNode.InnerText
         End If
-        txtTemp = xNode.SelectSingleNode("Stretch")
-        If Not txtTemp Is Nothing Then
-            sValue = txtTemp.InnerText
+        valueNode = xNode.SelectSingleNode("Stretch")
+        If Not valueNode Is Nothing Then
+            sValue = valueNode.InnerText
             bStretch = Boolean.Parse(sValue)
         End If
-        txtTemp = xNode.SelectSingleNode("Type")
-        If Not txtTemp Is Nothing Then
-            sType = txtTemp.InnerText
+        valueNode = xNode.SelectSingleNode("Type")
+        If Not valueNode Is Nothing Then
+            sType = valueNode.InnerText
         Else
             ' A legacy element without a Type is treated as a number gauge.
             sType = "NumberGauge"
         End If
-        txtTemp = xNode.SelectSingleNode("Notes")
-        If Not txtTemp Is Nothing Then
-            sNotes = txtTemp.InnerText
+        valueNode = xNode.SelectSingleNode("Notes")
+        If Not valueNode Is Nothing Then
+            sNotes = valueNode.InnerText
         Else
             sNotes = ""
         End If

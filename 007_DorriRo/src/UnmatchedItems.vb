@@ -28,10 +28,9 @@ Public Partial Class UnmatchedItems
             tableLayoutPanel.ColumnCount = 1
             tableLayoutPanel.GrowStyle = TableLayoutPanelGrowStyle.AddRows
             tableLayoutPanel.AutoSizeMode = AutoSizeMode.GrowAndShrink
-            Dim TablePadding As Padding = tableLayoutPanel.Padding
             ' The right padding equals the vertical scroll bar width so the bar does not cover the
             ' controls when the list scrolls.
-            tableLayoutPanel.Padding = New Padding(Me.Padding.Left, Me.Padding.Top, SystemInformation.VerticalScrollBarWidth, TablePadding.Bottom)
+            tableLayoutPanel.Padding = New Padding(Me.Padding.Left, Me.Padding.Top, SystemInformation.VerticalScrollBarWidth, tableLayoutPanel.Padding.Bottom)
             tableLayoutPanel.Visible = True
             tableLayoutPanel.AutoScroll = True
 
@@ -78,7 +77,7 @@ Public Partial Class UnmatchedItems
                             IsCombo = True
                             comboItems = DisplayHelper.GetComboStrings(CInt(CType(var, Configureable16Bit).Type))
                             ''Special case for these types - load the outputs name from the main collection to get full list
-                            If (CType(var, Configureable16Bit).Type = 86) Then
+                            If (CType(var, Configureable16Bit).Type = CONFIGURABLE_TYPE.VMM_TYPEOUTPUT) Then
                                 ' With several ConfigReader tabs open, the last one in
                                 ' MainDock.Contents sets the size.
                                 For Each tabinst As WeifenLuo.WinFormsUI.Docking.DockContent In MainForm.MainDock.Contents
@@ -88,7 +87,7 @@ Public Partial Class UnmatchedItems
                                         ' 12, with extra slots left Nothing and surplus strings
                                         ' dropped.
                                         ReDim Preserve comboItems( _
-                                                                   CType(CType(tabinst, ConfigReader).FlashCfg.MaxOutputs, Integer))
+                                                                   CType(tabinst, ConfigReader).FlashCfg.MaxOutputs)
                                     End If
                                 Next
                             End If

@@ -64,7 +64,7 @@ Partial Public Class EnumList
                 Exit Sub
             Else
                 ' A text containing "@" or ETX makes the entry unreadable on reload.
-                strenum &= item.Text & "@" & item.SubItems(1).Text & "" & Chr(3)
+                strenum &= item.Text & "@" & item.SubItems(1).Text & Chr(3)
             End If
         Next
         If strenum.Length > 0 Then strenum = strenum.Substring(0, strenum.Length - 1)
