@@ -164,7 +164,7 @@ namespace DBC_ReadWriter
                         // the conversion in Signal.
                         if (signal.BigEndian)
                         {
-                            SignalLine = SignalLine + (signal.StartBit / 8 * 8 + 7 - signal.StartBit % 8).ToString();
+                            SignalLine = SignalLine + Signal.TurnInByte(signal.StartBit).ToString();
                         }
                         else
                         {

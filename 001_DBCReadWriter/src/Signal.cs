@@ -66,6 +66,15 @@ namespace DBC_ReadWriter
         }    
 
         public Signal() { }
+
+        /// <summary>
+        /// Turns a bit number around within its byte (bit 7 of a byte becomes bit 0 and 0 becomes
+        /// 7). Turning twice gives the number back, so WriteDBC uses it to undo the conversion.
+        /// </summary>
+        internal static int TurnInByte(int Bit)
+        {
+            return Bit / 8 * 8 + 7 - Bit % 8;
+        }
         public Signal(string SignalLine)
         {
             try
@@ -113,11 +122,7 @@ namespace DBC_ReadWriter
                 // becomes 0; a start bit of 0 becomes 7.
                 if (m_BigEndian)
                 {
-                    int qoutient = m_StartBit / 8;
-                    int remainder = m_StartBit % 8;
-                    remainder = 8 - 1 - remainder;
-                    remainder += 8 * qoutient;
-                    m_StartBit = remainder;
+                    m_StartBit = TurnInByte(m_StartBit);
                 }
 
                 string[] DSplit = parts[5].Split(',');
