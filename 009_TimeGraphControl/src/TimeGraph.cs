@@ -532,6 +532,12 @@ namespace TimeGraphControl
             }
         }
 
+        // A value outside the series' viewable range is drawn as a break.
+        private static double ViewableOrBreak(GraphSeriesProperties gsp, double dblYValue)
+        {
+            return (dblYValue >= gsp.CANParameter.MinViewable && dblYValue <= gsp.CANParameter.MaxViewable) ? dblYValue : double.NaN;
+        }
+
         // Based on name, add a point to the correct graph
         public void AddPoint(String sName, double dblXValue, double dblYValue)
         {
@@ -565,7 +571,7 @@ namespace TimeGraphControl
                         {
                             gpPrevPoint = new GraphPoint();
                             gpPrevPoint.Value_X = dblXValue;
-                            gpPrevPoint.Value_Y = (gsp.LastValueY >= gsp.CANParameter.MinViewable && gsp.LastValueY <= gsp.CANParameter.MaxViewable) ? gsp.LastValueY : double.NaN;
+                            gpPrevPoint.Value_Y = ViewableOrBreak(gsp, gsp.LastValueY);
                         }
 
                         gpNewPoint.Value_X = dblXValue;
@@ -660,7 +666,7 @@ namespace TimeGraphControl
 
                                     seriesPoints = new SeriesPoint[1];
                                     seriesPoints[0].X = dblCalculatedXValue;
-                                    seriesPoints[0].Y = (gsp.LastValueY >= gsp.CANParameter.MinViewable && gsp.LastValueY <= gsp.CANParameter.MaxViewable) ? gsp.LastValueY : double.NaN;
+                                    seriesPoints[0].Y = ViewableOrBreak(gsp, gsp.LastValueY);
 
                                     gsp.LastValueX = dblCalculatedXValue;
 
