@@ -30,7 +30,9 @@ Public Class CANWrapper
 
         If m_oCANWrapperInstance Is Nothing Then
             SyncLock m_oCANWrapperLock
-                m_oCANWrapperInstance = New CANWrapper()
+                If m_oCANWrapperInstance Is Nothing Then
+                    m_oCANWrapperInstance = New CANWrapper()
+                End If
             End SyncLock
         End If
         Return m_oCANWrapperInstance
