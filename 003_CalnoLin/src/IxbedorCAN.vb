@@ -409,7 +409,7 @@ Public Class IxbedorCAN
     End Function
 
     Public Function Connect(ByVal ConnectStr As String, ByVal Baud As Integer) As Boolean
-        Dim ret As Boolean = True
+        Dim ret As Boolean = False
         Dim ftdStat As FTDI.FT_STATUS
         Dim ftdiNumDev As UInt32
 
@@ -520,6 +520,9 @@ Public Class IxbedorCAN
         Catch ex As Exception
             'Ugly
             DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+            If m_FTDI IsNot Nothing AndAlso m_FTDI.IsOpen Then
+                m_FTDI.Close()
+            End If
             Return ret
         End Try
     End Function
@@ -586,6 +589,8 @@ Public Class IxbedorCAN
                 'Flush data from our buffers
                 FlushData(m_FTDI)
 
+                m_FTDI.Close()
+
             Else
                 Return False
             End If
@@ -625,7 +630,9 @@ Public Class IxbedorCAN
             Dim ftFC As FTDI.FT_FLOW_CONTROL
 
             'Check the firmware
-            DoFWCheck(FirmWareFile)
+            If DoFWCheck(FirmWareFile) <> 0 Then
+                Return False
+            End If
 
             ' An open device is reused. Otherwise the device is looked up by serial number in
             ' DevStr and opened here.
@@ -855,6 +862,7 @@ Public Class IxbedorCAN
         ps.Start()
 
         m_WriteRowCnt = 0
+        m_WrittenRowCnt = 0
 
         While Not ps.HasExited
             Dim line As String
@@ -977,7 +985,8 @@ Public Class IxbedorCAN
         Else
 
             If m_SoftReset Then
-                TxBuff(8) = 2
+                TxBuff(8) = TxBuff(8) Or 2
+                m_SoftReset = False
             End If
 
         End If
@@ -1067,7 +1076,7 @@ Public Class IxbedorCAN
                 Return RemoteConnection.Instance().SendServerData(TxBuff, TxBuff.Length)
             End If
 
-            If CheckError(m_FTDI.Write(TxBuff, TxBuff.Length, ftWritten)) Then
+            If Not CheckError(m_FTDI.Write(TxBuff, TxBuff.Length, ftWritten)) Then
 
 
                 If ftWritten <> TxBuff.Length Then
@@ -1576,9 +1585,8 @@ NextData:
                     If BitConverter.ToUInt16(RxBytes, 1) = &HFFFF Then
                         DataFile.Close()
                         RaiseEvent SDLogDataDownloadedAll()
-                        ' After a full SD download ends, the large-transaction mode stays on.
-                        ' Later 0xDB/0xDC markers are still framed as 1028-byte packets.
-                        m_LargeTransaction = True
+                        ' After a full SD download ends, the large-transaction mode is turned off.
+                        m_LargeTransaction = False
                         DataFile = Nothing
                     Else
 
@@ -1743,9 +1751,11 @@ NextData:
     ' This code added by Visual Basic to correctly implement the disposable pattern.
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
 
-        ' Disposing does not close the port or stop the threads. Release does that.
+        ' Disposing calls Release, which closes the port and stops the threads.
         If Not m_Disposed Then
-
+            If disposing Then
+                Release()
+            End If
         End If
 
         m_Disposed = True

@@ -170,6 +170,20 @@ Public Class CalnoLinTests
             Dim Expected As Byte() = {&HCF, 2, 100, 0, 0, 0, &H23, 1, 0, 0, &HAA, &HBB, 0, 0, 0, 0, 0, 0, 0}
             Expected(18) = StandInAnalyser.Sum(Expected.Take(18))
             Assert.True(Analyser.SentHas(Expected))
+
+            ' A firmware file that fails the loader's check is refused before the analyser is
+            ' soft-reset into its boot loader (heartbeat byte 8, bit 1).
+            Dim Loader As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "ds30LoaderConsole"))
+            Dim OldPath As String = Environment.GetEnvironmentVariable("PATH")
+            Dim BadHex As String = Path.Combine(Analyser.Folder, "bad.hex")
+            File.WriteAllText(BadHex, "not a hex file" & vbLf)
+            Environment.SetEnvironmentVariable("PATH", OldPath & Path.PathSeparator & Loader)
+            Try
+                Assert.False(CANWrapper.Instance.UpgradeFirmware(CANWrapper.Instance.DeviceName, BadHex))
+            Finally
+                Environment.SetEnvironmentVariable("PATH", OldPath)
+            End Try
+            Assert.DoesNotContain(Analyser.Packets(), Function(P) P(0) = &HCE AndAlso (P(8) And 2) <> 0)
         End Using
     End Sub
 
