@@ -446,6 +446,8 @@ Partial Public Class SimpleTxtCtrl
         'Might not want to be checking enums in this control, but we check it anway
         If m_dblOutputValue Mod 1 = 0 Then
             m_EnumTxt = m_oCanParameter.GetEnumFromVal(CInt(m_dblOutputValue))
+        Else
+            m_EnumTxt = ""
         End If
 
         ' These assign the fields directly, so the ValueText setter's Trim is bypassed.
@@ -672,16 +674,17 @@ Partial Public Class SimpleTxtCtrl
 
             'Sort out font size fit the main value number in
             Sizer = grfx.MeasureString(ValueText.Trim, New Font(m_ColourScheme.Font.FontFamily, FontSize, m_ColourScheme.Font.Style))
-            Dim SizerHeading As SizeF = grfx.MeasureString(m_Text.Trim, New Font(Me.Font.FontFamily, FontSize, Me.Font.Style))
+            Dim SizerHeading As SizeF = grfx.MeasureString(m_Text.Trim, New Font(m_ColourScheme.Font.FontFamily, FontSize, m_ColourScheme.Font.Style))
 
             ' The font grows in 0.5 point steps from 6. It stops at the first size where either
             ' the value or the header reaches the centre width less 30.
             While (Sizer.Width < (CenterRect.Width - 30) _
-                AndAlso SizerHeading.Width < (CenterRect.Width - 30))
+                AndAlso SizerHeading.Width < (CenterRect.Width - 30) _
+                AndAlso (ValueText.Trim <> "" OrElse m_Text.Trim <> ""))
 
                 FontSize += 0.5
                 Sizer = grfx.MeasureString(ValueText.Trim, New Font(m_ColourScheme.Font.FontFamily, FontSize, m_ColourScheme.Font.Style))
-                SizerHeading = grfx.MeasureString(m_Text.Trim, New Font(Me.Font.FontFamily, FontSize, Me.Font.Style))
+                SizerHeading = grfx.MeasureString(m_Text.Trim, New Font(m_ColourScheme.Font.FontFamily, FontSize, m_ColourScheme.Font.Style))
             End While
 
             ' The value is drawn just above the centre line and the header just below it.
@@ -719,7 +722,7 @@ Partial Public Class SimpleTxtCtrl
             ' Linear position between the viewable limits. For example, MinViewable 0, MaxViewable
             ' 200 and a peak of 150 give 0.75, so the needle sits at 134 + 202.5 degrees.
             Dim dblPercent As Double = (m_Peak - Me.MinViewable) / (Me.MaxViewable - Me.MinViewable)
-            If Me.ValueNumeric > Me.MaxViewable Then dblPercent = 1
+            If Me.ValueNumeric > Me.MaxViewable OrElse dblPercent > 1 Then dblPercent = 1
             ' The needle is a 2 degree wedge starting at 134, so it straddles the value angle. It
             ' is drawn at full radius, and the caller paints the centre disc afterwards to hide
             ' its inner part.
@@ -806,9 +809,9 @@ Partial Public Class SimpleTxtCtrl
                 grfx.DrawString(m_Text, m_ColourScheme.Font, New SolidBrush(m_ColourScheme.FontColour), 15, 1) 'label
                 Sizer = grfx.MeasureString(m_ValueText, m_ColourScheme.Font)
                 grfx.DrawString(ValueText, m_ColourScheme.Font, New SolidBrush(Color.Black), Rect.Width - Sizer.Width - 15, 1) 'value
-                ' GraphRect now becomes the full frame used by the later fills and the outline.
-                ' The brushes keep the half rectangles they were built on.
-                GraphRect = New Rectangle(10, 20, (Rect.Width) - 20, Rect.Height - 30)
+                ' Without centre alignment GraphRect becomes the full frame; centre-aligned bars
+                ' keep their half rectangles. The brushes keep the half rectangles they were built on.
+                If CenterAlign = False Then GraphRect = New Rectangle(10, 20, (Rect.Width) - 20, Rect.Height - 30)
 
             Else
                 Sizer = grfx.MeasureString(m_Text, m_ColourScheme.Font)
@@ -850,7 +853,7 @@ Partial Public Class SimpleTxtCtrl
                 Sizer = grfx.MeasureString(m_ValueText, m_ColourScheme.Font)
                 grfx.DrawString(m_ValueText, m_ColourScheme.Font, New SolidBrush(m_ColourScheme.FontColour), Me.Width \ 2 - CInt(Sizer.Width) \ 2, Me.Height - CInt(Sizer.Height) - 2)
 
-                GraphRect = New Rectangle(10, 20, (Rect.Width) - 20, Rect.Height - 40)
+                If CenterAlign = False Then GraphRect = New Rectangle(10, 20, (Rect.Width) - 20, Rect.Height - 40)
             End If
             barBrush.Blend = barBlender
 
@@ -950,7 +953,7 @@ Partial Public Class SimpleTxtCtrl
             End If
 
 
-            grfx.DrawRectangle(New Pen(Color.Black), GraphRect)
+            grfx.DrawRectangle(New Pen(Color.Black), Rectangle.Union(BarRect, GraphRect))
         Catch ex As Exception
             DebugLog.Instance().LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
         End Try
