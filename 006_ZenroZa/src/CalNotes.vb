@@ -32,7 +32,7 @@ Public Class CalNotes
     Public Sub New(ByVal Data() As Byte, ByRef Offset As Integer, ByVal CFGLevel As Integer)
         ' Older levels hold no notes block, so Offset is left unchanged.
         If (CFGLevel >= 12) Then
-            m_CalNotes = System.Text.Encoding.UTF8.GetString(Data, Offset, 512)
+            m_CalNotes = System.Text.Encoding.UTF8.GetString(Data, Offset, 512).TrimEnd(ControlChars.NullChar)
             Offset += 512
         Else
             Me.CalNotes = ""
