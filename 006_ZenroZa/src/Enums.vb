@@ -211,10 +211,10 @@ Public Class InterpolationTable
             ' Rescales the raw values so the displayed values stay the same. Raw 500 at gain 0.01
             ' shows 5.00, and after a change to gain 0.1 it becomes 50, which still shows 5.00.
             If m_InterpTable.InputLinkY = 0 AndAlso value <> m_InterpTable.GainY AndAlso m_InterpTable.DimensionLen <> 0 Then
-                ' This length uses only the low 12 bits of DimensionLen. Entries from index len -
-                ' 1 through the last element of TableDims are rescaled.
+                ' This length uses only the low 12 bits of DimensionLen. Only the first len
+                ' entries of the Y row (index 16 onward) are rescaled.
                 Dim len As Integer = (m_InterpTable.DimensionLen And &HFFF)
-                For i As Integer = len - 1 To m_InterpTable.TableDims.Length - 1
+                For i As Integer = 16 To 16 + len - 1
                     m_InterpTable.TableDims(i) = (m_InterpTable.TableDims(i) * (m_InterpTable.GainY / value))
                 Next
             End If
@@ -317,9 +317,9 @@ Public Class InterpolationTable
             ' byte copy below places tempTable(y, x) at index y * 16 + x.
             Dim tempTable(1, 15) As Int32
             Dim minVal As Int32 = Integer.MaxValue
-            ' maxVal starts at 0, so MaxX is never below 0. If TableLen is 0, MinX is left at
+            ' maxVal starts at Integer.MinValue. If TableLen is 0, MinX is left at
             ' Integer.MaxValue.
-            Dim maxVal As Int32 = 0
+            Dim maxVal As Int32 = Integer.MinValue
             Dim Val As Integer
             ' The input is compact: first TableLen X values, then TableLen Y values. With TableLen
             ' 4, "a,b,c,d,e,f,g,h" puts a-d in the X row and e-h in the Y row. Extra values are
