@@ -402,7 +402,7 @@ Partial Public Class FlashConfig
         ' Gear Maps
         For Each Map As GearMap In m_GearMaps
             If Map.TabGroup = 0 Then
-                Exit For
+                Continue For
             End If
             If ((Map.TabGroup And Bitmask) >> ShiftBy) = TabID Then
                 ParamCol.Add(Map)
