@@ -379,7 +379,7 @@ Partial Public Class FlashConfig
             If strFileName.Length > 15 Then strFileName = strFileName.Substring(0, 15) 'clip to 15 charactors
             m_Hdr.ConfigName = strFileName
 
-            UpdateConfig(False)
+            If Not UpdateConfig(False) Then Throw New Exception("Configuration update failed")
 
             If m_Live AndAlso Not Offline Then
 
@@ -430,7 +430,7 @@ Partial Public Class FlashConfig
         Dim stream As FileStream = Nothing
         Dim result As Boolean = False
         Try
-            stream = New FileStream(FileName, FileMode.Open)
+            stream = New FileStream(FileName, FileMode.Open, FileAccess.Read)
             ' The whole file is read into one array sized to the stream length.
             ReDim DataArra(stream.Length - 1)
             stream.Read(DataArra, 0, DataArra.Length)
