@@ -98,7 +98,7 @@ Partial Public Class FlashConfig
         Set(ByVal Value As String)
             ' There is a defect where garbage gets left at the end of the serial #(i didn't wanna add a reset to the code at
             ' last minute) so we'll fake it here, if the string is too long then truncate
-            If Value.Length - 1 > 11 Then
+            If Value.Length > 11 Then
                 Value = Value.Substring(0, 11)
             End If
             m_Hdr.SerialNum = Value
