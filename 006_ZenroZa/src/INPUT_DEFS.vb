@@ -94,7 +94,7 @@ Public Class Input
                         ' 1234 with Divider 100 shows as 12.34.
                         Select Case m_Input.Divider
                             Case 0 To 1
-                                Str(i, j) = DisplayHelper.GetDisplayString(m_Input.CalTable((j * 11) + i) / m_Input.Divider, 30, 4)
+                                Str(i, j) = DisplayHelper.GetDisplayString(CDbl(m_Input.CalTable((j * 11) + i)), 30, 4)
                             Case 2 To 10
                                 Str(i, j) = DisplayHelper.GetDisplayString(m_Input.CalTable((j * 11) + i) / m_Input.Divider, 31, 4)
                             Case 11 To 100
@@ -215,7 +215,7 @@ Public Class Input
             Dim dblTemp As Double = m_uFilt
             Select Case m_Input.Divider
                 Case 0 To 1
-                    Return DisplayHelper.GetDisplayString(dblTemp / m_Input.Divider, 30, 4)
+                    Return DisplayHelper.GetDisplayString(dblTemp, 30, 4)
                 Case 2 To 10
                     Return DisplayHelper.GetDisplayString(dblTemp / m_Input.Divider, 31, 4)
                 Case 11 To 100
@@ -233,7 +233,7 @@ Public Class Input
             Dim dblTemp As Double = m_Final
             Select Case m_Input.Divider
                 Case 0 To 1
-                    Return DisplayHelper.GetDisplayString(dblTemp / m_Input.Divider, 30, 4)
+                    Return DisplayHelper.GetDisplayString(dblTemp, 30, 4)
                 Case 2 To 10
                     Return DisplayHelper.GetDisplayString(dblTemp / m_Input.Divider, 31, 4)
                 Case 11 To 100
@@ -257,7 +257,7 @@ Public Class Input
             ' Stored values are rescaled by the integer ratio of the new and old dividers. For
             ' example, 10 to 100 multiplies by 10 and 100 to 10 divides by 10, truncating. A ratio
             ' that is not whole is truncated too, so 10 to 25 scales by 2.
-            If Value <> m_Input.Divider Then
+            If Value <> m_Input.Divider AndAlso m_Input.Divider <> 0 Then
                 If Value > m_Input.Divider Then
                     ' Only the Y half (index 11 and up) follows Divider. The X half follows XType
                     ' and is rescaled in UpdateSrcGain.
@@ -299,7 +299,7 @@ Public Class Input
             ' which the binary constructor sets below level 6, any non-empty alias is cut this
             ' way.
             If Value.Length > (m_Input.AliasLen) Then
-                m_Input.AliasText = Value.Substring(0, 6)
+                m_Input.AliasText = Value.Substring(0, Math.Min(6, Value.Length))
             Else
                 If Value.Length > 15 Then
                     Value = Value.Substring(0, 15)
@@ -316,7 +316,7 @@ Public Class Input
         Get
             Select Case m_Input.Divider
                 Case 0 To 1
-                    Return DisplayHelper.GetDisplayString(m_Input.AlarmMin / m_Input.Divider, 30, 4)
+                    Return DisplayHelper.GetDisplayString(CDbl(m_Input.AlarmMin), 30, 4)
                 Case 2 To 10
                     Return DisplayHelper.GetDisplayString(m_Input.AlarmMin / m_Input.Divider, 31, 4)
                 Case 11 To 100
@@ -341,7 +341,7 @@ Public Class Input
         Get
             Select Case m_Input.Divider
                 Case 0 To 1
-                    Return DisplayHelper.GetDisplayString(m_Input.AlarmMax / m_Input.Divider, 30, 4)
+                    Return DisplayHelper.GetDisplayString(CDbl(m_Input.AlarmMax), 30, 4)
                 Case 2 To 10
                     Return DisplayHelper.GetDisplayString(m_Input.AlarmMax / m_Input.Divider, 31, 4)
                 Case 11 To 100
@@ -364,7 +364,7 @@ Public Class Input
         Get
             Select Case m_Input.Divider
                 Case 0 To 1
-                    Return DisplayHelper.GetDisplayString(m_Input.DefaultValue / m_Input.Divider, 30, 4)
+                    Return DisplayHelper.GetDisplayString(CDbl(m_Input.DefaultValue), 30, 4)
                 Case 2 To 10
                     Return DisplayHelper.GetDisplayString(m_Input.DefaultValue / m_Input.Divider, 31, 4)
                 Case 11 To 100
