@@ -125,7 +125,7 @@ Public Class Source
     Public Property Units() As String
         Get
             ' An empty Units string reads back as a single space.
-            Return IIf(0 = m_Source.Units.Length, " ", m_Source.Units).ToString()
+            Return IIf(String.IsNullOrEmpty(m_Source.Units), " ", m_Source.Units).ToString()
         End Get
         Set(value As String)
             m_Source.Units = value
