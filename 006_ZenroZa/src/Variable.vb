@@ -257,7 +257,7 @@ Public Class Variable
             Case SizeType.SIZE_BYTE
                 If (m_Variable.VaribleInfo.Type And 32768) Then
                     If value > 127 Then
-                        m_Value = CSByte(value)
+                        m_Value = CLng(value And &HFFUI) - If((value And &H80UI) <> 0UI, 256L, 0L)
                     Else
                         m_Value = value
                     End If
@@ -267,7 +267,7 @@ Public Class Variable
             Case SizeType.SIZE_WORD
                 If (m_Variable.VaribleInfo.Type And 32768) Then
                     If value > 32767 Then
-                        m_Value = CShort(value)
+                        m_Value = CLng(value And &HFFFFUI) - If((value And &H8000UI) <> 0UI, 65536L, 0L)
                     Else
                         m_Value = value
                     End If
@@ -277,7 +277,7 @@ Public Class Variable
             Case SizeType.SIZE_DWORD
                 If (m_Variable.VaribleInfo.Type And 32768) Then
                     If value > 2147483647 Then
-                        m_Value = CInt(value)
+                        m_Value = CLng(value) - 4294967296L
                     Else
                         m_Value = value
                     End If
