@@ -609,14 +609,14 @@ Public Class APSProdTest : Inherits DockContent
 
                 Threading.Thread.Sleep(1)
             End While
-            ' Turns the frames back on and commands off, so the unit is not left filling, venting
-            ' or without CAN after a stop, failure or finish.
-            m_CANNoTX = False
-            m_CANTxCode = _CONTROL_OFF
 
         Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
         Finally
+            ' Turns the frames back on and commands off, so the unit is not left filling, venting
+            ' or without CAN after a stop, failure or finish.
+            m_CANNoTX = False
+            m_CANTxCode = _CONTROL_OFF
             ' The log is closed and zipped however the loop ends, including after an exception.
             MakeFile()
 
@@ -645,6 +645,9 @@ Public Class APSProdTest : Inherits DockContent
             ' Closing under the lock stops NewCANData from writing to the CSV while it is moved
             ' and zipped.
             SyncLock (LogWriterMutex)
+                If (LogWriter Is Nothing) Then
+                    Exit Sub
+                End If
                 LogWriter.Close()
                 LogWriter.Dispose()
                 LogWriter = Nothing
@@ -1055,8 +1058,6 @@ Public Class APSProdTest : Inherits DockContent
                             m_TestStopWatch = Stopwatch.StartNew()
                         End If
                     End If
-                    m_MaxPressState = MaxPres_t.RUN
-                    m_CANTxCode = _APS_CONTROL_ON_VENT_OFF
                 End If
 
             ' Passes if the unit raises its PMAX error bit while filling. Reaching 9.9 bar (byte
@@ -1307,15 +1308,15 @@ Public Class APSProdTest : Inherits DockContent
             Case DutyCycle_t.VENT_HOLD
                 If (m_SysP < m_DutyOnPressure) Then
                     m_CANTxCode = _CONTROL_OFF
-                    If (m_TestStopWatch.ElapsedMilliseconds >= DumpTime) Then
+                    If ((m_MaxTestStopWatch.ElapsedMilliseconds \ 60000) >= m_DutyLengthMins) Then
+                        m_DutyState = DutyCycle_t.FINAL_EMPTY
+                        m_TestStopWatch.Stop()
+                        m_CANTxCode = _APS_CONTROL_OFF_VENT_ON
+                    ElseIf (m_TestStopWatch.ElapsedMilliseconds >= DumpTime) Then
                         m_CANTxCode = _APS_CONTROL_ON_VENT_OFF
                         m_TestStopWatch.Stop()
                         m_TestStopWatch = Stopwatch.StartNew()
                         m_DutyState = DutyCycle_t.FILL_TIME
-                    ElseIf ((m_MaxTestStopWatch.ElapsedMilliseconds \ 60000) >= m_DutyLengthMins) Then
-                        m_DutyState = DutyCycle_t.FINAL_EMPTY
-                        m_TestStopWatch.Stop()
-                        m_CANTxCode = _APS_CONTROL_OFF_VENT_ON
                     Else
                         ShowStatusLbl.Invoke(Sub() ShowStatusLbl.Text = "Waiting test time remaining " + DutyTimeDiff(m_MaxTestStopWatch.ElapsedMilliseconds))
                     End If
@@ -1410,6 +1411,10 @@ Public Class APSProdTest : Inherits DockContent
 
     Public Sub RunCmdClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RunCmd.Click
 
+        If (TestThread IsNot Nothing AndAlso TestThread.IsAlive) Then
+            Exit Sub
+        End If
+
         ' Create log
         Dim LogDir As New IO.DirectoryInfo(m_LogFileDirectory)
 
@@ -1441,7 +1446,7 @@ Public Class APSProdTest : Inherits DockContent
                 LogWriter = System.IO.File.CreateText(m_LogTempFile)
 
                 LogWriter.WriteLine("APS Production Test")
-                LogWriter.WriteLine("APS Tested at " + Now.ToString("hh:mm:ss dd/MMM/yyyy"))
+                LogWriter.WriteLine("APS Tested at " + Now.ToString("HH:mm:ss dd/MMM/yyyy"))
                 LogWriter.WriteLine("APS SW Version " + m_SWVer.ToString("X2"))
                 LogWriter.WriteLine("APS Serial Number " + m_SerNum.ToString())
                 LogWriter.WriteLine("Time ms,System Pressure,Voltage,Diagnostic Codes,Temperature,Accumulated On Time,Errors,Status,Current A,Test Number")
@@ -1542,13 +1547,16 @@ Public Class APSProdTest : Inherits DockContent
             mmTimer.Dispose()
         End If
 
-        If (LogWriter IsNot Nothing) Then
-            LogWriter.Flush()
-            LogWriter.Close()
-            LogWriter.Dispose()
-            LogWriter = Nothing
-            m_LogFileName = ""
-        End If
+        StopFlag = True
+        SyncLock (LogWriterMutex)
+            If (LogWriter IsNot Nothing) Then
+                LogWriter.Flush()
+                LogWriter.Close()
+                LogWriter.Dispose()
+                LogWriter = Nothing
+                m_LogFileName = ""
+            End If
+        End SyncLock
     End Sub
 
 #End Region
