@@ -8,6 +8,7 @@ Public Class AvailableConenctions
 
     Private KnownConns As List(Of KnownTypes_t)
     Public AvailableConLst As List(Of ConnType) = New List(Of ConnType)
+    Private ReadOnly ListLock As New Object
 
     Public Event AvailableConnUpdate(ByVal AvailableConns As List(Of ConnType))
 
@@ -35,6 +36,7 @@ Public Class AvailableConenctions
 
     Public Sub AddConnection(ByVal TypeId As Integer, ByVal CANId As Integer)
         Try
+            SyncLock ListLock
             Dim FoundConn As Boolean = False
 
             For Each cconn As ConnType In AvailableConLst
@@ -58,6 +60,7 @@ Public Class AvailableConenctions
                 newcon.TypeId = TypeId
                 AvailableConLst.Add(newcon)
             End If
+            End SyncLock
         Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
             Throw ex
@@ -132,7 +135,9 @@ Public Class AvailableConenctions
 
     Public Sub HandleUpdateTmr(ByVal sender As Object, ByVal e As Timers.ElapsedEventArgs)
         Dim DeleteEvent As Boolean
+        Dim Snapshot As List(Of ConnType)
 
+        SyncLock ListLock
         AvailableConLst.Sort()
         ' Removing an entry inside For Each breaks the enumeration, so each pass removes at most
         ' one entry and exits. Scanning repeats until a pass removes nothing.
@@ -149,8 +154,10 @@ Public Class AvailableConenctions
                 End If
             Next
         Loop Until DeleteEvent = False
-        ' Listeners receive the live list itself, not a copy.
-        RaiseEvent AvailableConnUpdate(AvailableConLst)
+        Snapshot = New List(Of ConnType)(AvailableConLst)
+        End SyncLock
+        ' Listeners receive a copy of the list, not the live list itself.
+        RaiseEvent AvailableConnUpdate(Snapshot)
     End Sub
 
 End Class

@@ -30,7 +30,7 @@ Public Class DashSetup
     End Sub
 
     ''' <summary>
-    ''' Raised every 2 s off the UI thread with the live list.
+    ''' Raised every 2 s off the UI thread with a copy of the list.
     ''' </summary>
     Private Sub HandleConnection(ByVal AvailableConns As List(Of ConnType))
         Dim Names As New List(Of String)
