@@ -301,13 +301,13 @@ Partial Public Class BoostControlSetup
         BoxGroup = New GroupBox
         BoxGroup.Text = "Notes"
         BoxGroup.Location = New Point(6, 6)
-        Me.Controls.Add(BoxGroup)
+        BCUTab3.Controls.Add(BoxGroup)
         NotesTxt = New TextBox
         NotesTxt.Multiline = True
         NotesTxt.Location = New Point(20, 20)
         NotesTxt.Size = New Size(440, 90)
         BoxGroup.Size = New Size(480, 130)
-        BCUTab3.Controls.Add(NotesTxt)
+        BoxGroup.Controls.Add(NotesTxt)
         If Not m_SuperUser Then
             AnScalGrp.Visible = False
         End If
