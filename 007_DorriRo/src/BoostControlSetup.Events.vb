@@ -19,7 +19,7 @@ Partial Public Class BoostControlSetup
 
     Private Function LoadBcc(ByVal Filename As String) As Boolean
         Try
-            Dim Reader As New System.IO.StreamReader(Filename)
+            Using Reader As New System.IO.StreamReader(Filename)
             Dim NextLine, LineData() As String
             IsLoaded = True
 
@@ -191,6 +191,7 @@ Partial Public Class BoostControlSetup
             IsDirty = True
             EditLbl.Image = My.Resources.Edit
             Return True
+            End Using
 
         Catch ex As Exception
             ' On any exception the load returns False, but fields already assigned keep their new
