@@ -119,7 +119,7 @@ Public Class CANAddrChange
         Dim tout As UInteger
         ' Every "0x" is removed before hex parsing. "0x1A3" parses as 419, while an empty box or a
         ' "0X" prefix fails.
-        If UInt32.TryParse(NewIDTxt.Text.Replace("0x", ""), Globalization.NumberStyles.HexNumber, Nothing, tout) Then
+        If UInt32.TryParse(NewIDTxt.Text.Replace("0x", ""), Globalization.NumberStyles.HexNumber, Nothing, tout) AndAlso tout <= If(NewExtId, &H1FFFFFFFUI, &H7FFUI) Then
             ' Keep the previous name so the change can be detected after NodeName is overwritten.
             Dim OldNodeName As String = NodeName
             NodeName = txtMessageNodeName.Text
@@ -148,9 +148,9 @@ Public Class CANAddrChange
     End Sub
 
     Public Sub NewIDTxtTextChanged(sender As System.Object, e As System.EventArgs) Handles NewIDTxt.TextChanged
-        ' An empty box is skipped so that clearing it shows no error, and NewID keeps its last
-        ' value.
-        If NewIDTxt.Text = "" Then
+        ' An empty box or a lone "0x" prefix is skipped so that clearing it shows no error, and
+        ' NewID keeps its last value.
+        If NewIDTxt.Text = "" OrElse NewIDTxt.Text = "0x" Then
         Else
             Dim tout As UInteger
             If UInt32.TryParse(NewIDTxt.Text.Replace("0x", ""), Globalization.NumberStyles.HexNumber, Nothing, tout) Then
