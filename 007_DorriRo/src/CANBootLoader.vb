@@ -287,7 +287,7 @@ Public Class CANBootLoader
                         Return
                     End If
                     ' Upload the firmware
-                    If CANWrapper.Instance().RecoverFirmware(CANWrapper.Instance().DeviceName, PathTxt.Text) Then
+                    If Not CANWrapper.Instance().RecoverFirmware(CANWrapper.Instance().DeviceName, PathTxt.Text) Then
                         IxbedorMessageFrm.Show(Me, "Failed to recover firmware", "The firmware recovery failed. Please retry", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, IxbedorMessageFrm.IxbedorMessageIconStyle.ERROR, 0)
                     End If
                 Else
@@ -295,7 +295,7 @@ Public Class CANBootLoader
                         EnableButtons()
                         Return
                     End If
-                    If CANWrapper.Instance().UpgradeFirmware(CANWrapper.Instance().DeviceName, PathTxt.Text) Then
+                    If Not CANWrapper.Instance().UpgradeFirmware(CANWrapper.Instance().DeviceName, PathTxt.Text) Then
                         IxbedorMessageFrm.Show(Me, "Failed to Upgrade firmware", "The firmware upgrade failed. Please retry", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, IxbedorMessageFrm.IxbedorMessageIconStyle.ERROR, 0)
                     End If
                 End If
@@ -389,6 +389,8 @@ Public Class CANBootLoader
                     If SendResetCmd() Then
                         ' Wait for response
                     Else
+                        BootLoaderHelper.BootloaderLive = False
+                        Invoke(Sub() EnableButtons())
                         Return
                     End If
                     If WaitResp() Then
@@ -421,7 +423,7 @@ Public Class CANBootLoader
                 While Not BinReader.EndOfStream
 
                     ReadLine = BinReader.ReadLine()
-                    LineQueue.Enqueue(ReadLine)
+                    If ReadLine <> "" Then LineQueue.Enqueue(ReadLine)
                 End While
                 BinReader.Close()
                 BinReader.Dispose()
@@ -433,10 +435,10 @@ Public Class CANBootLoader
                 If LineQueue.Count > 0 Then
                     ReadLine = LineQueue.Dequeue()
                 End If
-                ' In VB a string compares equal to Nothing when it is empty. An empty line in
-                ' the file therefore ends the send loop as if the file had ended.
-                While ReadLine <> Nothing
-                    ' m_Failed is checked only here, before a new line is started.
+                ' Empty lines are not queued, and IsNot is used so that only the end of the
+                ' queue ends the send loop.
+                While ReadLine IsNot Nothing
+                    ' m_Failed is checked here, before a new line is started, and while waiting for a reply.
                     If m_Failed Then
                         Invoke(Function() IxbedorMessageFrm.Show(Me, "Error", "Bootloading failed", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, IxbedorMessageFrm.IxbedorMessageIconStyle.ERROR, 0))
                         Invoke(Sub() EnableButtons())
@@ -448,6 +450,8 @@ Public Class CANBootLoader
                         If SendFileLine(ReadLine) Then
 
                         Else
+                            BootLoaderHelper.BootloaderLive = False
+                            Invoke(Sub() EnableButtons())
                             Return
                         End If
                         ' After dequeuing line k, the queue holds TotalLines - k entries, so
@@ -462,6 +466,11 @@ Public Class CANBootLoader
 
                         ' Wait for ok
                         While Not m_Proceed
+                            If m_Failed Then
+                                Invoke(Function() IxbedorMessageFrm.Show(Me, "Error", "Bootloading failed", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, IxbedorMessageFrm.IxbedorMessageIconStyle.ERROR, 0))
+                                Invoke(Sub() EnableButtons())
+                                Return
+                            End If
                             If WaitResp() Then
 
                             Else
@@ -497,7 +506,9 @@ Public Class CANBootLoader
             ' Any exception ends the flash, and buttons are re-enabled so the user can retry.
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ee)
             BootLoaderHelper.BootloaderLive = False
-            Invoke(Sub() EnableButtons())
+            If Not m_Cancelled AndAlso Not Me.IsDisposed Then
+                Invoke(Sub() EnableButtons())
+            End If
         End Try
     End Sub
 
@@ -621,6 +632,7 @@ Public Class CANBootLoader
             Dim byteArray As Byte() = System.Text.Encoding.UTF8.GetBytes(DataLine)
             Dim LineLen As Integer = DataLine.Length
             Dim LineIdx As Integer = 0
+            m_Proceed = False
             ' The line plus its LF terminator is cut into 8-byte CAN frames and the last frame
             ' carries the remainder. For example, a 21-character line becomes 22 bytes sent as
             ' 8, 8 and 6. CANMsg is reused, so only the first ThisCANLen bytes of a short
@@ -641,13 +653,12 @@ Public Class CANBootLoader
             End While
             m_WaitRespSW.Reset()
             m_WaitRespSW.Start()
-            m_Proceed = False
 
             Return True
 
         Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
-            IxbedorMessageFrm.Show(Me, "Error", "Unable to send data", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, IxbedorMessageFrm.IxbedorMessageIconStyle.ERROR, 0)
+            Invoke(Function() IxbedorMessageFrm.Show(Me, "Error", "Unable to send data", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, IxbedorMessageFrm.IxbedorMessageIconStyle.ERROR, 0))
             Return False
         End Try
     End Function

@@ -335,14 +335,15 @@ Public Class CalibrationLinkTests
     End Sub
 
     ''' <summary>
-    ''' Windows > Boot Loader sends a firmware file line by line, resending a line the loader
-    ''' refuses; the calibration window's SW Update warns of firmware for another product.
+    ''' Windows > Boot Loader sends a firmware file line by line, past a blank line, resending a
+    ''' line the loader refuses; the calibration window's SW Update warns of firmware for another
+    ''' product.
     ''' </summary>
     <Fact>
     Public Sub BootLoaderSendsFirmwareLinesAndSWUpdateWarnsOfAnotherProduct()
         Dim Main As MainForm = StartTests.StartOffline()
         Dim Firmware As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sff")
-        File.WriteAllLines(Firmware, {"S00600004844521B", "S1130000000102030405060708090A0B0C0D0E0F74", "S9030000FC"})
+        File.WriteAllLines(Firmware, {"S00600004844521B", "S1130000000102030405060708090A0B0C0D0E0F74", "", "S9030000FC"})
         Using Unit As New ScriptedUnit(Unique("")) With {.Noks = 1}
             Dim Flash = Sub()
                             Dim Loader As Form = Modal("CANBootLoader")
