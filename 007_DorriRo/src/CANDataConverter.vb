@@ -26,12 +26,15 @@ Public Module CANDataConverter
 		End If
 		If Len <= 8 Then
 			If Signed Then
-				Return (CType(conv, SByte) * Gain) + offset
+				Return ((CDbl(conv) - If((CULng(2 ^ (Len - 1)) And conv) <> 0, 2 ^ Len, 0.0)) * Gain) + offset
 			Else
 				Return (conv * Gain) + offset
 			End If
 		ElseIf Len <= 16 Then
 			If BigEndian Then
+				If Signed AndAlso (CULng(2 ^ (Len - 1)) And conv) <> 0 Then
+					conv = conv Or ((Not CULng(2 ^ Len - 1)) And &HFFFFUL)
+				End If
 				Dim tmp() As Byte = BitConverter.GetBytes(CType(conv, UShort))
 				If Signed Then
 					Return (BitConverter.ToInt16(tmp, 0) * Gain) + offset
@@ -52,7 +55,6 @@ Public Module CANDataConverter
 		ElseIf Len <= 32 Then
 			If BigEndian Then
 				Dim tmp() As Byte = BitConverter.GetBytes(CType(conv, UInteger))
-				Array.Reverse(tmp)
 				If Signed Then
 					Return (BitConverter.ToInt32(tmp, 0) * Gain) + offset
 				Else
