@@ -207,23 +207,24 @@ Public Partial Class CANLoggerExport
 	
 	
 	Private Sub MakeCSVThread(ByVal WriteF As TextWriter)
+		Dim rdr As BinaryReader = Nothing
 		Try
 			' This stays False until the first 0xCA record. 0xCD records before it are ignored.
 			' Each later 0xCA writes the row built since the previous 0xCA, then starts a new one.
 			' DataBoxes is never cleared, so a signal not seen in a row keeps its last value.
 			Dim FirstLine As Boolean = False ' make sure we enter the first CSV line before being called
-			Me.CSVProg.Value = 0 ' initialise the progress bar for the CSV data save
+			Me.Invoke(New InvokeDelegate(Sub() Me.CSVProg.Value = 0)) ' initialise the progress bar for the CSV data save
 			'' Write the column headers in the CSV file
 			MakeCSVLogHeader(WriteF)
-			Dim rdr As BinaryReader = New BinaryReader(File.Open(LoggerBinFile, FileMode.Open))
+			rdr = New BinaryReader(File.Open(LoggerBinFile, FileMode.Open))
+			Me.Invoke(New InvokeDelegate(Sub() Me.CSVProg.MaxValue = rdr.BaseStream.Length))
 
 			Dim counter As UInteger
 			While rdr.BaseStream.Position <> rdr.BaseStream.Length
-				Me.CSVProg.MaxValue = rdr.BaseStream.Length
 				' Record layout is byte 0 command, byte 1 flags, bytes 2 to 13 payload, and bytes
 				' 14 to 15 checksum.
 				Dim CurLine As Byte() = rdr.ReadBytes(16) '' read 16 bytes at a time
-				If ValidateLine(CurLine) Then ' check the checksum before processing data
+				If CurLine.Length = 16 AndAlso ValidateLine(CurLine) Then ' check the checksum before processing data
 					Select Case CurLine(0) '' current command is...
 						Case &HCA '' 202
 							If Not FirstLine Then
@@ -280,6 +281,10 @@ Public Partial Class CANLoggerExport
 					Exit While '' we've aborted so get out
 				End If
 			End While
+			If FirstLine AndAlso Not m_CancelLog Then
+				Dim lastStr As String = CreateCSVStringFromDataBoxes()
+				If lastStr <> "" Then WriteF.WriteLine(lastStr)
+			End If
 			WriteF.Flush()
 			WriteF.Close()
 			WriteF.Dispose()
@@ -292,10 +297,24 @@ Public Partial Class CANLoggerExport
 			' This is cleared only after the files are closed. It is also cleared in Catch, so
 			' Cancel can close the form after a failure.
 			ThreadRunning = False
-			OutStatLbl.Text = ""
+			Me.Invoke(New InvokeDelegate(Sub() OutStatLbl.Text = ""))
 		Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
+            Try
+                WriteF.Close()
+                If rdr IsNot Nothing Then rdr.Close()
+            Catch closeEx As Exception
+                DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, closeEx)
+            End Try
             ThreadRunning = False
+            ' A form already closed and disposed gets nothing, so the worker does not throw here.
+            If Me.IsHandleCreated Then Me.Invoke(New InvokeDelegate(Sub()
+                                             OKCmd.Enabled = True
+                                             OpenMapCmd.Enabled = True
+                                             OpenLogCmd.Enabled = True
+                                             StatLbl.Text = "CSV log file creation failed"
+                                             MessageBox.Show("Unable to create the CSV log file")
+                                         End Sub))
 		End Try
 	End Sub
 	

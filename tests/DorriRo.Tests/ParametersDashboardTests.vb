@@ -266,7 +266,7 @@ Public Class ParametersDashboardTests
                 GetType(CANLoggerExport).GetMethod("MakeCSVThread", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Export, {W})
             End Using
         End Using
-        Assert.Equal({"Time ms, User1, User2, User3, User4, Rpm", "1, 7, 0, 2.5, 0, 2000", "1.1, 7, 0, 2.5, 0, 2000"}, File.ReadAllLines(Path.Combine(Dir, "out.csv")))
+        Assert.Equal({"Time ms, User1, User2, User3, User4, Rpm", "1, 7, 0, 2.5, 0, 2000", "1.1, 7, 0, 2.5, 0, 2000", "1.2, 7, 0, 2.5, 0, 2000"}, File.ReadAllLines(Path.Combine(Dir, "out.csv")))
         Directory.Delete(Dir, True)
     End Sub
 
