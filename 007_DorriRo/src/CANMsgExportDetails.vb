@@ -73,4 +73,10 @@ Public Class CANMsgExportDetails
         Me.DialogResult = DialogResult.Cancel
     End Sub
 
+    Private Sub CANMsgExportDetails_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Dim il As ImageList = ExlvMessageDetails.SmallImageList
+        ExlvMessageDetails.SmallImageList = Nothing
+        If il IsNot Nothing Then il.Dispose()
+    End Sub
+
 End Class
