@@ -181,21 +181,23 @@ Public Class CANMsgSelect
       oSub.MessageName = oMD.MessageName
 
       If oSub.ShowDialog() = DialogResult.OK Then
-         ' Parameters are matched on MsgID alone, and each one gets the new ID and width from the
-         ' dialog.
+         ' Parameters are matched on MsgID and width, and each one gets the new ID and width from
+         ' the dialog.
          For Each c As CANParameter In CalnoLin.CANProcessorMessages.Instance().m_CANParameters
-            If c.MsgID = objId Then
+            If c.MsgID = objId AndAlso c.ExtenedID = bExtId Then
                c.MsgID = oSub.NewID
                c.ExtenedID = oSub.NewExtId
             End If
          Next c
 
+         m_dicMessageDetails.Remove(oMD.GetSortKey())
          With oMD
             .NodeName = oSub.NodeName
             .MessageName = oSub.MessageName
             .MessageID = oSub.NewID
             .ExtendedID = oSub.NewExtId
          End With
+         m_dicMessageDetails(oMD.GetSortKey()) = oMD
 
          If oSub.ChangeAllNodeNames Then
             'Get all matching nodenames
@@ -224,6 +226,7 @@ Public Class CANMsgSelect
          cp.AddNewCANParameter(p)
          LoadList()
       End If
+      cnd.Dispose()
    End Sub
 
    Public Sub TVMouseDown(sender As Object, e As MouseEventArgs)
@@ -494,7 +497,7 @@ Public Class CANMsgSelect
             SaveSetting("ZalvaTia", "Directories", "DBCInpDir", System.IO.Path.GetDirectoryName(openfile.FileName))
             ' The file is read before the setup is cleared. An exception while reading leaves the
             ' current parameters untouched.
-            dbcRd.ReadDBC(New System.IO.StreamReader(openfile.FileName, System.Text.Encoding.UTF7))
+            dbcRd.ReadDBC(New System.IO.StreamReader(openfile.FileName, System.Text.Encoding.Default))
 
             ' Yes replaces the whole setup. No asks about merging, and a second No returns without
             ' changing anything.
