@@ -100,6 +100,7 @@ Public Partial Class CANParamLookup
                 Next
             End If
         End If
+        cd.Dispose()
 
     End Sub
 
