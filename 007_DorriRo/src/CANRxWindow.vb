@@ -148,9 +148,9 @@ Public Class CANRxWindow
             'Work out next file name
             For Each fileInfo As System.IO.FileInfo In logDir.GetFiles
                 If fileInfo.Name.Contains("Log_") Then
-                    ' Skips 5 leading characters and the 4-character extension, so "Log_0012.txt"
-                    ' gives Substring(5, 3) = "012", which is 12.
-                    Dim numText As String = fileInfo.Name.Substring(5, fileInfo.Name.Length - 9)
+                    ' Skips the 4-character "Log_" prefix and the 4-character extension, so
+                    ' "Log_0012.txt" gives Substring(4, 4) = "0012", which is 12.
+                    Dim numText As String = fileInfo.Name.Substring(4, fileInfo.Name.Length - 8)
                     ' A matching name whose middle part is not a number, or a name under 9
                     ' characters, throws. The Catch below logs it and no file is opened.
                     Dim numVal As Integer = Integer.Parse(numText)
@@ -299,6 +299,9 @@ Public Class CANRxWindow
         ' Counts characters. This equals bytes written because ASCII encodes one byte per
         ' character.
         m_Written += lineString.Length
+        If m_Written >= MAX_FILE_SIZE Then
+            m_MaxExceeded = True
+        End If
         WriteLine(lineString)
     End Sub
 
@@ -421,11 +424,14 @@ Public Class CANRxWindow
             If sfd.ShowDialog = DialogResult.OK Then
                 SaveSetting("ZalvaTia", "Directories", "CANRX_DIR", Path.GetDirectoryName(sfd.FileName))
                 Dim fs As New FileStream(sfd.FileName, FileMode.Create)
-                ms.Position = 0
-                ms.CopyTo(fs)
-                fs.Flush()
-                fs.Close()
-                fs.Dispose()
+                Try
+                    ms.Position = 0
+                    ms.CopyTo(fs)
+                    fs.Flush()
+                Finally
+                    fs.Close()
+                    fs.Dispose()
+                End Try
 
                 Try
                     ' Opens the file with its associated application. A failure here is reported
@@ -474,6 +480,13 @@ Public Class CANRxWindow
     Private Sub CANRxWindow_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         RemoveHandler CalnoLin.CANWrapper.Instance.CANDisconnected, AddressOf HandleCANDisconnection
         RemoveHandler CalnoLin.CANWrapper.Instance.CANConnected, AddressOf HandleCANConnection
+        RemoveHandler CalnoLin.CANWrapper.Instance.CANMessageRcvd, AddressOf NewCANData
+
+        If TsStopCAN.Enabled AndAlso m_LogFile IsNot Nothing Then
+            WriteFooter()
+            m_LogFile.Close()
+            m_LogFile.Dispose()
+        End If
 
         If CANlv IsNot Nothing Then
             ' The size is set to 0 before Clear, so the list view no longer requests rows from the

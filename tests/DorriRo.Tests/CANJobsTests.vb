@@ -150,6 +150,9 @@ Public Class CANJobsTests
             Main.CANMessagesToolStripMenuItemClick(Nothing, Nothing)
             Dim Rx As CANRxWindow = Window(Of CANRxWindow)(Main)
             Dim Logs As String = Path.Combine(ProgramDir, "Logs")
+            ' A folder that already holds log 1000 goes on from the highest number.
+            Directory.CreateDirectory(Logs)
+            If Not File.Exists(Path.Combine(Logs, "Log_1000.txt")) Then File.WriteAllText(Path.Combine(Logs, "Log_1000.txt"), "")
             Dim Last As Integer = If(Directory.Exists(Logs), Directory.GetFiles(Logs, "Log_*.txt").Select(Function(f) CInt(Path.GetFileNameWithoutExtension(f).Substring(4))).DefaultIfEmpty(-1).Max(), -1)
 
             Rx.TsRecCANClick(Nothing, Nothing)
