@@ -247,4 +247,16 @@ Public Class CANSelection
 		CANAnalyserTV.ExpandAll
 	End Sub
 
+	Private Sub CANSelection_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+		' Remote polling and listening only run while the dialog is shown.
+		If chkEnableRemoteDevices.Checked Then
+			m_oRemoteModeUpdateTimer.Enabled = Me.Visible
+			RemoteConnection.Instance.EnableBroadcastDeviceListening(Me.Visible)
+		End If
+	End Sub
+
+	Private Sub CANSelection_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+		m_oRemoteModeUpdateTimer.Dispose()
+	End Sub
+
 End Class
