@@ -623,6 +623,7 @@ Public Partial Class CalCompare
                         CANTxOpt.Items.Add(SrcItem)
                     Else
                         ' The source name is found by matching the variable's address.
+                        Dim Matched As Boolean = False
                         For Each var As Variable In Cal.GetVariables()
                             If var.VarAddr = CType(Param, CANOutput).MessageSource(LoopCnt) Then
                                 Dim SrcItem As New EXListViewItem(var.Name)
@@ -633,9 +634,19 @@ Public Partial Class CalCompare
                                 SrcItem.SubItems.Add(fGain.ToString())
                                 SrcItem.Tag = LoopCnt
                                 CANTxOpt.Items.Add(SrcItem)
+                                Matched = True
                                 Exit For
                             End If
                         Next
+                        If Not Matched Then
+                            Dim SrcItem As New EXListViewItem("None")
+                            SrcItem.SubItems.Add(CType(Param, CANOutput).MessageStartBit(LoopCnt).ToString())
+                            SrcItem.SubItems.Add(CType(Param, CANOutput).MessageLengthBits(LoopCnt).ToString())
+                            SrcItem.SubItems.Add(New EXBoolListViewSubItem(CType(Param, CANOutput).MessageIsBigEndian(LoopCnt)))
+                            SrcItem.SubItems.Add("None")
+                            SrcItem.Tag = LoopCnt
+                            CANTxOpt.Items.Add(SrcItem)
+                        End If
                     End If
                 Next
             ElseIf oType Is GetType(Input) Then
@@ -980,7 +991,10 @@ Public Partial Class CalCompare
                         Item.SubItems(1).Text = m_Cal1.m_CANOutputs(index).MessageStartBit(LoopCnt).ToString()
                         Item.SubItems(2).Text = m_Cal1.m_CANOutputs(index).MessageLengthBits(LoopCnt).ToString()
                         Item.SubItems(4).Text = (1.0F / m_Cal1.GetSourceGain(FCVar.Name, True)).ToString()
+                        DiffTree.SelectedNode.Checked = False
+                        m_Cal1Dirty = True
                         m_Cal1.UpdateConfig(False)
+                        UpdateButtonsLabels()
                         Exit Sub
                     End If
                 Next
@@ -1117,11 +1131,21 @@ Public Partial Class CalCompare
 
         Dim Item As EXListViewItem = CType(sender, EXListViewItem)
 
+        ' CType from text to UInt16 throws on non-numeric input or values outside 0 to 65535.
+        Dim NewStartBit As UInt16
+        Dim NewLength As UInt16
+        Try
+            NewStartBit = CType(Item.SubItems(2).Text, UInt16)
+            NewLength = CType(Item.SubItems(3).Text, UInt16)
+        Catch ex As Exception
+            DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
+            CType(Item.ListView, EXListView).Undo()
+            Exit Sub
+        End Try
         m_Cal1.m_CANInputs.Item(index).Name = (Item.SubItems(0).Text)
         m_Cal1.m_CANInputs.Item(index).MessageID = (Item.SubItems(1).Text)
-        ' CType from text to UInt16 throws on non-numeric input or values outside 0 to 65535.
-        m_Cal1.m_CANInputs.Item(index).StartBit = CType(Item.SubItems(2).Text, UInt16)
-        m_Cal1.m_CANInputs.Item(index).Length = CType(Item.SubItems(3).Text, UInt16)
+        m_Cal1.m_CANInputs.Item(index).StartBit = NewStartBit
+        m_Cal1.m_CANInputs.Item(index).Length = NewLength
         m_Cal1.m_CANInputs.Item(index).IsExtendedID = CType(Item.SubItems(4), EXBoolListViewSubItem).BoolValue
         m_Cal1.m_CANInputs.Item(index).IsSigned = CType(Item.SubItems(5), EXBoolListViewSubItem).BoolValue
         m_Cal1.m_CANInputs.Item(index).IsBigEndian = CType(Item.SubItems(6), EXBoolListViewSubItem).BoolValue
@@ -1142,10 +1166,20 @@ Public Partial Class CalCompare
 
         Dim Item As EXListViewItem = CType(sender, EXListViewItem)
 
+        Dim NewStartBit As UInt16
+        Dim NewLength As UInt16
+        Try
+            NewStartBit = CType(Item.SubItems(2).Text, UInt16)
+            NewLength = CType(Item.SubItems(3).Text, UInt16)
+        Catch ex As Exception
+            DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
+            CType(Item.ListView, EXListView).Undo()
+            Exit Sub
+        End Try
         m_Cal2.m_CANInputs.Item(index).Name = Item.SubItems(0).Text
         m_Cal2.m_CANInputs.Item(index).MessageID = Item.SubItems(1).Text
-        m_Cal2.m_CANInputs.Item(index).StartBit = CType(Item.SubItems(2).Text, UInt16)
-        m_Cal2.m_CANInputs.Item(index).Length = CType(Item.SubItems(3).Text, UInt16)
+        m_Cal2.m_CANInputs.Item(index).StartBit = NewStartBit
+        m_Cal2.m_CANInputs.Item(index).Length = NewLength
         m_Cal2.m_CANInputs.Item(index).IsExtendedID = CType(Item.SubItems(4), EXBoolListViewSubItem).BoolValue
         m_Cal2.m_CANInputs.Item(index).IsSigned = CType(Item.SubItems(5), EXBoolListViewSubItem).BoolValue
         m_Cal2.m_CANInputs.Item(index).IsBigEndian = CType(Item.SubItems(6), EXBoolListViewSubItem).BoolValue
@@ -1315,7 +1349,7 @@ Public Partial Class CalCompare
         m_Cal2Dirty = True
         UpdateButtonsLabels()
         m_Cal2.UpdateConfig(False)
-        DiffTree.SelectedNode.Checked = False
+        DiffTree.SelectedNode.Checked = True
     End Sub
 
 
@@ -1381,7 +1415,7 @@ Public Partial Class CalCompare
                 Dim ByteIndex As Integer
                 For index As Integer = 0 To (e.Value.GetLength(0) - 1)
                     For jndex As Integer = 0 To (e.Value.GetLength(1) - 1)
-                        ByteIndex = (jndex + (index * e.Value.GetLength(1)))
+                        ByteIndex = (index + (jndex * e.Value.GetLength(0)))
                         str2DArray.SetValue(CType(strArrRet.GetValue(ByteIndex), String), index, jndex)
                     Next
                 Next
@@ -1428,7 +1462,7 @@ Public Partial Class CalCompare
         Next
 
         m_Cal1.UpdateConfig(False)
-        DiffTree.SelectedNode.Checked = True
+        DiffTree.SelectedNode.Checked = False
         m_Cal1Dirty = True
         UpdateButtonsLabels()
         m_Cal1.UpdateConfig(False)
@@ -1592,6 +1626,8 @@ Public Partial Class CalCompare
                                             TriggerMin *= 1000
                                             TriggerMax *= 1000
                                             strPre = "F3"
+                                        Case Else
+                                            curGainFactor = 1.0F
                                     End Select
 
                                     ' CInt rounds halves to even, so 1234.5 is stored as 1234 and
@@ -1625,6 +1661,9 @@ Public Partial Class CalCompare
 
     Private Sub InputSrcItemUpdated1(ByVal sender As Object, ByVal e As EventArgs)
         InputSrcUpdated(m_Cal1, sender)
+        m_Cal1Dirty = True
+        DiffTree.SelectedNode.Checked = False
+        UpdateButtonsLabels()
     End Sub
 
 
@@ -1679,6 +1718,7 @@ Public Partial Class CalCompare
                 If Cal.ProductName.ToLower().Contains("ddu") Then
                     lInput.AlarmMin = Item.SubItems(8).Text.Replace(OldUnit, "")
                     lInput.AlarmMax = (Item.SubItems(9).Text.Replace(OldUnit, ""))
+                    lInput.DefaultValue = (Item.SubItems(7).Text.Replace(OldUnit, ""))
                 Else
                     lInput.DefaultValue = (Item.SubItems(7).Text.Replace(OldUnit, ""))
                 End If
@@ -1707,6 +1747,7 @@ Public Partial Class CalCompare
                 Item.SubItems(5).Text = lInput.ErrorMax.ToString() + " " + Cal.GetSourceUnit(Cal.GetSourceNameFromAddress(lInput.Source), False)
 
                 If Cal.ProductName.ToLower().Contains("ddu") Then
+                    Item.SubItems(7).Text = lInput.DefaultValue + " " + lInput.Units
                     Item.SubItems(8).Text = lInput.AlarmMin + " " + lInput.Units
                     Item.SubItems(9).Text = lInput.AlarmMax + " " + lInput.Units
                 Else
@@ -1789,7 +1830,7 @@ Public Partial Class CalCompare
                         End If
                     Next
 
-                    For LoopCnt As Integer = 0 To (m_Cal1.m_Inputs.Count - 1)
+                    For LoopCnt As Integer = 0 To (m_Cal2.m_Inputs.Count - 1)
                         If m_Cal2.m_Inputs.Item(LoopCnt).Name = e.Node.Name Then
                             Dim Input As Input = m_Cal2.m_Inputs.Item(LoopCnt)
                             Dim Cal2InputCtrl As Control = (DiffCtrlSplit.Panel2)
