@@ -97,7 +97,7 @@ Public Class CalCompareLoad
 	Public Sub OKCmdClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
 		' Both names must be filled in; otherwise DialogResult stays None and the dialog stays
 		' open.
-		If Cal1Txt.Text <> "" AndAlso Cal2Txt.Text <> "" Then
+		If Cal1Txt.Text <> "" AndAlso Cal2Txt.Text <> "" AndAlso Not String.IsNullOrEmpty(m_Cal1FileName) AndAlso Not String.IsNullOrEmpty(m_Cal2FileName) Then
 			' save the cal selections
 			SaveCalLoadSettings
 			' Setting DialogResult closes the modal dialog and makes ShowDialog return OK.
