@@ -139,7 +139,7 @@ Public Class CalibrationHistory
                     ' Slashes from the date text are not allowed in file names. For example, "Cfg"
                     ' on 12/03/24 becomes "Cfg - 12_03_24".
                     oSaveDlg.FileDlgFileName = String.Format("{0} - {1}", oCompCfg.ConfigName, oItem.Text.Replace("/", "_"))
-                    oSaveDlg.FileDlgCheckFileExists = True
+                    oSaveDlg.FileDlgCheckFileExists = False
                     oSaveDlg.SWBuild = oCompCfg.BuildDate & " " & oCompCfg.BuildTime
                     oSaveDlg.SWVer = oCompCfg.CodeLevel
                     oSaveDlg.UnitInfo = oCompCfg.ProductName
@@ -217,7 +217,7 @@ Public Class CalibrationHistory
 
     Private Sub exlvCalibrationHistory_DoubleClick(sender As Object, e As EventArgs) Handles exlvCalibrationHistory.DoubleClick
         ' The handler reads neither argument, so passing Nothing is enough.
-        tsbRollBack_Click(Nothing, Nothing)
+        If tsbRollBack.Available Then tsbRollBack_Click(Nothing, Nothing)
     End Sub
 
     Private Sub tsbRollBack_Click(sender As Object, e As EventArgs) Handles tsbRollBack.Click
