@@ -62,6 +62,7 @@ Public Class CalibrationHistoryList
 			Dim ofc As New ZenroZa.FlashConfig()
 			' The entry's unit, so that history imported in the window goes into the file it shows.
 			ofc.m_Hdr.ProductName = selectedItem.ModuleType : ofc.m_Hdr.SerialNum = selectedItem.SerialNumber
+			If m_ofrmCalibrationHistory IsNot Nothing Then m_ofrmCalibrationHistory.Dispose()
 			m_ofrmCalibrationHistory = New CalibrationHistory(selectedItem.FilePath, ofc, False)
 			m_ofrmCalibrationHistory.ShowDialog(Me)
 		ElseIf folvModuleList.SelectedObjects.Count < 1 Then
