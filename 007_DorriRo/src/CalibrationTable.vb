@@ -308,7 +308,16 @@ Public Class CalibrationTable
                                     ValueYLbl.Text = y.ToString("F3")
                             End Select
                             .Text = .Text & " " & inp.Units
-                            oChart.Series(1).Points.AddXY(RawValue, y)
+                            Dim PlotX As Double = RawValue
+                            Select Case inp.XType
+                                Case "F1"
+                                    PlotX = RawValue / 10.0
+                                Case "F2"
+                                    PlotX = RawValue / 100.0
+                                Case "F3"
+                                    PlotX = RawValue / 1000.0
+                            End Select
+                            oChart.Series(1).Points.AddXY(PlotX, y)
                             ' The raw, unscaled reading is stored for the "s" key shortcut.
                             SetValue = RawValue
                         End With
