@@ -51,6 +51,13 @@ Public Class CommsMonitor
         End Try
     End Sub
 
+    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
+        dispTmr.Stop()
+        RemoveHandler dispTmr.Elapsed, AddressOf handleTmr
+        dispTmr.Dispose()
+        MyBase.OnFormClosed(e)
+    End Sub
+
     Private Shared Function GetInstance(ByRef RetFrom As CommsMonitor) As Boolean
         For Each openForm As Form In Application.OpenForms
             If TypeOf (openForm) Is CommsMonitor Then
@@ -66,8 +73,8 @@ Public Class CommsMonitor
             Dim RetFrom As CommsMonitor = Nothing
             If Not GetInstance(RetFrom) Then Return
 
-            SyncLock RetFrom.m_ColSync
-                For Each Ind As ListViewItem In RetFrom.m_Col
+            SyncLock m_ColSync
+                For Each Ind As ListViewItem In m_Col
                     ' Each queued item goes to index 0 in queue order, so queued A, B, C shows as
                     ' C, B, A with the newest on top.
                     ComsLst.Items.Insert(0, Ind)
