@@ -163,7 +163,9 @@ Partial Public Class ConfigReader
                 thisUpdate.Offset = e.Offset
                 thisUpdate.Value = e.Value
                 thisUpdate.Sent = Environment.TickCount
-                ConfigUpdates.Add(thisUpdate)
+                SyncLock (m_ConfigUpdatesSync)
+                    ConfigUpdates.Add(thisUpdate)
+                End SyncLock
             Else
                 ' Returns before the counters below, so a Done on an old header never counts as a
                 ' change.
@@ -416,6 +418,9 @@ Partial Public Class ConfigReader
                                 Case 4
                                     Buffer.BlockCopy(CANMsg.Data, 4, m_ConfigBytes, ptr, 4)
                                     m_ConfigIndx += 4
+                                Case 3
+                                    Buffer.BlockCopy(CANMsg.Data, 4, m_ConfigBytes, ptr, 3)
+                                    m_ConfigIndx += 3
                                 Case 2
                                     Buffer.BlockCopy(CANMsg.Data, 4, m_ConfigBytes, ptr, 2)
                                     m_ConfigIndx += 2
