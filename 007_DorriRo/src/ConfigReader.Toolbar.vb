@@ -416,6 +416,7 @@ Partial Public Class ConfigReader
             ' With a connected unit, the file is first compared with the unit's bytes.
             If FlashCfg Is Nothing Or m_ConfigFromFile Then
                 LoadCalFromFilename(LoadWin.FileDlgFileName)
+                m_SaveFileName = LoadWin.FileDlgFileName
             Else
 
                 Dim NewCal As New FlashConfig(LoadWin.FileDlgFileName, Me)
@@ -450,12 +451,14 @@ Partial Public Class ConfigReader
                         SaveEntry.CalibrationData = NewCal.FlashCfgBytes
                         FlashCfg.SaveConfigChangeToHistoryFile(SaveEntry)
                         LoadNewCalFromCompare(cc)
+                        m_SaveFileName = LoadWin.FileDlgFileName
                     End If
+                Else
+                    m_SaveFileName = LoadWin.FileDlgFileName
                 End If
 
             End If
         End If
-        m_SaveFileName = LoadWin.FileDlgFileName
         TsExpCANTx.Visible = True
     End Sub
 
