@@ -302,9 +302,8 @@ Partial Public Class ConfigReader
             If DirectCast(CANTxOptExlv.Tag, EXControls.EXListViewItem).Text = "CAN Tx " & (index + 1).ToString() Then     'Look for the related CAN output obj.
                 'find sources
                 For s = 0 To 9 Step 1
-                    ' Rows are matched by list position, so this relies on rows having been added
-                    ' in slot order 0 to 9.
-                    If CANTxOptExlv.Items(s) Is item Then 'found it
+                    ' Rows are matched by the slot index held in each row's Tag.
+                    If CInt(item.Tag) = s Then 'found it
 
                         ' Basic mode forces byte aligned start bits and lengths of 8 or 16;
                         ' otherwise the values are taken as typed.
@@ -425,12 +424,17 @@ Partial Public Class ConfigReader
                             Case Variable.SizeType.SIZE_WORD
                                 FlashCfg.m_CANOutputs(index).MessageLengthBits(s) = 16US
                         End Select
+                        FlashCfg.m_CANOutputs(index).SourceNames(s) = FlashCfg.GetSourceNameFromAddress(FlashCfg.GetVariables()(0).VarAddr)
+                        FlashCfg.m_CANOutputs(index).MessageSourceSize(s) = CUShort(FlashCfg.GetVariables()(0).Type)
+                        FlashCfg.m_CANOutputs(index).MessageMask(s) = (1UI << CInt(FlashCfg.m_CANOutputs(index).MessageLengthBits(s))) - 1UI
                         Dim item = New EXControls.EXListViewItem(FlashCfg.GetVariables()(0).Name)
 
                         'Add info to subitems that can be edited.
                         item.SubItems.Add(FlashCfg.m_CANOutputs(index).MessageStartBit(s).ToString())
                         item.SubItems.Add(FlashCfg.m_CANOutputs(index).MessageLengthBits(s).ToString()) 'ow many bits?
                         item.SubItems.Add(New EXControls.EXBoolListViewSubItem(FlashCfg.m_CANOutputs(index).MessageIsBigEndian(s)))
+                        item.SubItems.Add((1 / FlashCfg.GetSourceGain(FlashCfg.GetVariables()(0).Name, True)).ToString())
+                        item.SubItems.Add(New EXControls.EXBoolListViewSubItem(True)) 'Make it pass
                         item.Tag = s
 
                         CANTxOptExlv.Items.Add(item)
