@@ -25,13 +25,14 @@ Partial Public Class ConfigReader
     ''' Creates a comma seperated file from the SD data in DataView format
     ''' </summary>
     Private Sub MakeCSVFromSDTempFile()
+        Dim SDTempFile As FileStream = Nothing
+        Dim LogWriter As TextWriter = Nothing
         Try
             'Create simple ram download in csv file from a current log
             Dim Line(63) As Byte
             Dim OutputLine As String = "Time ms,"
-            Dim SDTempFile As FileStream = New FileStream(Path.GetDirectoryName(Application.ExecutablePath) & "\TempSDData.Dat", FileMode.Open)
-            SDTempFile.Read(Line, 0, 64)
-            Dim LogWriter As TextWriter
+            SDTempFile = New FileStream(Path.GetDirectoryName(Application.ExecutablePath) & "\TempSDData.Dat", FileMode.Open)
+            Dim BytesRead As Integer = SDTempFile.Read(Line, 0, 64)
             LogWriter = Nothing
 
             'Detach SD logger handler
@@ -40,7 +41,7 @@ Partial Public Class ConfigReader
             ' Records are read 64 bytes at a time. Export stops at a record whose first two bytes
             ' are &HFFFF or at end of file. The save dialog only appears if the first record
             ' passes this test.
-            Do While ((BitConverter.ToUInt16(Line, 0) <> &HFFFF) And SDTempFile.Position <> SDTempFile.Length)
+            Do While ((BitConverter.ToUInt16(Line, 0) <> &HFFFF) And BytesRead = 64)
                 If (LogWriter Is Nothing) Then
                     Dim SaveDlg As New SaveFileDialog
                     SaveDlg.InitialDirectory = GetSetting("ZalvaTia", "Directories", "SDLogDir", Path.GetDirectoryName(Application.ExecutablePath) & "\RAMLog")
@@ -109,7 +110,7 @@ Partial Public Class ConfigReader
                     m_DownloadProg.Refresh()
                 End If
                 LogWriter.WriteLine(CreateSDLogLine(Line))
-                SDTempFile.Read(Line, 0, 64)
+                BytesRead = SDTempFile.Read(Line, 0, 64)
             Loop
 
             m_DownloadProg.Close()
@@ -131,6 +132,14 @@ Partial Public Class ConfigReader
                 MyForm.OpenFile(m_SaveFileName, False)
             End If
         Catch ex As Exception
+            If SDTempFile IsNot Nothing Then
+                SDTempFile.Close()
+                SDTempFile = Nothing
+            End If
+            If LogWriter IsNot Nothing Then
+                LogWriter.Close()
+                LogWriter = Nothing
+            End If
             ZalviRio.DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName(), ex)
             MessageBox.Show("Unable to create SD Log File", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -169,6 +178,8 @@ Partial Public Class ConfigReader
                     If (SaveDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
                         AutoDir = SaveDlg.SelectedPath
                         SaveSetting("ZalvaTia", "Directories", "SDLogDir", AutoDir)
+                    Else
+                        m_UseAutoNames = False
                     End If
 
                 End If
@@ -517,6 +528,7 @@ Partial Public Class ConfigReader
             CheckInhibit()
             'Ok we gonna download so we need a progress bar now
             m_DownloadProg = New MRAMProgress
+            Dim ShownProg As MRAMProgress = m_DownloadProg
 
             If MessageBox.Show("Download " & SDFilesLst.SelectedItem.ToString, "SD Logger download", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 ' Removing before adding keeps HandleSDLogger subscribed only once, however often
@@ -531,6 +543,7 @@ Partial Public Class ConfigReader
                 m_DownloadProg.SetProgTxt("Downloading")
                 ' Blocks until the progress form is closed.
                 m_DownloadProg.ShowDialog(Me)
+                RemoveHandler CANWrapper.Instance().MRAMDownloadProgress, AddressOf ShownProg.SetProgress
                 m_DownloadProg = Nothing
             End If
         End If
@@ -644,6 +657,10 @@ Partial Public Class ConfigReader
 
             Catch ex As Exception
                 ZalviRio.DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName(), ex)
+                MessageBox.Show("Unable to save the calibration", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                FlashCfg.Live = True
+                UpdateTmr.Enabled = True
+                Exit Sub
             End Try
         End If
 

@@ -48,7 +48,7 @@ Public Class CalFileTests
         Return FileName
     End Function
 
-    Private Shared Function All(ByVal C As Control) As IEnumerable(Of Control)
+    Friend Shared Function All(ByVal C As Control) As IEnumerable(Of Control)
         Return C.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(All(x)))
     End Function
 

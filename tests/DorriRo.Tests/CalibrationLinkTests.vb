@@ -315,15 +315,26 @@ Public Class CalibrationLinkTests
             Dim Temp As String = Path.Combine(ProgramDir, "TempSDData.Dat")
             File.Delete(Temp)
             Files.SelectedIndex = 0
-            ' Yes to the download; the CSV's own save dialog is cancelled.
-            Using Every(Sub()
-                            Dim Box As Form = If(Modal("MessageBoxForm"), Modal("DialogForm"))
-                            If Box IsNot Nothing Then Box.DialogResult = If(Box.GetType.Name = "MessageBoxForm", DialogResult.Yes, DialogResult.Cancel)
-                        End Sub)
+            ' Yes to the download, the CSV saved as Csv, and No to opening it in the data view.
+            Dim Csv As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".csv")
+            Dim Seen As New List(Of String)
+            Using Answering As IDisposable = Every(Sub()
+                                              Dim Box As Form = If(Modal("MessageBoxForm"), Modal("DialogForm"))
+                                              If Box Is Nothing Then
+                                              ElseIf Box.GetType.Name = "MessageBoxForm" Then
+                                                  Box.DialogResult = DialogResult.Yes
+                                              ElseIf Box.Tag Is Nothing Then
+                                                  Box.Tag = Csv
+                                                  CalFileTests.All(Box).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Csv
+                                                  Box.BeginInvoke(New Action(AddressOf CalFileTests.All(Box).OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick))
+                                              End If
+                                              End Sub), No As IDisposable = Answer(DialogResult.No, Seen)
                 Reader.SaveSingleCmdClick(Nothing, EventArgs.Empty)
-                Assert.True(PumpUntil(Function() File.Exists(Temp) AndAlso New FileInfo(Temp).Length = 1024))
-                Dim Line As Reflection.MethodInfo = GetType(ConfigReader).GetMethod("CreateSDLogLine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Assert.Equal("1.100,100", Line.Invoke(Reader, {File.ReadAllBytes(Temp).Take(64).ToArray()}))
+                Assert.True(PumpUntil(Function() File.Exists(Temp) AndAlso New FileInfo(Temp).Length = 1024 AndAlso Seen.Count > 0))
+                Dim Lines As String() = File.ReadAllLines(Csv)
+                File.Delete(Csv)
+                Assert.Equal(17, Lines.Length) ' the header and every record, the last one too
+                Assert.Equal({"1.100,100", "2.600,115"}, {Lines(1), Lines.Last()})
                 Assert.Equal(&H10, Unit.Commands And &H10)
 
                 Reader.DeleteAllCmdClick(Nothing, EventArgs.Empty)
