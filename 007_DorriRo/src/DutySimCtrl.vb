@@ -83,14 +83,14 @@ Partial Public Class DutySim : Inherits WeifenLuo.WinFormsUI.Docking.DockContent
                             If ComprunTmr.ElapsedMilliseconds > TmrOffMS Then
                                 ComprunTmr = Stopwatch.StartNew
                                 Waiting = False
-                                StateLbl.Text = "State: Timing"
+                                Me.BeginInvoke(New MethodInvoker(Sub() StateLbl.Text = "State: Timing"))
                             End If
                         Else
                             ComprunTmr = Stopwatch.StartNew
                         End If
                     Else
                         If ComprunTmr.IsRunning = False Then ComprunTmr = Stopwatch.StartNew
-                        Data(0) = 1
+                        If m_SysPressure < 7.8 Then Data(0) = 1
                     End If
                 Else
                     If Waiting = False Then
@@ -99,7 +99,7 @@ Partial Public Class DutySim : Inherits WeifenLuo.WinFormsUI.Docking.DockContent
                         TmrOffMS = DutyPC * TmrOnMS
                         Waiting = True
                         ComprunTmr = Stopwatch.StartNew
-                        StateLbl.Text = "State: Waiting"
+                        Me.BeginInvoke(New MethodInvoker(Sub() StateLbl.Text = "State: Waiting"))
                         Data(0) = 0
                     End If
                 End If
@@ -126,6 +126,7 @@ Partial Public Class DutySim : Inherits WeifenLuo.WinFormsUI.Docking.DockContent
         StateLbl.Text = "State: Charging"
         ' Disabling the group stops Charge from being clicked again during DoEvents.
         SimOptGrp.Enabled = False
+        SimChk.Enabled = False
         ' DoEvents lets pressure updates and timer sends through while this loop holds the UI
         ' thread. Without it, the loop would only end at the 15 s limit.
         Do Until m_SysPressure >= 7.5
@@ -136,17 +137,23 @@ Partial Public Class DutySim : Inherits WeifenLuo.WinFormsUI.Docking.DockContent
         Loop
         StateLbl.Text = "State: Idle"
         SimOptGrp.Enabled = True
+        SimChk.Enabled = True
         Data(0) = 0
     End Sub
 
     Public Sub SimChkCheckedChanged(sender As Object, e As EventArgs)
         If SimChk.Checked Then
+            Dim Duty As Double
+            If Not Double.TryParse(DutyPrctTxt.Text, Duty) OrElse Duty = 0 Then
+                SimChk.Checked = False
+                Return
+            End If
             SimOptGrp.Enabled = False
             DutyPrctTxt.Enabled = False
             ' DutyPC is the off/on ratio: duty 40 gives 60 / 40 = 1.5, so a 2000 ms run is
             ' followed by 3000 ms off.
-            DutyPC = 100 - Double.Parse(DutyPrctTxt.Text)
-            DutyPC /= Double.Parse(DutyPrctTxt.Text)
+            DutyPC = 100 - Duty
+            DutyPC /= Duty
             Dim SimThread As New Threading.Thread(AddressOf RunSimulation)
             SimThread.Start()
         Else
