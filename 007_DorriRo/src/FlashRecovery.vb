@@ -70,5 +70,9 @@ Public Class FlashRecovery
         CANProcRef.SendCANMsg(m_CANRxID - 1, New Byte() {&HFA, Asc("M"), Asc("R"), Asc("A"), Asc("M"), &HFA, &H11, &H32}, 8, 0, False, False)
     End Sub
 
+    Private Sub FlashRecoveryFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        RemoveHandler CANProcRef.CANMessageRcvd, AddressOf NewCANData
+    End Sub
+
     Private Delegate Sub NewCANDataDeleg(ByVal CANMsg As iFaceCANMsg, ByVal CANTime As UInteger)
 End Class
