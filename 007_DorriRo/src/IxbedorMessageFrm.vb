@@ -126,14 +126,18 @@ Public Partial Class IxbedorMessageFrm
             End If
             ' The text is measured in the label's font, wrapped at the label's width.
             Dim g As Graphics = IxbedorMessageBox.CreateGraphics
+            Dim measureFont As New Font("Century Gothic", 9)
             Dim stringSize As SizeF = g.MeasureString(Message,
-                                                      New Font("Century Gothic", 9), IxbedorMessageBox.label1.Size.Width)
+                                                      measureFont, IxbedorMessageBox.label1.Size.Width)
+            measureFont.Dispose()
 
             ' The label is anchored on all sides inside fill-docked panels, so it grows with the
             ' form. For example, text 120 px tall in an 86 px label needs about four 10 px steps.
             Do While stringSize.Height > IxbedorMessageBox.label1.Height
 
+                Dim previousHeight As Integer = IxbedorMessageBox.Height
                 IxbedorMessageBox.Height += 10
+                If IxbedorMessageBox.Height = previousHeight Then Exit Do
 
             Loop
             'Dispose the graphics object if you are done
@@ -142,7 +146,10 @@ Public Partial Class IxbedorMessageFrm
             IxbedorMessageBox.SetFrmStyle(Buttons)
             IxbedorMessageBox.m_Key = MessageKey
             IxbedorMessageBox.m_CreatedBy = Parent
-            Return IxbedorMessageBox.ShowDialog(Parent)
+            Dim result As DialogResult = IxbedorMessageBox.ShowDialog(Parent)
+            IxbedorMessageBox.pictureBox1.Image.Dispose()
+            IxbedorMessageBox.Dispose()
+            Return result
 
         Catch ex As Exception
             ZalviRio.DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
