@@ -70,7 +70,7 @@ Public Class IxbedorOpenDlg
 
             If FilePath = "" Or Path.GetExtension(FilePath) = "" Then Exit Sub
 
-            ' If this throws, the catch logs the error and the OK button keeps its previous state.
+            ' If this throws, the catch logs the error and disables the OK button.
             m_FlashCfg = New FlashConfig(FilePath, My.Forms.MainForm)
 
             If Not m_FlashCfg Is Nothing Then
@@ -86,9 +86,9 @@ Public Class IxbedorOpenDlg
             ' product check.
             If Control.ModifierKeys <> Keys.Control Then
 
-                ' This is a substring test on the label text, so connected product "X10" also
-                ' accepts a file for "X100".
-                If ProdNameLbl.Text.Contains(m_ConnectedProd) Or m_ConnectedProd = "" Then
+                ' This compares the file's product name with the connected product as a whole
+                ' string.
+                If m_ConnectedProd = "" OrElse (m_FlashCfg IsNot Nothing AndAlso m_FlashCfg.ProductName = m_ConnectedProd) Then
                     MyBase.FileDlgEnableOkBtn = True
                 Else
                     MyBase.FileDlgEnableOkBtn = False
@@ -99,6 +99,7 @@ Public Class IxbedorOpenDlg
 
         Catch ex As Exception
             DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+            MyBase.FileDlgEnableOkBtn = False
         End Try
 
     End Sub
