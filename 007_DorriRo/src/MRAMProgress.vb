@@ -97,6 +97,11 @@ Public Class MRAMProgress
         End If
     End Sub
 
+    Private Sub MRAMProgressFormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        ' The inactivity timer must not fire on the closed form.
+        m_AutoCloseTmr.Enabled = False
+    End Sub
+
     Sub CancelCmdClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         CANWrapper.Instance().Cancel()
         ' Stops further progress callbacks reaching the form once it is closing.
