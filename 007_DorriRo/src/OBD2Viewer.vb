@@ -15,6 +15,7 @@ Public Partial Class OBD2Viewer
 
     Private m_PIDArray() As Byte
     Private m_DataArray() As String
+    Private m_RowArray() As ListViewItem
     Private m_LogFile As IO.FileStream
     Private m_TimeStampZero As UInteger
     Private m_LastCANTimeStamp As UInteger
@@ -150,6 +151,8 @@ Public Partial Class OBD2Viewer
 
     Public Sub RunStopTsClick(ByVal sender As Object , ByVal e As System.EventArgs) Handles RunStopTs.Click
         ' Stopping also rebuilds the arrays, which resets every cached value to "0".
+        Dim IntervalMs As Integer
+        If (Not RunToggle) AndAlso (Not Integer.TryParse(IntervalTxt.Text, IntervalMs) OrElse IntervalMs <= 0) Then Exit Sub
         RunToggle = Not (RunToggle)
         m_Indx = 0
         ' Must run before SetUnits and SetDescription, which read m_PIDArray.
@@ -160,7 +163,7 @@ Public Partial Class OBD2Viewer
         If (RunToggle) Then
             Me.RunStopTs.Image = Global.DorriRo.My.Resources.Resources._Stop
             ' Milliseconds; the default "100" polls one PID every 100 ms.
-            Me.m_UpdateTmr.Interval = CInt(IntervalTxt.Text)
+            Me.m_UpdateTmr.Interval = IntervalMs
             Me.m_UpdateTmr.AutoReset = True
             Me.m_UpdateTmr.Enabled = True
         Else
@@ -234,21 +237,30 @@ Public Partial Class OBD2Viewer
     Public Sub SetPIDArray()
         ReDim m_PIDArray(Me.OBDList.Items.Count - 1)
         ReDim m_DataArray(Me.OBDList.Items.Count - 1)
+        ReDim m_RowArray(Me.OBDList.Items.Count - 1)
         For Cntr = 0 To Me.OBDList.Items.Count - 1
-            ' Accepts "0C", "0c" or "0x0C"; text that is not hex, or is above FF, throws.
-            Me.m_PIDArray(Cntr) = Byte.Parse(Me.OBDList.Items(Cntr).SubItems(0).Text.ToLower.Replace("0x", ""), System.Globalization.NumberStyles.AllowHexSpecifier)
+            ' Accepts "0C", "0c" or "0x0C"; text that is not hex, or is above FF, is read as 00.
+            Me.m_PIDArray(Cntr) = ParsePID(Me.OBDList.Items(Cntr).SubItems(0).Text)
             Me.m_DataArray(Cntr) = "0"
+            Me.m_RowArray(Cntr) = Me.OBDList.Items(Cntr)
         Next
     End Sub
+
+    Private Function ParsePID(ByVal Text As String) As Byte
+        Dim PID As Byte
+        Byte.TryParse(Text.ToLower.Replace("0x", ""), System.Globalization.NumberStyles.AllowHexSpecifier, System.Globalization.CultureInfo.InvariantCulture, PID)
+        Return PID
+    End Function
 
     ''' <summary>
     ''' Called from the CAN receive path, so the cell is updated through Invoke.
     ''' </summary>
     Public Sub SetSubText(ByVal Value As String, ByVal PID As Byte)
-        For Indx = 0 To Me.OBDList.Items.Count - 1
+        If (Me.m_PIDArray Is Nothing) Then Exit Sub
+        For Indx = 0 To Me.m_PIDArray.Length - 1
             ' When a PID is listed twice, only its first row is updated.
             If (Me.m_PIDArray(Indx) = PID) Then
-                Me.Invoke(Sub() Me.OBDList.Items(Indx).SubItems(1).Text = Value)
+                Me.Invoke(Sub() Me.m_RowArray(Indx).SubItems(1).Text = Value)
                 Me.m_DataArray(Indx) = Value
                 ' One log line per received value, each holding the latest value of every PID.
                 WriteFileLine()
@@ -334,14 +346,14 @@ Public Partial Class OBD2Viewer
     End Sub
 
     ''' <summary>
-    ''' Rebuilding the arrays here also resets the cached values to "0".
+    ''' The PIDs are read from the rows, so the polled arrays and cached values are left as they are.
     ''' </summary>
     Protected Overrides Function GetPersistString() As String
         Dim Data As String = ""
-        SetPIDArray()
-        For Each i In m_PIDArray
-            Data = Data & i.ToString & ","
+        For Cntr = 0 To Me.OBDList.Items.Count - 1
+            Data = Data & ParsePID(Me.OBDList.Items(Cntr).SubItems(0).Text).ToString & ","
         Next
+        If (Data.Length = 0) Then Return "OBD2Reader"
         ' Drops the trailing comma.
         Data = Data.Substring(0, Data.Length - 1)
         Return "OBD2Reader," & Data
@@ -383,6 +395,7 @@ Public Partial Class OBD2Viewer
         Catch ex As Exception
 			ZalviRio.DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName , ex)
             tsRecLogCmd.Image = Global.DorriRo.My.Resources.Resources.Record
+            LogToggle = False
             CloseFile()
             IxbedorMessageFrm.Show(Me, "Log file Error", "Unable to create log file please try a different file", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, 0)
         End Try
@@ -443,6 +456,8 @@ Public Partial Class OBD2Viewer
         ' The CAN wrapper is a shared instance; removing the handler stops it from reaching this
         ' form after it closes.
         RemoveHandler CalnoLin.CANWrapper.Instance.CANMessageRcvd, AddressOf NewCANData
+        Me.m_UpdateTmr.Stop()
+        Me.m_UpdateTmr.Dispose()
         CloseFile()
     End Sub
 End Class
