@@ -42,11 +42,11 @@ Public Class SDFiles
                 End If
             Next
 
-            ' A new entry starts with LogLive False whatever Live was, so only a later call can
-            ' set it.
+            ' A new entry starts with LogLive set from Live.
             Dim tmpSDFile As New SDFile_t
             tmpSDFile.LogNum = LogNum
             tmpSDFile.LogSize = Size
+            tmpSDFile.LogLive = Live
             m_NewSD = True
             m_SDFilesLst.Add(tmpSDFile)
         End If
