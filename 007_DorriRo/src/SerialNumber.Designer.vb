@@ -54,7 +54,7 @@ Partial Class SerialNumber
         '
         Me.CancelCmd.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.CancelCmd.Image = Global.DorriRo.My.Resources.Resources.Delete
-        Me.CancelCmd.Location = New System.Drawing.Point(100, 61)
+        Me.CancelCmd.Location = New System.Drawing.Point(55, 61)
         Me.CancelCmd.Name = "CancelCmd"
         Me.CancelCmd.Size = New System.Drawing.Size(39, 23)
         Me.CancelCmd.TabIndex = 7
