@@ -13,7 +13,7 @@ Public Module ShiftLogging
             ' the end of the path.
             Dim Info As New IO.FileInfo(Application.ExecutablePath.Substring(0, Application.ExecutablePath.Length - IO.Path.GetFileName(Application.ExecutablePath).Length) & "ShiftLog.txt")
             If Info.Exists Then
-                Dim DataReader As New IO.StreamReader(Info.OpenRead)
+                Using DataReader As New IO.StreamReader(Info.OpenRead)
                 While DataReader.EndOfStream = False
                     ' Each line is expected as "number,text". A line that fails to split or parse
                     ' throws, which ends loading at that line; entries already read stay in
@@ -24,6 +24,7 @@ Public Module ShiftLogging
                     NewItem.StateTxt = Item(1)
                     ShiftLogCol.Add(NewItem)
                 End While
+                End Using
             End If
         Catch ex As Exception
             DebugLog.Instance.LogException(Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
