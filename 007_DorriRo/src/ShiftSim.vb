@@ -50,7 +50,9 @@ Partial Public Class ShiftSim
 					Me.FilePgb.Value = sr.BaseStream.Position
 				End While
 				sr.Close()
+				Me.TimeFieldCmb.Items.Clear()
 				Me.TimeFieldCmb.Items.AddRange(m_ColHeadings)
+				Me.GearFieldCmb.Items.Clear()
 				Me.GearFieldCmb.Items.AddRange(m_ColHeadings)
 				Me.TimeStyleCmb.Items.AddRange(New String() {"Seconds", "Seconds.Milliseconds"})
 				m_HasFile = True
@@ -114,11 +116,14 @@ Partial Public Class ShiftSim
 						End If
 						' Shift times are offsets from the pass start, so a shift logged at 12345
 						' ms fires 12.345 s in.
-						Do While Environment.TickCount() < m_ShiftData(i)(0) + startTime
+						Do While Environment.TickCount() < m_ShiftData(i)(0) + startTime AndAlso Not m_Cancel
 							Thread.Sleep(1)	
 							m_CANMsg.Data(0) = &HFF
 							m_CANMsg.Data(1) = &HFF							
 						Loop
+						If m_Cancel Then
+							Exit Do
+						End If
 						' Only the direction counts, so going from 3 to 5 sends one upshift pulse.
 						If curGear = m_ShiftData(i)(1) Then
 							shiftDir = 0
@@ -186,7 +191,7 @@ Partial Public Class ShiftSim
 					If m_DoMillis Then
 						newT = CDbl(m_SimData(i)(m_TimeInd)) * 1000
 					Else
-						newT = CInt(m_SimData(i)(m_TimeInd))
+						newT = CInt(m_SimData(i)(m_TimeInd)) * 1000
 					End If
 					curGear = newGear				
 					m_ShiftData.Add( New Integer() {newT, newGear} )
@@ -196,7 +201,7 @@ Partial Public Class ShiftSim
 					If m_DoMillis Then
 						newT = CDbl(m_SimData(i)(m_TimeInd)) * 1000
 					Else
-						newT = CInt(m_SimData(i)(m_TimeInd))
+						newT = CInt(m_SimData(i)(m_TimeInd)) * 1000
 					End	If																	
 				End If
 			Next
@@ -222,7 +227,8 @@ Partial Public Class ShiftSim
 			End If
 		Catch ex As Exception
 			DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
-			Me.tsPlaycmd.Enabled = True
+			m_RunAnyway = False
+			Me.Invoke(New MethodInvoker(Sub() Me.tsPlaycmd.Enabled = True))
 		End Try
 	End Sub
 	

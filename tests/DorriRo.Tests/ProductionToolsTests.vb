@@ -311,6 +311,25 @@ Public Class ProductionToolsTests
             Dim Up As Integer = Paddles.FindIndex(Function(d) d(0) = 0 AndAlso d(1) = &HFF)
             Assert.True(Up >= 0 AndAlso Paddles.FindIndex(Up, Function(d) d(0) = &HFF AndAlso d(1) = 0) > Up)
             Sim.Close()
+
+            ' With whole seconds, the upshift logged at 1 s is not sent in the first half second.
+            Sim = LapSimulator({"0", "1"}, {"1", "2"}, {"2", "2"})
+            Find(Of ComboBox)(Sim, "TimeStyleCmb").SelectedIndex = 0
+            Dim Before As Integer = SentTo(Analyser, &H750).Count
+            Using Feed(Analyser, Function() New Byte()() {})
+                Item(Sim, "tsPlaycmd").PerformClick()
+                Dim Watch As Stopwatch = Stopwatch.StartNew()
+                Do Until Watch.ElapsedMilliseconds > 500
+                    Application.DoEvents()
+                Loop
+                Assert.DoesNotContain(SentTo(Analyser, &H750).Skip(Before), Function(d) d(0) = 0)
+                Do Until Find(Of TextBox)(Sim, "RepeatCntTxt").Text = "0" OrElse Watch.ElapsedMilliseconds > 10000
+                    Application.DoEvents()
+                Loop
+                Item(Sim, "tsStopCmd").PerformClick()
+            End Using
+            Assert.Contains(SentTo(Analyser, &H750).Skip(Before), Function(d) d(0) = 0 AndAlso d(1) = &HFF)
+            Sim.Close()
         End Using
     End Sub
 
