@@ -195,11 +195,12 @@ Module SignOffHelper
 	''' </summary>
 	Public Sub DeSerialise(ByRef AL As ArrayList, ByVal FileName As String)
 		Try
-			Dim fs As System.IO.FileStream = System.IO.File.Open(FileName, IO.FileMode.Open)
-			Dim bf As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
-			bf.Binder = New SignOffBinder()
-			AL = bf.Deserialize(fs)
-			fs.Close()
+			Using fs As System.IO.FileStream = System.IO.File.Open(FileName, IO.FileMode.Open)
+				Dim bf As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+				bf.Binder = New SignOffBinder()
+				AL = bf.Deserialize(fs)
+				fs.Close()
+			End Using
 		Catch ex As Exception
 			DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
 		End Try
