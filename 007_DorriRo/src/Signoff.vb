@@ -240,7 +240,7 @@ Public Class Signoff
                         ActiveTest = 2
                         StepDemandTest()
                     Case 3
-                        ActiveTest = 0
+                        ActiveTest = 3
                         LeakCheckTest()
                 End Select
 
@@ -475,6 +475,7 @@ Public Class Signoff
                     m_RampDemand = DemandTest_t.WAITING_ZERO
                     m_StepDemand = DemandTest_t.WAITING_ZERO
                     m_LeakTest = DemandTest_t.WAITING_ZERO
+                    m_TestCount = 0
                 Else
                     IxbedorMessageFrm.Show(Me, "No configuration", "You have no configuration loaded so we cannot load signals", IxbedorMessageFrm.IxbedorMessageFrmStyle.OKONLY, 0)
                 End If
@@ -723,7 +724,7 @@ Public Class Signoff
                         If CType(m_DataArray(LoopCnt), SignOffData).Data <> 0.0 Then
                             ShowStatusLbl.Text = "Step Test initiated"
                         Else
-                            m_StepDemand = DemandTest_t.PADDLING
+                            m_StepDemand = DemandTest_t.WAITING_PADDLE
                         End If
                         Exit For
                     End If
