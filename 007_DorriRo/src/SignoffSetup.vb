@@ -250,8 +250,8 @@ Public Class SignoffSetup
             For Each itm In SetupExList.Items
                 ' copy the list data into the q object
                 q.Name = itm.Text
-                ' Bad hex or number text throws here; the catch logs it, and Al keeps only the
-                ' rows before the failing one.
+                ' Bad hex or number text throws here; the catch logs it and passes it on, so
+                ' DoSaveWork writes no file.
                 q.ID = Integer.Parse(itm.SubItems.Item(1).Text.Replace("0x", ""), Globalization.NumberStyles.HexNumber)
                 q.Startbit = CInt(itm.SubItems.Item(2).Text)
                 q.Length = CInt(itm.SubItems.Item(3).Text)
@@ -275,6 +275,7 @@ Public Class SignoffSetup
             Next
         Catch ex As Exception
             ZalviRio.DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
+            Throw
         End Try
     End Sub
 
@@ -291,7 +292,7 @@ Public Class SignoffSetup
             If SetupExList.Items.Count <> 0 Then
                 ' Save the current file...
                 Dim dlg As New SaveFileDialog
-                dlg.InitialDirectory = GetSetting("ZalvaTia", "Directories", "Signoff", "C:\")
+                dlg.InitialDirectory = System.IO.Path.GetDirectoryName(GetSetting("ZalvaTia", "Directories", "Signoff", "C:\"))
                 dlg.Filter = "Signoff Setup Files (*.sof)|*.sof|All files (*.*)|*.*"
                 If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
                     If dlg.FileName <> "" Then
@@ -303,12 +304,12 @@ Public Class SignoffSetup
                         SignOffHelper.Serialise(newAl, dlg.FileName)
                         mDataTypesAL = newAl
                         SaveSetting("ZalvaTia", "Directories", "Signoff", dlg.FileName)
+                        mOpenFileName = dlg.FileName
+                        ' This is cleared only once a file has been written.
+                        m_IsDirty = False
                     End If
                 End If
             End If
-            ' This is cleared whether or not a file was written, including when the list is empty
-            ' or the dialog is cancelled.
-            m_IsDirty = False
 
         Catch ex As Exception
             ZalviRio.DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)

@@ -236,6 +236,11 @@ Public Class ProductionToolsTests
         Dim Rows As ListView = Find(Of ListView)(Setup, "SetupExList")
         Assert.True(PumpUntil(Function() Rows.Items.Count = 2))
         Assert.Equal({"Feedback", "0x300", "16", "16", "1", "False", "False", "", "F0", "Feedback"}, Rows.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
+        ' A save over the file with an ID that is not hex writes nothing; both signals are read below.
+        Rows.Items(1).SubItems(1).Text = "0x3G0"
+        Using CalFileTests.Pick({Path.Combine(Dir, "bench.sof")})
+            Item(Setup, "TsSaveCmd").PerformClick()
+        End Using
         Setup.Close()
 
         Dim Main As MainForm = StartTests.StartOffline(Fresh:=True)
