@@ -299,6 +299,7 @@ Public Class SplashScreen
 
             ' draw path
             e.Graphics.FillPath(oPathGradientBrush, moFormGraphicsPath)
+            oPathGradientBrush.Dispose()
 
         End If
 
