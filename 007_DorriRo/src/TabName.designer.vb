@@ -56,7 +56,7 @@ Partial Class TabName
         '
         Me.CancelCmd.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.CancelCmd.Image = My.Resources.Resources.Delete
-        Me.CancelCmd.Location = New System.Drawing.Point(135, 78)
+        Me.CancelCmd.Location = New System.Drawing.Point(85, 78)
         Me.CancelCmd.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.CancelCmd.Name = "CancelCmd"
         Me.CancelCmd.Size = New System.Drawing.Size(45, 28)
