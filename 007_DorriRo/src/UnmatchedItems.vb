@@ -19,6 +19,9 @@ Public Partial Class UnmatchedItems
         Try
             ' Clearing first means a repeated call replaces the previous table rather than
             ' stacking a second one.
+            For Each oldCtl As Control In TabControl1.TabPages(1).Controls.Cast(Of Control)().ToList()
+                oldCtl.Dispose()
+            Next
             TabControl1.TabPages(1).Controls.Clear()
             Dim tableLayoutPanel As New TableLayoutPanel
             tableLayoutPanel.Dock = DockStyle.Fill
@@ -38,11 +41,10 @@ Public Partial Class UnmatchedItems
             L.Text = "Settings below do not" & vbCrLf & "match current calibration"
             L.Font = New Font("Century Gothic", 9.0F)
             L.TextAlign = ContentAlignment.MiddleCenter
-            tableLayoutPanel.Controls.Add(L, 1, 1)
+            tableLayoutPanel.Controls.Add(L, 0, 1)
             TabControl1.TabPages(1).Controls.Add(tableLayoutPanel)
 
-            ' Row 1 holds the heading. Tables are placed at RowNum and then advance it, while
-            ' other entries advance RowNum first and are placed after.
+            ' Row 1 holds the heading. Every entry is placed at RowNum and then advances it.
             Dim RowNum As Integer = 2
             For Each var In OrphanCol
                 Dim VarName As String = ""
@@ -109,7 +111,7 @@ Public Partial Class UnmatchedItems
                         Dim xDim As UInt16 = CType(var, GearTable).TableLen
                         Dim InterpTableInstance As New ConfigText.InterpTable
                         InterpTableInstance.Enabled = False
-                        tableLayoutPanel.Controls.Add(InterpTableInstance, 1, RowNum)
+                        tableLayoutPanel.Controls.Add(InterpTableInstance, 0, RowNum)
                         InterpTableInstance.Dock = DockStyle.Fill
                         InterpTableInstance.CtlName = VarName
                         InterpTableInstance.xFormat = "F0"
@@ -181,8 +183,8 @@ Public Partial Class UnmatchedItems
                         InterpTableInstance.XLabel = CType(var, InterpolationTable).UnitX
                         InterpTableInstance.YLabel = CType(var, InterpolationTable).UnitY
                         InterpTableInstance.Enabled = False
-                        tableLayoutPanel.Controls.Add(InterpTableInstance, 1, RowNum)
-                        tableLayoutPanel.Dock = DockStyle.Fill
+                        tableLayoutPanel.Controls.Add(InterpTableInstance, 0, RowNum)
+                        InterpTableInstance.Dock = DockStyle.Fill
 
                         ''Increment rows for standard table
                         RowNum += 1
@@ -210,12 +212,12 @@ Public Partial Class UnmatchedItems
                 cfgTxt.ParamOpt = VarUnits
                 cfgTxt.ParamAddress = VarAddr
                 cfgTxt.Height = 22
-                RowNum += 1
                 cfgTxt.ParamValue = VarValue
 
 
                 cfgTxt.Enabled = False
                 tableLayoutPanel.Controls.Add(cfgTxt, 0, RowNum)
+                RowNum += 1
             Next
             Return True
         Catch ex As Exception
