@@ -14,7 +14,7 @@ Public Class bigTableChk
         interpTable1.XLabel = FlashCfg.m_Inputs(MyTable.xInputLink - 1).Units
         interpTable1.YLabel = FlashCfg.m_Inputs(MyTable.yInputLink - 1).Units
         ' Types other than 30 to 33 keep the designer formats, "F3" for y and "F0" for z.
-        Select Case nGearMap.yType
+        Select Case MyTable.yType And 32767
             Case 30
                 interpTable1.yFormat = "F0"
             Case 31
@@ -24,7 +24,7 @@ Public Class bigTableChk
             Case 33
                 interpTable1.yFormat = "F3"
         End Select
-        Select Case nGearMap.zType
+        Select Case MyTable.zType And 32767
             Case 30
                 interpTable1.zFormat = "F0"
             Case 31
