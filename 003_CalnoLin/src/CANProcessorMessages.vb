@@ -673,7 +673,9 @@ Public Class CANProcessorMessages
     Public Shared Function Instance() As CANProcessorMessages
         If m_oCANProcessorMessagesInstance Is Nothing Then
             SyncLock (m_oCANParametersLock)
-                m_oCANProcessorMessagesInstance = New CANProcessorMessages()
+                If m_oCANProcessorMessagesInstance Is Nothing Then
+                    m_oCANProcessorMessagesInstance = New CANProcessorMessages()
+                End If
             End SyncLock
         End If
         Return m_oCANProcessorMessagesInstance

@@ -47,7 +47,9 @@ Public Class RemoteConnection
 
         If m_oRemoteConnectionInstance Is Nothing Then
             SyncLock (m_oRemoteConnectionLock)
-                m_oRemoteConnectionInstance = New RemoteConnection
+                If m_oRemoteConnectionInstance Is Nothing Then
+                    m_oRemoteConnectionInstance = New RemoteConnection
+                End If
             End SyncLock
         End If
 
