@@ -269,7 +269,7 @@ Partial Public Class FlashConfig
         ' Every input is offered every address and value, before any source or variable is
         ' matched. This does not affect the return value.
         For Each Input In m_Inputs
-            Input.UpdateLiveValues(Address, Value)
+            Input.UpdateLiveValues(Address, CInt(CLng(Value) - If(Value > 2147483647UI, 4294967296L, 0L)))
         Next
         For Each Src In m_Sources
             ' Only the low 24 bits of VarAddr are compared. The first matching source is updated
@@ -293,7 +293,7 @@ Partial Public Class FlashConfig
         If (Address And &H800000) <> 0 Then
             For i = 0 To m_CANInputs.Count - 1
                 If i = ((Address And &H7F0000) >> 16) Then
-                    m_CANInputs(i).UpdateValue(Value)
+                    m_CANInputs(i).UpdateValue(CInt(CLng(Value) - If(Value > 2147483647UI, 4294967296L, 0L)))
                 End If
             Next
         End If

@@ -32,6 +32,15 @@ Public Class ZenroZaTests
         Assert.Equal("CANOut1", Cfg.m_CANOutputs(0).MessageName)
         Assert.Equal("bar,", Cfg.GetUnitFromName("Map3"))
         Assert.Equal(",10.0,20.0,1000,1.5,2.5,2000,3.5,4.5", Cfg.m_3DMaps(0).ValueString)
+        ' Live words of signed variables above the positive maximum are negative values.
+        Dim V8 As Variable = Cfg.m_Vars.Single(Function(v) v.Name = "V8")
+        Dim V32 As Variable = Cfg.m_Vars.Single(Function(v) v.Name = "V32")
+        V8.m_Variable.VaribleInfo.Type = &H8000US
+        V32.m_Variable.VaribleInfo.Type = &H8000US
+        Assert.True(Cfg.UpdateFromAddress(&H200UI, 200UI))
+        Assert.True(Cfg.UpdateFromAddress(&H204UI, &HFFFFFFF6UI))
+        Assert.Equal(-56L, V8.RawValue)
+        Assert.Equal(-10L, V32.RawValue)
     End Sub
 
     <Fact>
