@@ -561,6 +561,7 @@ Partial Public Class ConfigReader
             Dim TotalLength As Integer = 0
             'Ok we gonna download so we need a progress bar now
             m_DownloadProg = New MRAMProgress
+            Dim ShownProg As MRAMProgress = m_DownloadProg
             CheckInhibit()
 
             ' The progress maximum is the sum of all file sizes on the card.
@@ -581,6 +582,7 @@ Partial Public Class ConfigReader
                 Call CANWrapper.Instance().DownLoadData()
                 m_DownloadProg.SetProgTxt("Downloading")
                 m_DownloadProg.ShowDialog(Me)
+                RemoveHandler CANWrapper.Instance().MRAMDownloadProgress, AddressOf ShownProg.SetProgress
                 m_DownloadProg = Nothing
             End If
         Else

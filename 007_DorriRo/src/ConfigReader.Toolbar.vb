@@ -274,7 +274,11 @@ Partial Public Class ConfigReader
         ' Handlers are removed while the controls can still be reached through CfgTabs, which is
         ' why this runs before the pages are cleared.
         RemoveTabEventHandlers()
+        Dim oldTabs As TabPage() = CfgTabs.TabPages.Cast(Of TabPage).ToArray()
         CfgTabs.TabPages.Clear()
+        For Each oldTab As TabPage In oldTabs
+            oldTab.Dispose()
+        Next
     End Sub
 
     ''' <summary>
@@ -597,7 +601,11 @@ Partial Public Class ConfigReader
                 If Not FlashCfg Is Nothing Then ' If we already have flash data close it off
                     FlashCfg = Nothing
                     RemoveTabEventHandlers()
+                    Dim oldTabs As TabPage() = CfgTabs.TabPages.Cast(Of TabPage).ToArray()
                     CfgTabs.TabPages.Clear()
+                    For Each oldTab As TabPage In oldTabs
+                        oldTab.Dispose()
+                    Next
                     MasterSplit.Visible = False
                     MasterSplit.SendToBack()
                 End If
