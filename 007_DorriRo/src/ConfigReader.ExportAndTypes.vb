@@ -344,6 +344,7 @@ Partial Public Class ConfigReader
         Next
 
         If hasInvalidChar = False Then
+            If m_ofrmCalibrationHistory IsNot Nothing Then m_ofrmCalibrationHistory.Dispose()
             m_ofrmCalibrationHistory = New CalibrationHistory(calHistoryPath, FlashCfg, True)
             m_ofrmCalibrationHistory.ShowDialog(Me)
         Else

@@ -354,6 +354,7 @@ Partial Public Class ConfigReader
                     If FlashCfg.ProductName.ToLower.Contains("ddu") Then
                         inp.AlarmMin = lvItem.SubItems(8).Text.Replace(oldunit, "")
                         inp.AlarmMax = lvItem.SubItems(9).Text.Replace(oldunit, "")
+                        inp.DefaultValue = lvItem.SubItems(7).Text.Replace(oldunit, "")
                     Else
                         inp.DefaultValue = lvItem.SubItems(7).Text.Replace(oldunit, "")
                     End If
@@ -387,6 +388,7 @@ Partial Public Class ConfigReader
                     If FlashCfg.ProductName.ToLower.Contains("ddu") Then
                         lvItem.SubItems(8).Text = (inp.AlarmMin & " " & inp.Units)
                         lvItem.SubItems(9).Text = (inp.AlarmMax & " " & inp.Units)
+                        lvItem.SubItems(7).Text = inp.DefaultValue & " " & inp.Units
                     Else
                         lvItem.SubItems(7).Text = inp.DefaultValue & " " & inp.Units
                     End If

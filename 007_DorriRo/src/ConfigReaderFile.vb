@@ -301,6 +301,7 @@ Partial Public Class ConfigReader
                                             dFormat = "F3"
                                         Case Else
                                             'The gain is set wrong
+                                            Gain = 1
                                     End Select
                                     ' CInt rounds half values to even and throws outside the Int32
                                     ' range, which also undoes the edit. Example with gain 10:

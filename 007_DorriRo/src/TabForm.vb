@@ -771,12 +771,14 @@ Public Class TabForm
 
                         AddHandlers(txtCntrl)
                         Me.Controls.Add(txtCntrl)
+                        sel.Dispose()
                         Return
                     End If
                 Next
             End If
 
         End If
+        sel.Dispose()
 
     End Sub
 
