@@ -37,10 +37,7 @@ Partial Public Class ConfigReader
             ' This runs before the pages are cleared, while the old controls are still reachable
             ' through CfgTabs.
             Me.RemoveTabEventHandlers()
-            Dim oldTabs(Me.CfgTabs.TabPages.Count - 1) As TabPage
-            For iTab As Integer = 0 To oldTabs.Length - 1
-                oldTabs(iTab) = Me.CfgTabs.TabPages(iTab)
-            Next
+            Dim oldTabs As TabPage() = Me.CfgTabs.TabPages.Cast(Of TabPage).ToArray()
             Me.CfgTabs.TabPages.Clear()
             For Each oldTab As TabPage In oldTabs
                 oldTab.Dispose()

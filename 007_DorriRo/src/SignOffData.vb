@@ -199,7 +199,6 @@ Module SignOffHelper
 				Dim bf As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
 				bf.Binder = New SignOffBinder()
 				AL = bf.Deserialize(fs)
-				fs.Close()
 			End Using
 		Catch ex As Exception
 			DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
