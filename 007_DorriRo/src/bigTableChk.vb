@@ -1,12 +1,10 @@
 Public Class bigTableChk
-    Dim nGearMap As ZenroZa.GearMap
     Dim MyTable As ZenroZa._3DMap
     Public Sub New(ByVal FlashCfg As ZenroZa.FlashConfig)
         ' This call is required by the designer.
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        nGearMap = New ZenroZa.GearMap
         MyTable = FlashCfg.m_3DMaps(0)
         interpTable1.xDimension = MyTable.xTableLen
         interpTable1.yDimension = MyTable.yTableLen
