@@ -1126,22 +1126,31 @@ Public Partial Class CalCompare
     End Sub
 
 
+    ''' <summary>
+    ''' Reads the start bit and length cells of a CAN Rx row. CType from text to UInt16 throws on
+    ''' non-numeric input or values outside 0 to 65535: then the error is logged, the edit is
+    ''' undone and False is returned.
+    ''' </summary>
+    Private Function ReadCANInBits(ByVal Item As EXListViewItem, ByRef NewStartBit As UInt16, ByRef NewLength As UInt16) As Boolean
+        Try
+            NewStartBit = CType(Item.SubItems(2).Text, UInt16)
+            NewLength = CType(Item.SubItems(3).Text, UInt16)
+            Return True
+        Catch ex As Exception
+            DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
+            CType(Item.ListView, EXListView).Undo()
+            Return False
+        End Try
+    End Function
+
     Private Sub CANInChanged1(ByVal sender As Object, ByVal e As EventArgs)
         Dim index As Integer = (Integer.Parse(DiffTree.SelectedNode.Text.Substring(DiffTree.SelectedNode.Text.Length - 2)) - 1)
 
         Dim Item As EXListViewItem = CType(sender, EXListViewItem)
 
-        ' CType from text to UInt16 throws on non-numeric input or values outside 0 to 65535.
         Dim NewStartBit As UInt16
         Dim NewLength As UInt16
-        Try
-            NewStartBit = CType(Item.SubItems(2).Text, UInt16)
-            NewLength = CType(Item.SubItems(3).Text, UInt16)
-        Catch ex As Exception
-            DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
-            CType(Item.ListView, EXListView).Undo()
-            Exit Sub
-        End Try
+        If Not ReadCANInBits(Item, NewStartBit, NewLength) Then Exit Sub
         m_Cal1.m_CANInputs.Item(index).Name = (Item.SubItems(0).Text)
         m_Cal1.m_CANInputs.Item(index).MessageID = (Item.SubItems(1).Text)
         m_Cal1.m_CANInputs.Item(index).StartBit = NewStartBit
@@ -1168,14 +1177,7 @@ Public Partial Class CalCompare
 
         Dim NewStartBit As UInt16
         Dim NewLength As UInt16
-        Try
-            NewStartBit = CType(Item.SubItems(2).Text, UInt16)
-            NewLength = CType(Item.SubItems(3).Text, UInt16)
-        Catch ex As Exception
-            DebugLog.Instance.LogException(Assembly.GetExecutingAssembly().ManifestModule.ScopeName, ex)
-            CType(Item.ListView, EXListView).Undo()
-            Exit Sub
-        End Try
+        If Not ReadCANInBits(Item, NewStartBit, NewLength) Then Exit Sub
         m_Cal2.m_CANInputs.Item(index).Name = Item.SubItems(0).Text
         m_Cal2.m_CANInputs.Item(index).MessageID = Item.SubItems(1).Text
         m_Cal2.m_CANInputs.Item(index).StartBit = NewStartBit
