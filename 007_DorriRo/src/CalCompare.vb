@@ -613,17 +613,10 @@ Public Partial Class CalCompare
 
                 ' Ten source slots per message. Slot address 0 means unused.
                 For LoopCnt As Integer = 0 To 9
-                    If CType(Param, CANOutput).MessageSource(LoopCnt) = 0 Then
-                        Dim SrcItem As New EXListViewItem("None")
-                        SrcItem.SubItems.Add(CType(Param, CANOutput).MessageStartBit(LoopCnt).ToString())
-                        SrcItem.SubItems.Add(CType(Param, CANOutput).MessageLengthBits(LoopCnt).ToString())
-                        SrcItem.SubItems.Add(New EXBoolListViewSubItem(CType(Param, CANOutput).MessageIsBigEndian(LoopCnt)))
-                        SrcItem.SubItems.Add("None")
-                        SrcItem.Tag = LoopCnt
-                        CANTxOpt.Items.Add(SrcItem)
-                    Else
-                        ' The source name is found by matching the variable's address.
-                        Dim Matched As Boolean = False
+                    ' The source name is found by matching the variable's address. An unused slot,
+                    ' or one whose address matches no variable, gets a "None" row.
+                    Dim Matched As Boolean = False
+                    If CType(Param, CANOutput).MessageSource(LoopCnt) <> 0 Then
                         For Each var As Variable In Cal.GetVariables()
                             If var.VarAddr = CType(Param, CANOutput).MessageSource(LoopCnt) Then
                                 Dim SrcItem As New EXListViewItem(var.Name)
@@ -638,15 +631,15 @@ Public Partial Class CalCompare
                                 Exit For
                             End If
                         Next
-                        If Not Matched Then
-                            Dim SrcItem As New EXListViewItem("None")
-                            SrcItem.SubItems.Add(CType(Param, CANOutput).MessageStartBit(LoopCnt).ToString())
-                            SrcItem.SubItems.Add(CType(Param, CANOutput).MessageLengthBits(LoopCnt).ToString())
-                            SrcItem.SubItems.Add(New EXBoolListViewSubItem(CType(Param, CANOutput).MessageIsBigEndian(LoopCnt)))
-                            SrcItem.SubItems.Add("None")
-                            SrcItem.Tag = LoopCnt
-                            CANTxOpt.Items.Add(SrcItem)
-                        End If
+                    End If
+                    If Not Matched Then
+                        Dim SrcItem As New EXListViewItem("None")
+                        SrcItem.SubItems.Add(CType(Param, CANOutput).MessageStartBit(LoopCnt).ToString())
+                        SrcItem.SubItems.Add(CType(Param, CANOutput).MessageLengthBits(LoopCnt).ToString())
+                        SrcItem.SubItems.Add(New EXBoolListViewSubItem(CType(Param, CANOutput).MessageIsBigEndian(LoopCnt)))
+                        SrcItem.SubItems.Add("None")
+                        SrcItem.Tag = LoopCnt
+                        CANTxOpt.Items.Add(SrcItem)
                     End If
                 Next
             ElseIf oType Is GetType(Input) Then
