@@ -267,9 +267,11 @@ Partial Public Class FlashConfig
     End Function
     Public Function UpdateFromAddress(Address As UInteger, Value As UInteger) As Boolean
         ' Every input is offered every address and value, before any source or variable is
-        ' matched. This does not affect the return value.
+        ' matched. This does not affect the return value. Inputs and CAN inputs take the value as
+        ' the signed 32-bit number its bits stand for.
+        Dim SignedValue As Int32 = CInt(CLng(Value) - If(Value > 2147483647UI, 4294967296L, 0L))
         For Each Input In m_Inputs
-            Input.UpdateLiveValues(Address, CInt(CLng(Value) - If(Value > 2147483647UI, 4294967296L, 0L)))
+            Input.UpdateLiveValues(Address, SignedValue)
         Next
         For Each Src In m_Sources
             ' Only the low 24 bits of VarAddr are compared. The first matching source is updated
@@ -293,7 +295,7 @@ Partial Public Class FlashConfig
         If (Address And &H800000) <> 0 Then
             For i = 0 To m_CANInputs.Count - 1
                 If i = ((Address And &H7F0000) >> 16) Then
-                    m_CANInputs(i).UpdateValue(CInt(CLng(Value) - If(Value > 2147483647UI, 4294967296L, 0L)))
+                    m_CANInputs(i).UpdateValue(SignedValue)
                 End If
             Next
         End If
