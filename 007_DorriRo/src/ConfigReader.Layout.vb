@@ -34,14 +34,7 @@ Partial Public Class ConfigReader
 
         Try
 
-            ' This runs before the pages are cleared, while the old controls are still reachable
-            ' through CfgTabs.
-            Me.RemoveTabEventHandlers()
-            Dim oldTabs As TabPage() = Me.CfgTabs.TabPages.Cast(Of TabPage).ToArray()
-            Me.CfgTabs.TabPages.Clear()
-            For Each oldTab As TabPage In oldTabs
-                oldTab.Dispose()
-            Next
+            Me.ClearTabs()
             Me.TsLoggerLbl.Visible = False
             Me.SaveAsCmd.Enabled = True
             Me.SaveCalibCmd.Enabled = True

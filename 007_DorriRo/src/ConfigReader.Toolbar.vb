@@ -237,6 +237,19 @@ Partial Public Class ConfigReader
     End Sub
 
     ''' <summary>
+    ''' Takes the tab handlers off while the controls are still reachable, then clears CfgTabs and
+    ''' disposes the old pages.
+    ''' </summary>
+    Private Sub ClearTabs()
+        RemoveTabEventHandlers()
+        Dim oldTabs As TabPage() = CfgTabs.TabPages.Cast(Of TabPage).ToArray()
+        CfgTabs.TabPages.Clear()
+        For Each oldTab As TabPage In oldTabs
+            oldTab.Dispose()
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Only the top-level controls of each tab are visited; controls inside group boxes are
     ''' skipped. Types are matched exactly through GetType, so a subclass matches no Case. Removing
     ''' a handler that was never attached does nothing.
@@ -271,14 +284,7 @@ Partial Public Class ConfigReader
         If Not FlashCfg Is Nothing Then
             FlashCfg = Nothing
         End If
-        ' Handlers are removed while the controls can still be reached through CfgTabs, which is
-        ' why this runs before the pages are cleared.
-        RemoveTabEventHandlers()
-        Dim oldTabs As TabPage() = CfgTabs.TabPages.Cast(Of TabPage).ToArray()
-        CfgTabs.TabPages.Clear()
-        For Each oldTab As TabPage In oldTabs
-            oldTab.Dispose()
-        Next
+        ClearTabs()
     End Sub
 
     ''' <summary>
@@ -600,12 +606,7 @@ Partial Public Class ConfigReader
                 ' are cleared and the new connection is made.
                 If Not FlashCfg Is Nothing Then ' If we already have flash data close it off
                     FlashCfg = Nothing
-                    RemoveTabEventHandlers()
-                    Dim oldTabs As TabPage() = CfgTabs.TabPages.Cast(Of TabPage).ToArray()
-                    CfgTabs.TabPages.Clear()
-                    For Each oldTab As TabPage In oldTabs
-                        oldTab.Dispose()
-                    Next
+                    ClearTabs()
                     MasterSplit.Visible = False
                     MasterSplit.SendToBack()
                 End If
