@@ -189,6 +189,20 @@ Public Class CalibrationTable
                     ' This is the live reading in raw units. It is compared against the integer
                     ' CalTable, while the interpolation uses the scaled Values.
                     Dim RawValue As Double = inp.RawData
+                    ' The raw reading is an integer, and XType gives the top row's decimal places.
+                    ' Scaling puts it in the same units as Values, for interpolating and for the
+                    ' live point: with "F1", raw 1234 becomes 123.4. Any other XType leaves it
+                    ' unscaled.
+                    Dim ScaledValue As Double = RawValue
+                    Select Case inp.XType
+                        Case "F0"
+                        Case "F1"
+                            ScaledValue = RawValue / 10.0
+                        Case "F2"
+                            ScaledValue = RawValue / 100.0
+                        Case "F3"
+                            ScaledValue = RawValue / 1000.0
+                    End Select
                     Dim y As Double
                     ' CalTable holds 22 raw integers. Indices 0-10 are the top row and 11-21 the
                     ' bottom row, so Length / 2 - 1 is 10. Reaching index 10 means no segment held
@@ -208,25 +222,10 @@ Public Class CalibrationTable
                             ' to the segment starting there. A reading below the first breakpoint
                             ' takes the first output value.
                             If (RawValue >= inp.m_Input.CalTable(i) AndAlso RawValue < inp.m_Input.CalTable(i + 1)) Then
-                                Dim dTemp As Double = RawValue
-                                ' The raw reading is an integer, and XType gives the top row's
-                                ' decimal places. Scaling puts it in the same units as Values
-                                ' before interpolating: with "F1", raw 1234 becomes 123.4. Any
-                                ' other XType leaves it unscaled.
-                                Select Case inp.XType
-                                    Case "F0"
-                                    Case "F1"
-                                        dTemp = dTemp / 10.0
-                                    Case "F2"
-                                        dTemp = dTemp / 100.0
-                                    Case "F3"
-                                        dTemp = dTemp / 1000.0
-                                End Select
-
                                 ' This is straight-line interpolation between columns i and i+1.
-                                ' With (100, 0) and (200, 50) and dTemp 150, y = (150 - 100) * 50
-                                ' / 100 + 0 = 25.
-                                y = ((dTemp - inp.Values(i, 0)) * (inp.Values(i + 1, 1) - inp.Values(i, 1)) / (inp.Values(i + 1, 0) - inp.Values(i, 0))) + inp.Values(i, 1)
+                                ' With (100, 0) and (200, 50) and ScaledValue 150, y = (150 - 100)
+                                ' * 50 / 100 + 0 = 25.
+                                y = ((ScaledValue - inp.Values(i, 0)) * (inp.Values(i + 1, 1) - inp.Values(i, 1)) / (inp.Values(i + 1, 0) - inp.Values(i, 0))) + inp.Values(i, 1)
                                 Exit For
                             ElseIf RawValue < inp.m_Input.CalTable(i) Then
                                 'beyond last point
@@ -240,18 +239,7 @@ Public Class CalibrationTable
                                 y = inp.Values(i, 1)
                                 Exit For
                             ElseIf RawValue <= inp.m_Input.CalTable(i) AndAlso RawValue > inp.m_Input.CalTable(i + 1) Then
-                                Dim dTemp As Double = RawValue
-                                Select Case inp.XType
-                                    Case "F0"
-                                    Case "F1"
-                                        dTemp = dTemp / 10.0
-                                    Case "F2"
-                                        dTemp = dTemp / 100.0
-                                    Case "F3"
-                                        dTemp = dTemp / 1000.0
-                                End Select
-
-                                y = ((dTemp - inp.Values(i, 0)) * (inp.Values(i + 1, 1) - inp.Values(i, 1)) / (inp.Values(i + 1, 0) - inp.Values(i, 0))) + inp.Values(i, 1)
+                                y = ((ScaledValue - inp.Values(i, 0)) * (inp.Values(i + 1, 1) - inp.Values(i, 1)) / (inp.Values(i + 1, 0) - inp.Values(i, 0))) + inp.Values(i, 1)
                                 Exit For
                             End If
                         End If
@@ -308,16 +296,7 @@ Public Class CalibrationTable
                                     ValueYLbl.Text = y.ToString("F3")
                             End Select
                             .Text = .Text & " " & inp.Units
-                            Dim PlotX As Double = RawValue
-                            Select Case inp.XType
-                                Case "F1"
-                                    PlotX = RawValue / 10.0
-                                Case "F2"
-                                    PlotX = RawValue / 100.0
-                                Case "F3"
-                                    PlotX = RawValue / 1000.0
-                            End Select
-                            oChart.Series(1).Points.AddXY(PlotX, y)
+                            oChart.Series(1).Points.AddXY(ScaledValue, y)
                             ' The raw, unscaled reading is stored for the "s" key shortcut.
                             SetValue = RawValue
                         End With
