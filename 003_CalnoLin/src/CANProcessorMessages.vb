@@ -705,11 +705,26 @@ Public Class CANProcessorMessages
         End Try
     End Function
 
+    ''' <summary>
+    ''' Only a CANParameter and its EndianType may appear in a stored parameter. Any other type
+    ''' name throws and ends the read.
+    ''' </summary>
+    Private Class CANParameterBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            For Each t As Type In {GetType(CANParameter), GetType(EndianType)}
+                If typeName = t.FullName Then Return t
+            Next
+            Throw New System.Runtime.Serialization.SerializationException("Type not allowed: " & typeName)
+        End Function
+    End Class
+
     Public Function ReadCANParameters(ByVal XMLNode As System.Xml.XmlNode) As Boolean
         Try
             If XMLNode.HasChildNodes Then
                 For Each CMNode As System.Xml.XmlNode In XMLNode.ChildNodes
                     Dim Formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+                    Formatter.Binder = New CANParameterBinder()
                     Dim CMStream As System.IO.MemoryStream
                     Dim eCMStream As Byte()
                     Dim m As CANProcessorMessages = CANProcessorMessages.Instance

@@ -142,6 +142,20 @@ Public Class CalnoLinTests
         Loaded.LoadXml(Saved.OuterXml)
         Assert.True(CANParams.ReadCANParametersV3(Loaded.DocumentElement))
         Check()
+
+        ' The oldest block holds each parameter as its BinaryFormatter bytes in Base64.
+        Dim Old As New Xml.XmlDocument()
+        Dim OldRoot As Xml.XmlElement = CType(Old.AppendChild(Old.CreateElement("CANParameters")), Xml.XmlElement)
+        For Each P As CANParameter In Params
+            CANParams.RemoveCANParameter(CANParams.GetCANParameterByName(P.Name))
+            Using S As New MemoryStream()
+                Dim F As New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+                F.Serialize(S, P)
+                OldRoot.AppendChild(Old.CreateElement("CANParam")).AppendChild(Old.CreateElement("Data")).InnerText = Convert.ToBase64String(S.ToArray())
+            End Using
+        Next
+        Assert.True(CANParams.ReadCANParameters(OldRoot))
+        Check()
     End Sub
 
     <Fact>
