@@ -338,6 +338,8 @@ Public Class RemoteConnection
             While m_bEnableThread_TCPServer
                 Dim oBuf(oTCPClient.ReceiveBufferSize) As Byte
                 Dim iLength As Integer = oTCPNetworkStream.Read(oBuf, 0, oTCPClient.ReceiveBufferSize)
+                ' Read returns 0 once the serving copy has closed the connection.
+                If iLength = 0 Then Exit While
                 Dim bProcess As Boolean = True
                 If iLength > 0 Then
                     Dim oReadBuf(m_oTCPServerDataStream.Length + iLength - 1) As Byte

@@ -77,6 +77,11 @@ Public Class RemoteConnectionTests
                 Assert.True(Viewer.SendServerData(Packet, Packet.Length))
                 Assert.True(PumpUntil(Function() Got IsNot Nothing, 5000))
                 Assert.Equal(Packet, Got)
+
+                ' When the serving copy closes the link, the viewer's TCP loop ends.
+                Serving.Dispose()
+                Dim ServerThread As Threading.Thread = CType(GetType(RemoteConnection).GetField("m_oTCPServerThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Viewer), Threading.Thread)
+                Assert.True(ServerThread.Join(5000))
             End Using
         Finally
             Tmr.Dispose()
