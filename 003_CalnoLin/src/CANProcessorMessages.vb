@@ -173,13 +173,13 @@ Public Class CANProcessorMessages
             End Set
         End Property
 
-        Function Clone() As CANParameter
+        Function Clone() As CANParameterV2
             Dim stream As New System.IO.MemoryStream
             Using (stream)
                 Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
                 formatter.Serialize(stream, Me)
                 stream.Seek(0, System.IO.SeekOrigin.Begin)
-                Return (CType(formatter.Deserialize(stream), CANParameter))
+                Return (CType(formatter.Deserialize(stream), CANParameterV2))
             End Using
         End Function
     End Class

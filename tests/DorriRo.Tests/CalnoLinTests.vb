@@ -159,6 +159,15 @@ Public Class CalnoLinTests
     End Sub
 
     <Fact>
+    Public Sub VersionTwoParameterClones()
+        Dim P As New CANParameterV2 With {.Name = "T.V2", .MsgID = &H123UI, .Gain = 0.5}
+        Dim C = P.Clone()
+        Assert.NotSame(P, C)
+        Assert.Equal("T.V2", C.Name)
+        Assert.Equal(&H123UI, C.MsgID)
+    End Sub
+
+    <Fact>
     Public Sub AnalyserConnectsPassesFramesOnAndSends()
         Using Analyser As New StandInAnalyser()
             Dim Connected As Boolean
