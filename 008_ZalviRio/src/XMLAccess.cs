@@ -133,8 +133,9 @@ namespace ZalviRio
         }
 
         /// <summary>
-        /// Loads the file and writes AllowAccess="True" back to it before returning. Returns null
-        /// only if the lock is never obtained.
+        /// Loads the file and writes AllowAccess="False" back to it before returning, so that
+        /// CheckXMLAccess returns false until CloseXMLDocument. Returns null only if the lock is
+        /// never obtained.
         /// </summary>
         public XmlDocument OpenXMLDocument(string strFilename)
         {            
@@ -142,7 +143,7 @@ namespace ZalviRio
         }
 
         /// <summary>
-        /// Writes AllowAccess="False" to the file. Any unsaved changes in a loaded document are not
+        /// Writes AllowAccess="True" to the file. Any unsaved changes in a loaded document are not
         /// part of this write.
         /// </summary>
         public void CloseXMLDocument(string strFilename)
