@@ -1397,10 +1397,10 @@ Public Class InterpTable
                 chart1.Annotations.Add(annotationLineHori)
 
                 If m_Values(0, 0) = "R" Then
-                    If MinYValue > i Then
+                    If MinYValue > CDbl(m_Values(i, 1)) Then
                         MinYValue = CDbl(m_Values(i, 1))
                     End If
-                    If MaxYValue < i Then
+                    If MaxYValue < CDbl(m_Values(i, 1)) Then
                         MaxYValue = CDbl(m_Values(i, 1))
                     End If
                 Else
