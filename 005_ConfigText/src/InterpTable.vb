@@ -278,11 +278,11 @@ Public Class InterpTable
                 BoxHeight = 18
                 BoxWidth = 35
             End If
+            m_FullSize = value
             ' Reassigning the dimensions runs their setters again, which resize the control and
             ' rebuild the boxes for the new box size.
             yDimension = yDimension
             xDimension = xDimension
-            m_FullSize = value
             CheckBoxes()
             Me.Invalidate()
 

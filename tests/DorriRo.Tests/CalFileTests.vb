@@ -156,6 +156,14 @@ Public Class CalFileTests
     End Sub
 
     <Fact>
+    Public Sub TableSwitchedToFullSizeTakesItsMargins()
+        ' As the comparison shows an input's table: its dimensions set first, then full size.
+        Dim Tbl As New ConfigText.InterpTable With {.xDimension = 10, .yDimension = 2}
+        Tbl.FullSize = True
+        Assert.Equal(New Size(10 * 35 + 41, 2 * 25 + 21), Tbl.Size)
+    End Sub
+
+    <Fact>
     Public Sub NamesAndSerialsAreKeptShort()
         Dim Reader As ConfigReader = Window()
         Reader.LoadCalFromFilename(Sic("a"))
