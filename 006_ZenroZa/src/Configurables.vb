@@ -635,7 +635,7 @@ Public Module DisplayHelper
                     ' Drops the fraction, rounding halves to even, so a float type still stores a
                     ' whole raw count.
                     TmpFloat = CInt(TmpFloat) ' Remove any decimal place
-                    If TmpFloat < 0 Then TmpFloat = (BitConverter.ToUInt16((BitConverter.GetBytes(CUShort(TmpFloat))), 0))
+                    If TmpFloat < 0 Then TmpFloat = (BitConverter.ToUInt16((BitConverter.GetBytes(CInt(TmpFloat))), 0))
                     ReturnType = DirectCast(Convert.ChangeType(TmpFloat, GetType(T)), T)
 
                     Return True

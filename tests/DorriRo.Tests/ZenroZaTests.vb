@@ -61,6 +61,14 @@ Public Class ZenroZaTests
     End Sub
 
     <Fact>
+    Public Sub NegativeValueOfASignedSettingIsStored()
+        Dim Cfg As FlashConfig = Load(ZenrozaImage.Sample().Build())
+        Cfg.Offline = True
+        Cfg.m_Confs16bit.Single(Function(c) c.Name = "Boost").Type = &H801FUS ' type 31, signed
+        Assert.Equal("-1.5", Cfg.UpdateConfigurableFromName("-1.5", "Boost"))
+    End Sub
+
+    <Fact>
     Public Sub SavedFileLoadsWithTheSameBytesAndValues()
         Dim Cfg As FlashConfig = Load(ZenrozaImage.Sample().Build())
         Cfg.Offline = True
