@@ -69,6 +69,15 @@ Public Class ZenroZaTests
     End Sub
 
     <Fact>
+    Public Sub DefaultGearMapShowsAndSavesItsWholeGrid()
+        Dim GM As New GearMap()
+        Assert.Equal("10000", GM.Values(0, 11))
+        Dim Data(299) As Byte
+        GM.ToByteArray(Data, 0, 14)
+        Assert.Equal(GM.ValueString, New GearMap(Data, 0, 14).ValueString)
+    End Sub
+
+    <Fact>
     Public Sub SavedFileLoadsWithTheSameBytesAndValues()
         Dim Cfg As FlashConfig = Load(ZenrozaImage.Sample().Build())
         Cfg.Offline = True
