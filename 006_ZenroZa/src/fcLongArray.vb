@@ -741,8 +741,8 @@ Public Class GearMap
                         End If
                     Else
                         If zInputLink Then
-                            If ((CDbl(newValueArray(index)) * zLinkedGain) < Short.MinValue) Then
-                                _tmpData((i * 11) + j) = 32768	'0x8000 stands for null value.
+                            If ((CDbl(newValueArray(index)) * zLinkedGain) > Short.MaxValue) Then
+                                _tmpData((i * 11) + j) = Short.MaxValue
                             ElseIf ((CDbl(newValueArray(index)) * zLinkedGain) < Short.MinValue) Then
                                 _tmpData((i * 11) + j) = 32768	'0x8000 stands for null value.
                             Else

@@ -78,6 +78,13 @@ Public Class ZenroZaTests
     End Sub
 
     <Fact>
+    Public Sub GearMapCellAboveTheShortRangeIsClamped()
+        Dim GM As New GearMap() ' cells linked with gain 10
+        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,0,4000"))
+        Assert.Equal(Short.MaxValue, GM.Table(1))
+    End Sub
+
+    <Fact>
     Public Sub SavedFileLoadsWithTheSameBytesAndValues()
         Dim Cfg As FlashConfig = Load(ZenrozaImage.Sample().Build())
         Cfg.Offline = True
