@@ -746,7 +746,7 @@ Public Class GearMap
                             ElseIf ((CDbl(newValueArray(index)) * zLinkedGain) < Short.MinValue) Then
                                 _tmpData((i * 11) + j) = 32768	'0x8000 stands for null value.
                             Else
-                                _tmpData((i * 11) + j) = CDbl(newValueArray(index)) * m_zLinkedGain
+                                _tmpData((i * 11) + j) = CShort(CDbl(newValueArray(index)) * m_zLinkedGain) And &HFFFF
                             End If
                         End If
                     End If

@@ -85,6 +85,13 @@ Public Class ZenroZaTests
     End Sub
 
     <Fact>
+    Public Sub GearMapTakesANegativeCell()
+        Dim GM As New GearMap()
+        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,1000,-2.5"))
+        Assert.Equal(-25S, GM.Table(1))
+    End Sub
+
+    <Fact>
     Public Sub SavedFileLoadsWithTheSameBytesAndValues()
         Dim Cfg As FlashConfig = Load(ZenrozaImage.Sample().Build())
         Cfg.Offline = True
