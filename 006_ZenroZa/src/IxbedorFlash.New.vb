@@ -75,14 +75,14 @@ Partial Public Class FlashConfig
                     ' When the master gains differ, the side with the equal or newer code level
                     ' keeps its gain. The divider is then taken from the input that gain points
                     ' to, as a 1-based index. For example, MasterGain 3 reads the divider of the
-                    ' third input, index 2.
+                    ' third input, index 2. A kept gain of 0 (no master) keeps the copied divider.
                     If TempInp.MasterGain <> Inp.MasterGain Then
                         If Me.CodeLevelByte >= compCfg.CodeLevelByte Then
                             Inp.m_Input.MasterGain = TempInp.MasterGain
-                            TempInp.Divider = Me.m_Inputs(TempInp.MasterGain - 1).Divider
+                            If TempInp.MasterGain <> 0 Then TempInp.Divider = Me.m_Inputs(TempInp.MasterGain - 1).Divider
                         Else
                             TempInp.m_Input.MasterGain = Inp.MasterGain
-                            TempInp.Divider = compCfg.m_Inputs(Inp.MasterGain - 1).Divider
+                            If Inp.MasterGain <> 0 Then TempInp.Divider = compCfg.m_Inputs(Inp.MasterGain - 1).Divider
                         End If
                     End If
 

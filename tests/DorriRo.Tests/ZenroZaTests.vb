@@ -144,6 +144,8 @@ Public Class ZenroZaTests
         Other.Offline = True
         Other.UpdateConfigurableFromName("13.0", "Boost")
         Other.UpdateConfigurableFromName(MapEdit, "Map3")
+        ' In1 has a master gain there and none here, which the merge keeps.
+        Other.m_Inputs(0).m_Input.MasterGain = 1
 
         Own.UpdateFromCfg(Other, False)
         Assert.Equal("13.0", Own.GetValueFromName("Boost"))
