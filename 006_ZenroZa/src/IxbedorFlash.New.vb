@@ -486,22 +486,23 @@ NextLogger:
             For Each m3 As _3DMap In m_3DMaps
                 If m3.Name = Tbl.Name Then
                     ' A linked gain is copied only when the axis links the same input in both
-                    ' maps. Otherwise it comes from the input this device's map links.
+                    ' maps. Otherwise it comes from the input this device's map links (1-based,
+                    ' 0 for none, which keeps its gain).
                     If m3.m_3DMap.xInputLink = Tbl.m_3DMap.xInputLink Then
                         m3.xLinkedGain = Tbl.xLinkedGain
-                    Else
+                    ElseIf m3.xInputLink <> 0 Then
 
-                        m3.xLinkedGain = m_Inputs(m3.xInputLink).Divider
+                        m3.xLinkedGain = m_Inputs(m3.xInputLink - 1).Divider
                     End If
                     If m3.m_3DMap.yInputLink = Tbl.m_3DMap.yInputLink Then
                         m3.yLinkedGain = Tbl.yLinkedGain
-                    Else
-                        m3.yLinkedGain = m_Inputs(m3.yInputLink).Divider
+                    ElseIf m3.yInputLink <> 0 Then
+                        m3.yLinkedGain = m_Inputs(m3.yInputLink - 1).Divider
                     End If
                     If m3.m_3DMap.zInputLink = Tbl.m_3DMap.zInputLink Then
                         m3.zLinkedGain = Tbl.zLinkedGain
-                    Else
-                        m3.zLinkedGain = m_Inputs(m3.zInputLink).Divider
+                    ElseIf m3.zInputLink <> 0 Then
+                        m3.zLinkedGain = m_Inputs(m3.zInputLink - 1).Divider
                     End If
 
                     m3.m_3DMap.MapTable = Tbl.m_3DMap.MapTable

@@ -146,6 +146,8 @@ Public Class ZenroZaTests
         Other.UpdateConfigurableFromName(MapEdit, "Map3")
         ' In1 has a master gain there and none here, which the merge keeps.
         Other.m_Inputs(0).m_Input.MasterGain = 1
+        ' Map3's x axis is unlinked there, so here it takes the gain of In1, its link 1.
+        Other.m_3DMaps(0).xInputLink = 0
 
         Own.UpdateFromCfg(Other, False)
         Assert.Equal("13.0", Own.GetValueFromName("Boost"))
