@@ -179,7 +179,7 @@ Public Class CANMessageDescribe
                 'Check if it is used as a multiplexer
                 For i As Integer = 0 To CANProcessorMessages.Instance.m_CANParameters.Count - 1
 
-                    If CANProcessorMessages.Instance.m_CANParameters(i).Name <> CPNameTxt.Text AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MUXParameterRef = CPNameTxt.Text Then
+                    If CANProcessorMessages.Instance.m_CANParameters(i).Name <> m_CANParam.Name AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MUXParameterRef = m_CANParam.Name Then
                         bMultiIndex = True
                         Exit For
                     End If
@@ -249,7 +249,9 @@ Public Class CANMessageDescribe
                         'Check if it is used as a multiplexer
                         For i As Integer = 0 To CANProcessorMessages.Instance.m_CANParameters.Count - 1
 
-                            If CANProcessorMessages.Instance.m_CANParameters(i).Name <> m_CANParam.Name AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MUXParameterRef = m_CANParam.Name Then
+                            ' Matched on the new name, which a rename answered Yes above has already
+                            ' given the references.
+                            If CANProcessorMessages.Instance.m_CANParameters(i).Name <> m_CANParam.Name AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MUXParameterRef = CPNameTxt.Text Then
                                 ' Linked parameters move with their index, because a reference is
                                 ' only offered within one message ID and ID type.
                                 CANProcessorMessages.Instance.m_CANParameters(i).MsgID = Convert.ToUInt32(CPMsgIDCmb.Text, 16)
@@ -267,7 +269,7 @@ Public Class CANMessageDescribe
                             'Break the link
                             For i As Integer = 0 To CANProcessorMessages.Instance.m_CANParameters.Count - 1
 
-                                If CANProcessorMessages.Instance.m_CANParameters(i).Name <> m_CANParam.Name AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MUXParameterRef = m_CANParam.Name Then
+                                If CANProcessorMessages.Instance.m_CANParameters(i).Name <> m_CANParam.Name AndAlso CANProcessorMessages.Instance.m_CANParameters(i).MUXParameterRef = CPNameTxt.Text Then
                                     CANProcessorMessages.Instance.m_CANParameters(i).MUXParameterRef = ""
                                 End If
 

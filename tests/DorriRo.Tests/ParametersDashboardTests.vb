@@ -132,6 +132,26 @@ Public Class ParametersDashboardTests
     End Sub
 
     ''' <summary>
+    ''' A multiplexer index renamed and moved to another ID in one edit, with Yes to both updates,
+    ''' takes its multiplexed parameter along.
+    ''' </summary>
+    <Fact>
+    Public Sub RenamingAMultiplexIndexUpdatesItsLinks()
+        Dim Sel As New CANMsgSelect("")
+        Sel.Show()
+        CANProcessorMessages.Instance.m_CANParameters.Clear()
+        CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Mode", .MsgID = &H200, .Len = 8})
+        CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "ModeVal", .MsgID = &H200, .Multiplexed = True, .MUXParameterRef = "Mode"})
+        Sel.LoadList()
+        Find(Of ObjectListView)(Sel, "folv").SelectedObjects = {Param("Mode")}
+        Using Answers = Answer(DialogResult.Yes), Dialog = OnDialog(Of CANMessageDescribe)(Sub(D) Describe(D, "Gear", "0", Sub() Find(Of ComboBox)(D, "CPMsgIDCmb").Text = "300"))
+            Sel.TVDoubleClick(Nothing, EventArgs.Empty)
+        End Using
+        Assert.Equal({"Gear", "768"}, {Param("ModeVal").MUXParameterRef, Param("ModeVal").MsgID.ToString()})
+        Sel.Close()
+    End Sub
+
+    ''' <summary>
     ''' Import DBC File reads two messages, one extended; with a parameter added by hand, whose
     ''' message has no stored detail, Export DBC File writes them all, and importing that file
     ''' gives the same parameters.
