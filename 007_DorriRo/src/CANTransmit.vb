@@ -506,12 +506,12 @@ Public Class CANTransmit
                     'No Repeat Mode Check
                     If oTransmitMessage.SendType = enumSendType.Once Then
                         'In No Repeat Mode
-                        If bEnableMessageChangeFlag Then
+                        If bEnableMessageChangeFlag AndAlso oTransmitMessage.MessageID <> 0 Then
                             'Retrigger Enable Status
                             oTransmitMessage.Enabled = True
                             ' The box now shows ticked whichever way the user clicked, so every
-                            ' click on a Once message's Enable box triggers a send. The tick
-                            ' clears when m_oResetEnableTimer fires.
+                            ' click on the Enable box of a Once message with an ID triggers a
+                            ' send. The tick clears when m_oResetEnableTimer fires.
                             DirectCast(oUpdatedListViewItem.SubItems(8), ExListBox.EXControls.EXBoolListViewSubItem).BoolValue = True
                             'Start an Disable Timer
                             m_oResetEnableTimer.Enabled = False

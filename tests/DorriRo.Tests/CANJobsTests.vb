@@ -183,6 +183,9 @@ Public Class CANJobsTests
             Dim Tx As CANTransmit = Window(Of CANTransmit)(Main)
             CType(Pv(Tx, "tsbAddMessage"), ToolStripButton).PerformClick()
             Dim Row As ListViewItem = CType(Pv(Tx, "CANTransmitExlv"), ListView).Items(0)
+            ' Enable on the new Once message, still at ID 0, is refused: no frame goes out, a stop at most (bit 31 of the interval).
+            EditCell(Row, 8)
+            Assert.DoesNotContain(A.Packets(), Function(p) p(0) = &HCF AndAlso p(5) < &H80)
 
             ' The row's data control (ByteDataTextControl) opens the editor: one byte in hex, the next in decimal.
             Dim Data As Control = CType(Row.SubItems(5), ExListBox.EXControls.EXControlListViewSubItem).MyControl
