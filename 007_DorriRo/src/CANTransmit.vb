@@ -797,13 +797,13 @@ Public Class CANTransmit
             oTransmitMessage.Enabled = False
         Next oTransmitMessage
 
-        'Reloads the Listview
+        'Reloads the Listview (rows again, as the unsupported branch cleared them)
         If Me.InvokeRequired = True Then
             Me.Invoke(Sub()
-                          LoadListViewData(False)
+                          LoadListViewData(True)
                       End Sub)
         Else
-            LoadListViewData(False)
+            LoadListViewData(True)
         End If
     End Sub
 

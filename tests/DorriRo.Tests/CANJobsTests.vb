@@ -209,6 +209,12 @@ Public Class CANJobsTests
             ' Disable All stops it: bit 31 of the interval.
             CType(Pv(Tx, "tsbDisableAll"), ToolStripButton).PerformClick()
             Assert.True(PumpAlive(A, Function() A.SentHas(SendPacket(&H1A0, &H80000064UI, &H12, &H34, &H56))))
+            ' Unplugged, the rows give way to the note; plugged in again, they come back.
+            Dim Rows As ListView = CType(Pv(Tx, "CANTransmitExlv"), ListView)
+            Directory.Delete(A.Folder, True)
+            Assert.True(PumpUntil(Function() Rows.Items.Count = 0, 15000))
+            Directory.CreateDirectory(A.Folder)
+            Assert.True(PumpAlive(A, Function() Rows.Items.Count = 1, 8, 20000))
 
             ' Below firmware 1.8 the simple sender opens instead.
             Assert.True(PumpAlive(A, Function() CANWrapper.Instance.Firmware = "1.7", 7))
