@@ -200,6 +200,7 @@ Partial Public Class ConfigReader
                         ' whether or not any bitfield above matched it.
                         tmpCanParam.Name = FlashCfg.GetSourceNameFromAddress(item.MessageSource(i))
                         tmpCanParam.MsgID = item.m_CANOuput.SID
+                        tmpCanParam.ExtenedID = item.MessageExtended
                         ' The signal gain is the reciprocal of the source gain, so a source
                         ' gain of 10 gives 0.1 and format "0.0". Gain exactly 1 takes "0".
                         ' Other gains above 1 also fall into "0.0". Gains of 0.0009 or less

@@ -273,11 +273,11 @@ Public Class CalibrationLinkTests
         End Using
     End Sub
 
-    ''' <summary>CANOut1 sent every 100 ms with Src1 in bits 0-15 and V16 in bits 16-31.</summary>
+    ''' <summary>CANOut1 sent every 100 ms on extended ID 0x200 with Src1 in bits 0-15 and V16 in bits 16-31.</summary>
     <Fact>
     Public Sub ExportAddsTheUnitsCANTransmitSetupAsParameters()
         Dim Main As MainForm = StartTests.StartOffline()
-        Using Unit As New ScriptedUnit(Unique("CANOut1", 22, 100, 36, &H100, 40, 2, 44, 16, 48, &HFFFF, 64, &H202, 68, 2, 70, 16, 72, 16, 76, &HFFFF))
+        Using Unit As New ScriptedUnit(Unique("CANOut1", 20, 1, 22, 100, 36, &H100, 40, 2, 44, 16, 48, &HFFFF, 64, &H202, 68, 2, 70, 16, 72, 16, 76, &HFFFF))
             Dim Reader As ConfigReader = Connect(Main)
             Using A As IDisposable = Answer(DialogResult.Yes), E As IDisposable = Every(Sub() Modal("CANMsgExportDetails")?.Close())
                 Reader.TsExpCANTxClick(Nothing, EventArgs.Empty)
@@ -286,6 +286,7 @@ Public Class CalibrationLinkTests
             Dim V16 As CANProcessorMessages.CANParameter = CANProcessorMessages.Instance.GetCANParameterByName("V16")
             Assert.Equal({&H200UI, 0UI, 16UI}, {CUInt(Src1.MsgID), CUInt(Src1.Position), CUInt(Src1.Len)})
             Assert.Equal({&H200UI, 16UI, 16UI}, {CUInt(V16.MsgID), CUInt(V16.Position), CUInt(V16.Len)})
+            Assert.Equal({True, True}, {Src1.ExtenedID, V16.ExtenedID})
             CANProcessorMessages.Instance.RemoveCANParameter(Src1)
             CANProcessorMessages.Instance.RemoveCANParameter(V16)
             Done(Main, Reader)
