@@ -147,13 +147,13 @@ Partial Public Class ConfigReader
         For Each loggerChan As ZenroZa.LoggerChannels In FlashCfg.m_LoggerChans
 
             Gain = FlashCfg.GetSourceGain(FlashCfg.GetSourceNameFromAddress(loggerChan.Source), True)
-            ' Only channels with a name or a nonzero source get a row. i counts shown rows only,
-            ' so labels stay consecutive even when channels are skipped.
+            ' Only channels with a name or a nonzero source get a row. i counts every channel, so
+            ' "Channel n" is the channel's position in m_LoggerChans, which LoggerSrcItemUpdated
+            ' matches the edited row by.
             If loggerChan.Name <> "" Or loggerChan.Source Then
                 Dim row As New ExListBox.EXControls.EXListViewItem("Channel " & i)
 
 
-                i += 1
                 row.SubItems.Add(loggerChan.Name)
                 Dim HasSetVar As Boolean = False
                 If loggerChan.Source Then
@@ -193,6 +193,7 @@ Partial Public Class ConfigReader
                 row.SubItems.Add(((loggerChan.TriggerMax / Gain)).ToString(dFormat) & " " & FlashCfg.GetUnitFromName(FlashCfg.GetSourceNameFromAddress(loggerChan.Source)))
                 Loggerexlst.Items.Add(row)
             End If
+            i += 1
         Next
     End Sub
 

@@ -34,13 +34,14 @@ Public Class CalFileTests
 
     ''' <summary>
     ''' The sample image with this test's serial, plus a list option "Mode" (type 82: Forward,
-    ''' Backward; set to Backward) on the first tab, written to Name.sic.
+    ''' Backward; set to Backward) on the first tab and what More adds, written to Name.sic.
     ''' </summary>
-    Private Function Sic(ByVal Name As String, Optional ByVal HeaderVersion As Integer = 14) As String
+    Private Function Sic(ByVal Name As String, Optional ByVal HeaderVersion As Integer = 14, Optional ByVal More As Action(Of ZenrozaImage) = Nothing) As String
         Dim Img As ZenrozaImage = ZenrozaImage.Sample()
         Img.Serial = Serial
         Dim Mode As Byte() = Img.Add(K.Conf16, "Mode")
         ZenrozaImage.W(Mode, 0, 1) : ZenrozaImage.W(Mode, 26, 82) : ZenrozaImage.W(Mode, 36, &H101)
+        More?.Invoke(Img)
         Dim Bytes As Byte() = Img.Build()
         ZenrozaImage.W(Bytes, 74, HeaderVersion)
         Dim FileName As String = Path.Combine(Dir, Name & ".sic")
@@ -161,6 +162,27 @@ Public Class CalFileTests
         Dim Tbl As New ConfigText.InterpTable With {.xDimension = 10, .yDimension = 2}
         Tbl.FullSize = True
         Assert.Equal(New Size(10 * 35 + 41, 2 * 25 + 21), Tbl.Size)
+    End Sub
+
+    <Fact>
+    Public Sub LoggerRowEditReachesTheChannelItShows()
+        ' After Log1, a channel with no name and no source, which gets no row, then Log3 on V16.
+        Dim Reader As ConfigReader = Window()
+        Reader.LoadCalFromFilename(Sic("a", More:=Sub(Img)
+                                                      Img.Add(K.Logger, "")
+                                                      ZenrozaImage.W(Img.Add(K.Logger, "Log3"), 16, &H202)
+                                                  End Sub))
+        Dim Page As TabPage = Find(Of TabPage)(Reader, "Logger")
+        CType(Page.Parent, TabControl).SelectedTab = Page
+        Dim Row As ListViewItem = Find(Of ListView)(Reader, "Loggerexlst").Items.Cast(Of ListViewItem).Single(Function(r) r.SubItems(1).Text = "Log3")
+        Assert.Equal("Channel 3", Row.Text)
+        ' A click on its Trigger cell.
+        Assert.True(PumpUntil(Function() Row.SubItems(3).Bounds.Width > 0))
+        Dim Cell As Rectangle = Row.SubItems(3).Bounds
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Row.ListView, {New MouseEventArgs(MouseButtons.Left, 1, Cell.X + 3, Cell.Y + 3, 0)})
+        Assert.True(Reader.FlashCfg.m_LoggerChans(2).Trigger)
+        Assert.Equal({"Log1", "", "Log3"}, Reader.FlashCfg.m_LoggerChans.Select(Function(c) c.Name))
+        DefaultMainForm().Close()
     End Sub
 
     <Fact>
