@@ -149,7 +149,7 @@ Public Class MainForm
     ''' </summary>
     Private Sub OpenAgain(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupNextInstanceEventArgs)
         'this handels the command passd for file association
-        Dim Props As String() = Split(Command.Trim, "-")
+        Dim Props As String() = Split(String.Join(" ", e.CommandLine).Trim, "-")
         For Each Line As String In Props
             If Line.Contains(".sic") Then
                 Dim Calib As New ConfigReader
