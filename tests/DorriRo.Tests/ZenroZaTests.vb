@@ -78,17 +78,10 @@ Public Class ZenroZaTests
     End Sub
 
     <Fact>
-    Public Sub GearMapCellAboveTheShortRangeIsClamped()
+    Public Sub GearMapCellsKeepTheirSignAndClampAboveTheShortRange()
         Dim GM As New GearMap() ' cells linked with gain 10
-        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,0,4000"))
-        Assert.Equal(Short.MaxValue, GM.Table(1))
-    End Sub
-
-    <Fact>
-    Public Sub GearMapTakesANegativeCell()
-        Dim GM As New GearMap()
-        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,1000,-2.5"))
-        Assert.Equal(-25S, GM.Table(1))
+        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,1000,-2.5,4000"))
+        Assert.Equal({-25S, Short.MaxValue}, {GM.Table(1), GM.Table(2)})
     End Sub
 
     <Fact>
