@@ -368,7 +368,8 @@ Partial Public Class ConfigReader
             SWBuildLbl.Text = FlashCfg.BuildDate & " " & FlashCfg.BuildTime
             CalNotesTxt.Text = FlashCfg.CalibrationNotes.CalNotes
             tsCalLbl.Text = "SW: " & FlashCfg.CodeLevel & " Cal: " & FlashCfg.ConfigName
-            m_SaveFileNeeded = False
+            ' With no file name yet the dialog was cancelled and nothing was saved.
+            If m_SaveFileName <> "" Then m_SaveFileNeeded = False
 
         Catch ex As Exception
             DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)

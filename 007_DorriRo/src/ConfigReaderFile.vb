@@ -364,9 +364,10 @@ Partial Public Class ConfigReader
                 End If
                 FlashCfg.SaveConfig(dlg.FileDlgFileName)
                 m_SaveFileName = dlg.FileDlgFileName
+                m_SaveFileNeeded = False
             End If
             ' This runs whether or not the dialog was accepted, so after a cancel the labels are
-            ' still refreshed and m_SaveFileNeeded is still cleared.
+            ' still refreshed; m_SaveFileNeeded is cleared only by a save.
             CompanyNameLbl.Text = FlashCfg.CompanyName
             ProductNameLbl.Text = FlashCfg.ProductName
             ProductSerialLbl.Text = FlashCfg.SerialNumber
@@ -375,7 +376,6 @@ Partial Public Class ConfigReader
             SWBuildLbl.Text = FlashCfg.BuildDate & " " & FlashCfg.BuildTime
             CalNotesTxt.Text = FlashCfg.CalibrationNotes.CalNotes
             tsCalLbl.Text = "SW: " & FlashCfg.CodeLevel & " Cal: " & FlashCfg.ConfigName
-            m_SaveFileNeeded = False
         Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName(), ex)
         End Try

@@ -220,10 +220,19 @@ Public Class CalFileTests
         Dim Reader As ConfigReader = Window()
         Reader.LoadCalFromFilename(Sic("a"))
         Reader.FlashCfg.UpdateConfigurableFromName("13.0", "Boost")
+        ' A change the unit acknowledged is flagged unsaved; Save (no file yet) and Save As, cancelled, leave it so.
+        Dim Needed As Reflection.FieldInfo = GetType(ConfigReader).GetField("m_SaveFileNeeded", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Needed.SetValue(Reader, True)
+        Using Every(Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.DialogResult = DialogResult.Cancel))
+            Reader.SaveCalibCmdClick(Nothing, EventArgs.Empty)
+            Reader.SaveAsCmdClick(Nothing, EventArgs.Empty)
+        End Using
+        Assert.True(CBool(Needed.GetValue(Reader)))
         Dim Saved As String = Path.Combine(Dir, "saved.sic")
         Using Pick({Saved}, Sub(Host) All(Host).OfType(Of IxbedorSaveDlg).Single().CalNotes = "Edited offline")
             Reader.SaveAsCmdClick(Nothing, EventArgs.Empty)
         End Using
+        Assert.False(CBool(Needed.GetValue(Reader)))
         Dim Again As New FlashConfig(Saved, Nothing)
         Assert.Equal("13.0", Again.GetValueFromName("Boost"))
         Assert.StartsWith("Edited offline", Again.CalibrationNotes.CalNotes)
