@@ -410,8 +410,13 @@ Public Class MainForm
     End Function
     Private Sub LoadRecentLayout(ByVal sFile As String)
 
-        LoadProjectFromFile(sFile)
-        UpdateFavouriteLayouts("")
+        Try
+            LoadProjectFromFile(sFile)
+            UpdateFavouriteLayouts("")
+        Catch ex As Exception
+            DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+            MessageBox.Show("An error has occured whilst loading this layout, please try and load another layout", "Error Loading previous layout", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
     End Sub
     Public Sub MainFormShown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
 
@@ -1130,8 +1135,13 @@ Public Class MainForm
         Dim ctrlTSCB As ToolStripComboBox = sender
         Dim sFileName As String = String.Format("{0}\LayoutFavourites\{1}.slf", Path.GetDirectoryName(Application.ExecutablePath), ctrlTSCB.Text)
         ' Loads LayoutFavourites\<name>.slf, then rebuilds the lists with it selected.
-        LoadProjectFromFile(sFileName)
-        UpdateFavouriteLayouts(ctrlTSCB.Text)
+        Try
+            LoadProjectFromFile(sFileName)
+            UpdateFavouriteLayouts(ctrlTSCB.Text)
+        Catch ex As Exception
+            DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+            MessageBox.Show("An error has occured whilst loading this layout, please try and load another layout", "Error Loading previous layout", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
     End Sub
 
     '*******************************************************************************************************************************

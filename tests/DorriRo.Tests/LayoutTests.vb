@@ -80,6 +80,13 @@ Public Class LayoutTests
         Assert.Equal({"CANMsgSelect", "CANRxWindow", "ConfigReader", "Tab Engine Data"}, Windows(Main))
         Assert.Equal(&H123UI, CANProcessorMessages.Instance.GetCANParameterByName("L.Speed").MsgID)
         Assert.Equal({"Test.slf"}, Directory.GetFiles(Path.GetDirectoryName(Slf)).Select(AddressOf Path.GetFileName))
+        ' A recent file moved away since is reported, not thrown out of the menu.
+        Dim Seen As New List(Of String)
+        CType(Inner(Main, "m_MRU"), MRU).AddToMRU(Slf & ".moved")
+        Using CalFileTests.Pick({}, Seen:=Seen)
+            CType(Inner(Main, "recentToolStripMenuItem"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem).Single(Function(i) CStr(i.Tag) = "MRU:" & Slf & ".moved").PerformClick()
+        End Using
+        Assert.Equal({"Error Loading previous layout"}, Seen)
         Main.Close()
         Directory.Delete(Path.GetDirectoryName(Slf), True)
     End Sub
@@ -132,6 +139,15 @@ Public Class LayoutTests
         End Using
         Assert.DoesNotContain(Name & "a", Favourites.Items.Cast(Of String))
         Assert.False(File.Exists(Path.Combine(ProgramDir, "LayoutFavourites", Name & "b.slf")))
+        ' A damaged favourite is reported, not thrown out of the list.
+        Dim Seen As New List(Of String)
+        File.WriteAllText(Path.Combine(ProgramDir, "LayoutFavourites", Name & "c.slf"), "not a layout")
+        Inner(Main, "UpdateFavouriteLayouts", "")
+        Using CalFileTests.Pick({}, Seen:=Seen)
+            Favourites.SelectedItem = Name & "c"
+        End Using
+        File.Delete(Path.Combine(ProgramDir, "LayoutFavourites", Name & "c.slf"))
+        Assert.Equal({"Error Loading previous layout"}, Seen)
         Main.Close()
     End Sub
 
