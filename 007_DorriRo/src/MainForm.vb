@@ -1229,9 +1229,9 @@ Public Class MainForm
                 Dim sOldFileName As String = String.Format("{0}\{1}.slf", sFavouritesLayoutDirectory, sCurrentLayoutFavouriteName)
                 Dim sFileName As String = String.Format("{0}\{1}.slf", sFavouritesLayoutDirectory, editForm.NewLayoutName)
 
-                'Will we need to overwrite an existing layout with the same name
+                'Will we need to overwrite an existing layout with the same name (not the favourite itself, whose name may differ only in case)
                 Dim bOverwrite As Boolean = False
-                If File.Exists(sFileName) Then
+                If File.Exists(sFileName) AndAlso Not String.Equals(sOldFileName, sFileName, StringComparison.OrdinalIgnoreCase) Then
                     If IxbedorMessageFrm.Show(Me, "Rename Favourite", String.Format("A favourite with the name {0} already exists. Do you want to overwrite the existing favourite?", editForm.NewLayoutName), IxbedorMessageFrm.IxbedorMessageFrmStyle.OKCANCEL) = Windows.Forms.DialogResult.OK Then
                         File.Delete(sFileName)
                         bOverwrite = True

@@ -109,22 +109,27 @@ Public Class LayoutTests
     Public Sub FavouritesAreAddedSwitchedAndDeleted()
         Dim Main As MainForm = Start()
         Dim Name As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Dim AddFavourite = Sub(Fav As String)
+        Dim AddFavourite = Sub(Fav As String, Item As String)
                                Using Every(Sub()
                                                Dim F As FavouriteLayoutEdit = Shown(Of FavouriteLayoutEdit)()
                                                If F Is Nothing Then Return
                                                Find(Of Control)(F, "txtLayoutName").Text = Fav
                                                Find(Of Button)(F, "OKCmd").PerformClick()
                                            End Sub)
-                                   CType(Inner(Main, "AddNewFavouriteToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+                                   CType(Inner(Main, Item), ToolStripMenuItem).PerformClick()
                                End Using
                            End Sub
         Call New TabForm With {.Text = "First"}.Show(Main.MainDock, DockState.Document)
-        AddFavourite(Name & "a")
+        AddFavourite(Name & "a", "AddNewFavouriteToolStripMenuItem")
         NewLayout(Main)
-        AddFavourite(Name & "b")
+        AddFavourite(Name & "b", "AddNewFavouriteToolStripMenuItem")
         Dim Favourites As ToolStripComboBox = CType(Inner(Main, "LayoutFavouritesComboBox"), ToolStripComboBox)
         Assert.Equal(Name & "b", Favourites.Text)
+        ' Renamed to its own name, the overwrite confirmed: the favourite keeps its file.
+        Using Answer(DialogResult.OK)
+            AddFavourite(Name & "b", "RenameCurrentFavouriteToolStripMenuItem")
+        End Using
+        Assert.True(File.Exists(Path.Combine(ProgramDir, "LayoutFavourites", Name & "b.slf")))
 
         Using Answer(DialogResult.OK)
             Favourites.SelectedItem = Name & "a"
