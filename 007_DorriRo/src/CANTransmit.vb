@@ -114,18 +114,18 @@ Public Class CANTransmit
         'Loads the Transmit List based on the arguments list
         If sPersistentString <> "" Then
             Dim arrCommands As String()
-            ' Records are split on ',' and fields on ':', so neither character may appear in a
-            ' Name or Description. A record with fewer than eleven fields throws out of the
-            ' constructor. An empty list is saved as just "cantransmit", which splits to one
-            ' element and loads no records.
+            ' Records are split on ',' and fields on ':'; a Name or Description holds them as
+            ' %2C and %3A (and '%' as %25), which are decoded here. A record with fewer than
+            ' eleven fields throws out of the constructor. An empty list is saved as just
+            ' "cantransmit", which splits to one element and loads no records.
             arrCommands = sPersistentString.Split(",")
             ' Element 0 is the "cantransmit" prefix written by GetPersistString.
             For ix As Integer = 1 To arrCommands.GetUpperBound(0)
                 Dim oTemp As New TransmitMessage
                 Dim sTransmitMessage As String()
                 sTransmitMessage = arrCommands(ix).Split(":")
-                oTemp.Name = sTransmitMessage(0)
-                oTemp.Description = sTransmitMessage(1)
+                oTemp.Name = Uri.UnescapeDataString(sTransmitMessage(0))
+                oTemp.Description = Uri.UnescapeDataString(sTransmitMessage(1))
                 oTemp.MessageID = CInt(sTransmitMessage(2))
                 oTemp.ExtendedID = (sTransmitMessage(3) = "1")
                 oTemp.DLC = CInt(sTransmitMessage(4))
@@ -177,8 +177,8 @@ Public Class CANTransmit
         'Concatenate each Transmit Message in the list
         For Each oTransmitMessage As TransmitMessage In m_lstTransmitMessages
             Dim CANTransmitMessageSettings As String = ""
-            CANTransmitMessageSettings &= oTransmitMessage.Name
-            CANTransmitMessageSettings &= ":" & oTransmitMessage.Description
+            CANTransmitMessageSettings &= oTransmitMessage.Name.Replace("%", "%25").Replace(",", "%2C").Replace(":", "%3A")
+            CANTransmitMessageSettings &= ":" & oTransmitMessage.Description.Replace("%", "%25").Replace(",", "%2C").Replace(":", "%3A")
             CANTransmitMessageSettings &= ":" & CStr(oTransmitMessage.MessageID)
             CANTransmitMessageSettings &= ":" & IIf(oTransmitMessage.ExtendedID, "1", "0").ToString()
             CANTransmitMessageSettings &= ":" & oTransmitMessage.DLC.ToString()
@@ -193,9 +193,10 @@ Public Class CANTransmit
 
         ' The saved string is "cantransmit" followed by ",record" for each message, so the loader
         ' skips element 0. Each record holds eleven ':'-separated fields in this order: Name,
-        ' Description, decimal MessageID, ExtendedID 1/0, DLC, data bytes in decimal joined by
-        ' '|', SendType number, Rate, Enabled 1/0, DecimalDisplayType number, DecimalSignedValue
-        ' 1/0. Example: "cantransmit,Msg:Desc:291:0:2:1|255:1:100:1:0:0".
+        ' Description (both with '%', ',' and ':' written as %25, %2C and %3A), decimal
+        ' MessageID, ExtendedID 1/0, DLC, data bytes in decimal joined by '|', SendType number,
+        ' Rate, Enabled 1/0, DecimalDisplayType number, DecimalSignedValue 1/0. Example:
+        ' "cantransmit,Msg:Desc:291:0:2:1|255:1:100:1:0:0".
         Return "cantransmit" & CANTransmitSettings
     End Function
 

@@ -197,7 +197,8 @@ Public Class CANJobsTests
                 Dim Link As LinkLabel = CType(Pv(Data, "llEdit"), LinkLabel)
                 GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})
             End Using
-            ' The ID, repeat every 100 ms, then enabled.
+            ' A description with a comma and a colon; the ID, repeat every 100 ms, then enabled.
+            EditCell(Row, 1, "Gear 2: up, fast")
             EditCell(Row, 2, "1A0")
             EditCell(Row, 6, "Repeat")
             EditCell(Row, 7, "100")
@@ -227,8 +228,12 @@ Public Class CANJobsTests
 
             Main.Close()
             Dim Layout As String = File.ReadAllText(Path.Combine(ProgramDir, "LastLayout.lyf"))
-            Assert.Contains("cantransmit,New Message 1::416:0:8:18|52|86|0|0|0|0|0:1:100:0:0:0", Layout)
+            Assert.Contains("cantransmit,New Message 1:Gear 2%3A up%2C fast:416:0:8:18|52|86|0|0|0|0|0:1:100:0:0:0", Layout)
             Assert.Contains("cansimpsend,0x2B0,8,AA,00,00,00,00,00,00,00,False", Layout)
+            ' Started again, the layout gives the table back.
+            Main = Start(A, KeepLayout:=True)
+            Assert.Equal("Gear 2: up, fast", CType(Pv(Window(Of CANTransmit)(Main), "m_lstTransmitMessages"), List(Of CANTransmit.TransmitMessage))(0).Description)
+            Main.Close()
         End Using
     End Sub
 
