@@ -2088,9 +2088,9 @@ Public Partial Class CalCompare
                                     Exit For
                                 End If
                             Next
-                            ' Unlike the three loops above, the float, table, gear map and 3D map
-                            ' loops do not stop at the first match. Every item with that name is
-                            ' added.
+                            ' Unlike the three loops above, the float, table, gear table, gear map
+                            ' and 3D map loops do not stop at the first match. Every item with that
+                            ' name is added.
                             For Each configFloat As ConfigureableFloat In m_Cal2.m_ConfsFloat
                                 If configFloat.Name = InNode.Name Then
                                     MergeList.Add(configFloat)
@@ -2099,6 +2099,11 @@ Public Partial Class CalCompare
                             For Each interpTbl As InterpolationTable In m_Cal2.m_InterpTables
                                 If interpTbl.Name = InNode.Name Then
                                     MergeList.Add(interpTbl)
+                                End If
+                            Next
+                            For Each gearTbl As GearTable In m_Cal2.m_GearTables
+                                If gearTbl.Name = InNode.Name Then
+                                    MergeList.Add(gearTbl)
                                 End If
                             Next
 
