@@ -397,6 +397,18 @@ EndSources:
                         End If
                     Next
 
+                ElseIf ObjType Is GetType(GearMap) Then
+
+                    Dim GearMap As GearMap = CType(Cfg, GearMap)
+
+                    'now find the gear map in the current list which is not compatible.
+                    For Each Map As GearMap In m_GearMaps
+                        If Map.Name = GearMap.Name Then
+                            Map.m_GearMap = GearMap.m_GearMap
+                            Exit For
+                        End If
+                    Next
+
                 ElseIf ObjType Is GetType(_3DMap) Then
 
                     Dim Map3D As _3DMap = CType(Cfg, _3DMap)

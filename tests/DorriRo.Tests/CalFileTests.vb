@@ -263,11 +263,12 @@ Public Class CalFileTests
         Cal2.UpdateConfigurableFromName("13.0", "Boost")
         Cal2.UpdateConfigurableFromName("0", "Mode")
         Cal2.m_GearTables(0).m_GearTable.GearTable(1) = 5
+        Cal2.m_GearMaps(0).m_GearMap.GearTable(1) = 7
         Dim Cmp As New CalCompare(New FlashConfig(Sic("a"), Nothing), Cal2, False)
         Cmp.Show()
         Dim Tree As TreeView = Find(Of TreeView)(Cmp, "DiffTree")
         Assert.Equal({"Calibration"}, Tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
-        Assert.Equal({"Boost", "Mode", "GT"}, Tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Assert.Equal({"Boost", "Mode", "GT", "GM"}, Tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         ' Unchecked, Mode keeps calibration 1's value in the merge.
         Tree.Nodes(0).Nodes(1).Checked = False
         Dim Merge As String = Path.Combine(Dir, "merge.sic"), Two As String = Path.Combine(Dir, "two.sic")
@@ -277,7 +278,7 @@ Public Class CalFileTests
         End Using
         Dim Merged As New FlashConfig(Merge, Nothing), Saved2 As New FlashConfig(Two, Nothing)
         Assert.Equal({"13.0", "Backward"}, {Merged.GetValueFromName("Boost"), Merged.GetValueFromName("Mode")})
-        Assert.Equal(5S, Merged.m_GearTables(0).m_GearTable.GearTable(1))
+        Assert.Equal({5S, 7S}, {Merged.m_GearTables(0).m_GearTable.GearTable(1), Merged.m_GearMaps(0).m_GearMap.GearTable(1)})
         Assert.Equal({"13.0", "Forward"}, {Saved2.GetValueFromName("Boost"), Saved2.GetValueFromName("Mode")})
         Cmp.Close()
 
