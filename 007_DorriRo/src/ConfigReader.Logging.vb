@@ -27,6 +27,7 @@ Partial Public Class ConfigReader
     Private Sub MakeCSVFromSDTempFile()
         Dim SDTempFile As FileStream = Nothing
         Dim LogWriter As TextWriter = Nothing
+        Dim CsvFileName As String = ""
         Try
             'Create simple ram download in csv file from a current log
             Dim Line(63) As Byte
@@ -50,7 +51,7 @@ Partial Public Class ConfigReader
                     If (SaveDlg.ShowDialog() = Windows.Forms.DialogResult.OK) Then
                         SaveSetting("ZalvaTia", "Directories", "SDLogDir", Path.GetDirectoryName(SaveDlg.FileName))
                         LogWriter = New StreamWriter(SaveDlg.FileName)
-                        m_SaveFileName = SaveDlg.FileName
+                        CsvFileName = SaveDlg.FileName
                         ' An existing progress form is reused. A new one is only created when none
                         ' is set.
                         If m_DownloadProg Is Nothing Then
@@ -129,7 +130,7 @@ Partial Public Class ConfigReader
             If IxbedorMessageFrm.Show(Me, "Open in Data view", "Open CSV file in DataView?", IxbedorMessageFrm.IxbedorMessageFrmStyle.YESNO, 0) = Windows.Forms.DialogResult.Yes Then
                 Dim MyForm As New DataView
                 MyForm.Show(DockPanel, DockState.Document)
-                MyForm.OpenFile(m_SaveFileName, False)
+                MyForm.OpenFile(CsvFileName, False)
             End If
         Catch ex As Exception
             If SDTempFile IsNot Nothing Then

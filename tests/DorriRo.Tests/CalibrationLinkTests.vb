@@ -336,6 +336,8 @@ Public Class CalibrationLinkTests
                 File.Delete(Csv)
                 Assert.Equal(17, Lines.Length) ' the header and every record, the last one too
                 Assert.Equal({"1.100,100", "2.600,115"}, {Lines(1), Lines.Last()})
+                ' The CSV's name is not taken for the calibration's file, which Save would write over.
+                Assert.Equal("", GetType(ConfigReader).GetField("m_SaveFileName", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Reader))
                 Assert.Equal(&H10, Unit.Commands And &H10)
 
                 Reader.DeleteAllCmdClick(Nothing, EventArgs.Empty)
