@@ -918,11 +918,10 @@ Public Class InterpTable
             If IsFull2D = False Then
                 If ValueCount > 1 Then Exit Sub
             End If
-            ' Enter writes the typed text unchanged to every highlighted cell. An empty buffer
-            ' just ends editing. The text is not parsed, so strings such as "1.2.3" or "--" can be
-            ' stored.
+            ' Enter writes the typed text unchanged to every highlighted cell. A buffer that is
+            ' not a number, such as "", "-" or ".", just ends editing.
             If e.KeyChar = ChrW(13) Then
-                If m_EditTxt <> "" Then
+                If Double.TryParse(m_EditTxt, Nothing) Then
                     'Accept
                     TableSetClearEdit(m_EditTxt)
                     m_isEdit = False

@@ -165,6 +165,20 @@ Public Class CalFileTests
     End Sub
 
     <Fact>
+    Public Sub TableCellTakesOnlyANumberOnEnter()
+        Dim Tbl As New ConfigText.InterpTable With {.xDimension = 3, .yDimension = 2, .Values = {{"0", "5"}, {"1", "6"}, {"2", "7"}}}
+        ' A click on the value cell of column 1, then a lone minus sign and Enter.
+        Tbl.InterpTableMouseDown(Tbl, New MouseEventArgs(MouseButtons.Left, 1, 100 + 38 + 5, 15 + 5, 0))
+        Tbl.InterpTableKeyPress(Tbl, New KeyPressEventArgs("-"c))
+        Tbl.InterpTableKeyPress(Tbl, New KeyPressEventArgs(ChrW(13)))
+        Assert.Equal("6", Tbl.Values(1, 1))
+        Tbl.InterpTableKeyPress(Tbl, New KeyPressEventArgs("-"c))
+        Tbl.InterpTableKeyPress(Tbl, New KeyPressEventArgs("2"c))
+        Tbl.InterpTableKeyPress(Tbl, New KeyPressEventArgs(ChrW(13)))
+        Assert.Equal("-2", Tbl.Values(1, 1))
+    End Sub
+
+    <Fact>
     Public Sub LoggerRowEditReachesTheChannelItShows()
         ' After Log1, a channel with no name and no source, which gets no row, then Log3 on V16.
         Dim Reader As ConfigReader = Window()
