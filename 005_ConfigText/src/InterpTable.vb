@@ -1473,8 +1473,8 @@ Public Class InterpTable
     ''' <summary>
     ''' Applies gain or offset to every highlighted cell when Enter is pressed in either tool box.
     ''' The sender is told apart by its Name, so renaming "Multiply" or "Offset" breaks this. Each
-    ''' highlighted cell must convert with CDbl. Row 1 is formatted with yFormat and every other row
-    ''' with xFormat.
+    ''' highlighted cell must convert with CDbl. Body cells of a full 2D table are formatted with
+    ''' zFormat, row 0 with xFormat, and row 1 of a 1D table or column 0 of a 2D one with yFormat.
     ''' </summary>
     Public Sub HandleEnterKey(ByVal sender As Object, ByVal e As KeyPressEventArgs)
         If e.KeyChar = ChrW(13) Then
@@ -1492,7 +1492,9 @@ Public Class InterpTable
                 For j = 0 To yDimension - 1
                     For i = 0 To xDimension - 1
                         If m_Boxes(i, j).Highlighted = True Then
-                            If j = 1 Then
+                            If m_IsFull2D = True AndAlso i > 0 AndAlso j > 0 Then
+                                m_Values(i, j) = (CDbl(m_Values(i, j)) * CDbl(DirectCast(sender, System.Windows.Forms.ToolStripTextBox).Text)).ToString(m_zFormat)
+                            ElseIf j > 0 Then
                                 m_Values(i, j) = (CDbl(m_Values(i, j)) * CDbl(DirectCast(sender, System.Windows.Forms.ToolStripTextBox).Text)).ToString(m_yFormat)
                             Else
                                 m_Values(i, j) = (CDbl(m_Values(i, j)) * CDbl(DirectCast(sender, System.Windows.Forms.ToolStripTextBox).Text)).ToString(m_xFormat)
@@ -1504,7 +1506,9 @@ Public Class InterpTable
                 For j = 0 To yDimension - 1
                     For i = 0 To xDimension - 1
                         If m_Boxes(i, j).Highlighted = True Then
-                            If j = 1 Then
+                            If m_IsFull2D = True AndAlso i > 0 AndAlso j > 0 Then
+                                m_Values(i, j) = (CDbl(m_Values(i, j)) + CDbl(DirectCast(sender, System.Windows.Forms.ToolStripTextBox).Text)).ToString(m_zFormat)
+                            ElseIf j > 0 Then
                                 m_Values(i, j) = (CDbl(m_Values(i, j)) + CDbl(DirectCast(sender, System.Windows.Forms.ToolStripTextBox).Text)).ToString(m_yFormat)
                             Else
                                 m_Values(i, j) = (CDbl(m_Values(i, j)) + CDbl(DirectCast(sender, System.Windows.Forms.ToolStripTextBox).Text)).ToString(m_xFormat)

@@ -179,6 +179,17 @@ Public Class CalFileTests
     End Sub
 
     <Fact>
+    Public Sub GainOnA2DTableKeepsEachCellsDecimals()
+        Dim Tbl As New ConfigText.InterpTable With {.xDimension = 3, .yDimension = 3, .xFormat = "F0", .yFormat = "F1", .zFormat = "F2",
+            .Values = {{"", "1.0", "2.0"}, {"10", "1.00", "1.50"}, {"20", "2.00", "2.50"}}}
+        ' A drag from the y axis cell of row 1 to the body cell at (2,2), then a gain of 2.
+        Tbl.InterpTableMouseDown(Tbl, New MouseEventArgs(MouseButtons.Left, 1, 100 + 5, 15 + 5, 0))
+        Tbl.InterpTableMouseMove(Tbl, New MouseEventArgs(MouseButtons.Left, 0, 100 + 2 * 38 + 5, 2 * 15 + 5, 0))
+        Tbl.HandleEnterKey(New ToolStripTextBox With {.Name = "Multiply", .Text = "2"}, New KeyPressEventArgs(ChrW(13)))
+        Assert.Equal({"", "2.0", "4.0", "10", "2.00", "3.00", "20", "4.00", "5.00"}, Tbl.Values.Cast(Of String))
+    End Sub
+
+    <Fact>
     Public Sub LoggerRowEditReachesTheChannelItShows()
         ' After Log1, a channel with no name and no source, which gets no row, then Log3 on V16.
         Dim Reader As ConfigReader = Window()
