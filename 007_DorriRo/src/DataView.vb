@@ -119,7 +119,7 @@ Public Class DataView
                             opnfile.Filter = "Comma Seperated Value Files (*.csv)|*.csv"
                             opnfile.InitialDirectory = IO.Path.GetDirectoryName(Tokens(1))
                             If opnfile.ShowDialog = Windows.Forms.DialogResult.OK Then
-                                OpenFile(opnfile.FileName, False)
+                                OpenFile(opnfile.FileName, True)
                                 For x As Integer = 10 To Tokens.Length - 1
                                     If Tokens(x) <> "" Then
                                         LoadTraces(Tokens(x))
@@ -372,7 +372,7 @@ Public Class DataView
     ''' Attemps to open the file and load the rvs data into channels
     ''' </summary>
     ''' <param name="FileName">filename</param>
-    ''' <param name="HasPersistString">refers to if this was opens as part of the  persist string and does not contian the sample rate in the temp array</param>
+    ''' <param name="HasPersistString">True when the window is restored from its persist string, whose own traces the caller loads next, so the last layout is not applied</param>
     ''' <remarks></remarks>
     Public Sub OpenFile(ByVal FileName As String, ByVal HasPersistString As Boolean)
         Try
@@ -440,9 +440,9 @@ Public Class DataView
             TSFileNameLbl.Text = IO.Path.GetFileNameWithoutExtension(FileName)
             m_FileName = FileName
             ' The last saved layout is reapplied only if it holds traces and at least one of its
-            ' names exists in this file.
+            ' names exists in this file, and not when the window restores its own traces.
             Dim Template As String = GetSetting("ZalvaTia", "DataView", "LastLayout", "")
-            If Template.Contains("##") Then
+            If Not HasPersistString AndAlso Template.Contains("##") Then
                 If CheckTraceMatches(Template) Then
                     LoadTracesFromString(Template)
                 End If

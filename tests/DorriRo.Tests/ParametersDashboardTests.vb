@@ -249,7 +249,10 @@ Public Class ParametersDashboardTests
         Assert.Equal(2000.0, Find(Of ListView)(View, "OLV").Items.Cast(Of OLVListItem).Select(Function(i) CType(i.RowObject, DataViewType)).First(Function(t) t.Name = "Rpm").LiveValue)
 
         Dim Template As String = CStr(GetType(DataView).GetMethod("GetPersistString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(View, Nothing))
+        ' With the same traces also saved as the last layout, the restored window draws them once.
+        SaveSetting("ZalvaTia", "Dataview", "LastLayout", Template.Substring(Template.IndexOf("Rvs6,") + 5))
         Dim Restored As New DataView(Template)
+        SaveSetting("ZalvaTia", "Dataview", "LastLayout", "")
         Dim Traces = Find(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(2).CurveList.Skip(1)
         Assert.Equal({"Rpm"}, Traces.Select(Function(c) c.Label.Text))
         Assert.Equal(Lane.CurveList(1).Color, Traces.First().Color)
