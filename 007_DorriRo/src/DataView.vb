@@ -321,9 +321,8 @@ Public Class DataView
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         Dim ClickCurve As LineItem
         ' Added first to an empty pane, so the cursor curve is always CurveList(0) and real traces
-        ' start at CurveList(1). ZoomOneToOne, DoZoom and ZG1MouseMoveEvent read CurveList(1) as
-        ' the first trace. Every lane shares m_ClickList, so the click markers appear in all
-        ' lanes.
+        ' start at CurveList(1). ZoomOneToOne and DoZoom read CurveList(1) as the first trace.
+        ' Every lane shares m_ClickList, so the click markers appear in all lanes.
         ClickCurve = ZGP.AddCurve("Cursor", m_ClickList, Color.FromArgb(CrossHairColour))
         ClickCurve.Color = Color.FromArgb(CrossHairColour)
 
@@ -1202,9 +1201,9 @@ Public Class DataView
     ''' <returns>Boolean</returns>
     ''' <remarks></remarks>
     Public Function ZG1MouseMoveEvent(ByVal sender As ZedGraph.ZedGraphControl, ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean Handles ZG1.MouseMoveEvent
-        ' Middle-drag pans. The range is clamped to the first and last sample of the first lane's
-        ' first trace, so the first lane must hold a trace. Returning True tells ZedGraph the move
-        ' is handled, which stops its own processing for this event.
+        ' Middle-drag pans. The range is clamped to the first and last sample of the traces, as
+        ' the position bar holds them, whichever lane they are in. Returning True tells ZedGraph the
+        ' move is handled, which stops its own processing for this event.
         If e.Button = Windows.Forms.MouseButtons.Middle Then
             PosInf.BandMax = ZG1.GraphPane.XAxis.Scale.Max
             PosInf.BandMin = ZG1.GraphPane.XAxis.Scale.Min
@@ -1212,14 +1211,14 @@ Public Class DataView
             ' left of it counts as leftwards.
             If LastX >= ZG1.PointToClient(Cursor.Position).X Then '' dragging to the left
                 LastX = ZG1.PointToClient(Cursor.Position).X
-                If ZG1.GraphPane.XAxis.Scale.Max > ZG1.GraphPane.CurveList(1).Points(ZG1.GraphPane.CurveList(1).Points.Count - 1).X Then
-                    ZG1.GraphPane.XAxis.Scale.Max = ZG1.GraphPane.CurveList(1).Points(ZG1.GraphPane.CurveList(1).Points.Count - 1).X
+                If ZG1.GraphPane.XAxis.Scale.Max > PosInf.Maximum Then
+                    ZG1.GraphPane.XAxis.Scale.Max = PosInf.Maximum
                     Return True
                 End If
             Else '' dragging to the right
                 LastX = ZG1.PointToClient(Cursor.Position).X
-                If ZG1.GraphPane.XAxis.Scale.Min < ZG1.GraphPane.CurveList(1).Points(0).X Then
-                    ZG1.GraphPane.XAxis.Scale.Min = ZG1.GraphPane.CurveList(1).Points(0).X
+                If ZG1.GraphPane.XAxis.Scale.Min < PosInf.Minimum Then
+                    ZG1.GraphPane.XAxis.Scale.Min = PosInf.Minimum
                     Return True
                 End If
             End If

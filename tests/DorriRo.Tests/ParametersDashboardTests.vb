@@ -256,6 +256,12 @@ Public Class ParametersDashboardTests
         Dim Traces = Find(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(2).CurveList.Skip(1)
         Assert.Equal({"Rpm"}, Traces.Select(Function(c) c.Label.Text))
         Assert.Equal(Lane.CurveList(1).Color, Traces.First().Color)
+
+        ' A middle-button drag, the first lane holding no trace, stops at the last sample.
+        Graph.GraphPane.XAxis.Scale.Max = 5
+        View.ZG1MouseMoveEvent(Graph, New MouseEventArgs(MouseButtons.Middle, 0, 0, Y, 0))
+        View.ZG1MouseMoveEvent(Graph, New MouseEventArgs(MouseButtons.Middle, 0, 0, Y, 0))
+        Assert.Equal(3.0, Graph.GraphPane.XAxis.Scale.Max)
         View.Dispose()
         Restored.Dispose()
     End Sub
