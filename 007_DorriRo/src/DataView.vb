@@ -321,7 +321,7 @@ Public Class DataView
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         Dim ClickCurve As LineItem
         ' Added first to an empty pane, so the cursor curve is always CurveList(0) and real traces
-        ' start at CurveList(1). ZoomOneToOne and DoZoom read CurveList(1) as the first trace.
+        ' start at CurveList(1). ZoomOneToOne reads CurveList(1) as the first trace.
         ' Every lane shares m_ClickList, so the click markers appear in all lanes.
         ClickCurve = ZGP.AddCurve("Cursor", m_ClickList, Color.FromArgb(CrossHairColour))
         ClickCurve.Color = Color.FromArgb(CrossHairColour)
@@ -1303,18 +1303,19 @@ Public Class DataView
                 If ZoomIn Then
                     ' Zooms about the cursor. With range 0 to 100 and the cursor at 40, zoom in
                     ' gives 40 - 40*0.9 = 4 to 60*0.9 + 40 = 94. Zoom out gives -4 to 106, which
-                    ' is then clamped to the first lane's first trace; zoom in is not clamped.
+                    ' is then clamped to the traces' first and last sample as the position bar
+                    ' holds them; zoom in is not clamped.
                     DblXMin = DblXPos - (DblXPos - DblXMin) * 0.9
                     DblXMax = (DblXMax - DblXPos) * 0.9 + DblXPos
                 Else
                     DblXMin = DblXPos - (DblXPos - DblXMin) * 1.1
                     DblXMax = (DblXMax - DblXPos) * 1.1 + DblXPos
 
-                    If DblXMin < ZG1.GraphPane.CurveList(1).Points(0).X Then
-                        DblXMin = ZG1.GraphPane.CurveList(1).Points(0).X
+                    If DblXMin < PosInf.Minimum Then
+                        DblXMin = PosInf.Minimum
                     End If
-                    If DblXMax > ZG1.GraphPane.CurveList(1).Points(ZG1.GraphPane.CurveList(1).Points.Count - 1).X Then
-                        DblXMax = ZG1.GraphPane.CurveList(1).Points(ZG1.GraphPane.CurveList(1).Points.Count - 1).X
+                    If DblXMax > PosInf.Maximum Then
+                        DblXMax = PosInf.Maximum
                     End If
                 End If
 

@@ -262,6 +262,12 @@ Public Class ParametersDashboardTests
         View.ZG1MouseMoveEvent(Graph, New MouseEventArgs(MouseButtons.Middle, 0, 0, Y, 0))
         View.ZG1MouseMoveEvent(Graph, New MouseEventArgs(MouseButtons.Middle, 0, 0, Y, 0))
         Assert.Equal(3.0, Graph.GraphPane.XAxis.Scale.Max)
+        ' So does a zoom out with the minus key about the cursor at time 2.
+        Graph.GraphPane.XAxis.Scale.Min = 1.05
+        Graph.GraphPane.XAxis.Scale.Max = 2.95
+        Cursor.Position = Graph.PointToScreen(New Point(CInt(Graph.GraphPane.GeneralTransform(2.0, 0, ZedGraph.CoordType.AxisXYScale).X), Y))
+        View.ZG1KeyUp(Graph, New KeyEventArgs(Keys.Subtract))
+        Assert.Equal({1.0, 3.0}, {Graph.GraphPane.XAxis.Scale.Min, Graph.GraphPane.XAxis.Scale.Max})
         View.Dispose()
         Restored.Dispose()
     End Sub
