@@ -58,9 +58,11 @@ Public Class Configureable32Bit
 
     Public ReadOnly Property Value As String
         Get
-            ' Scaled in Single before widening to Double, so raw values above 16,777,216 can lose
-            ' their low digits. Size 4 lets a signed type show the value as an Int32.
-            Return DisplayHelper.GetDisplayString((m_Configurable.Value * m_Configurable.ConfigurableInfo.Gain) + m_Configurable.ConfigurableInfo.Offset, m_Configurable.ConfigurableInfo.Type, 4)
+            ' Scaled in Double, so a full 32-bit raw value keeps its digits. Bit 15 of Type marks a
+            ' signed value: the raw bits are reread as Int32, so &HFFFFFFFE becomes -2.
+            Dim RawValue As Double = m_Configurable.Value
+            If (m_Configurable.ConfigurableInfo.Type And &H8000) <> 0 Then RawValue = BitConverter.ToInt32(BitConverter.GetBytes(m_Configurable.Value), 0)
+            Return DisplayHelper.GetDisplayString((RawValue * m_Configurable.ConfigurableInfo.Gain) + m_Configurable.ConfigurableInfo.Offset, m_Configurable.ConfigurableInfo.Type, 4)
         End Get
     End Property
 
@@ -461,8 +463,8 @@ Public Module DisplayHelper
                             Return TmpInt.ToString("D0")
                     End Select
                 Else
-                    TmpInt = CInt(InputValue)
-                    Return TmpInt.ToString("D0")
+                    Dim tmp64 As Int64 = CLng(InputValue)
+                    Return tmp64.ToString("D0")
                 End If
             Case 1
                 TmpInt = CInt(InputValue)
@@ -594,18 +596,22 @@ Public Module DisplayHelper
 
         Select Case TmpType
             Case 0 To 19 ' int
-                Dim TmpInt As Integer
-                If Integer.TryParse(InputValue, TmpInt) Then
-                    ' Inverts display = raw * Gain + Offset, and the Single result is rounded to
-                    ' an Integer with halves going to even. With Gain 0.1 and Offset 0, typed 25
+                Dim TmpInt As Long
+                If Long.TryParse(InputValue, TmpInt) Then
+                    ' Inverts display = raw * Gain + Offset, and the Double result is rounded to
+                    ' a Long with halves going to even. With Gain 0.1 and Offset 0, typed 25
                     ' stores 250; with Gain 2, typed 5 stores 2.
-                    TmpInt = (TmpInt - Offset) / Gain
+                    TmpInt = (TmpInt - CDbl(Offset)) / Gain
                     ' This is to convert to UInt Value
                     If TmpInt < 0 Then
-                        ' A negative result keeps only its low 16 bits, so -1 is stored as 65535
-                        ' rather than as a 32-bit two's complement.
-                        Dim sTmpInt As UInt16 = BitConverter.ToUInt16(BitConverter.GetBytes(TmpInt), 0)
-                        ReturnType = DirectCast(Convert.ChangeType(sTmpInt, GetType(T)), T)
+                        ' A negative result is stored as the two's complement of T's width, so -1
+                        ' is 65535 in a UInt16 and &HFFFFFFFF in a UInt32.
+                        If GetType(T) Is GetType(UInt32) Then
+                            ReturnType = DirectCast(Convert.ChangeType(BitConverter.ToUInt32(BitConverter.GetBytes(TmpInt), 0), GetType(T)), T)
+                        Else
+                            Dim sTmpInt As UInt16 = BitConverter.ToUInt16(BitConverter.GetBytes(TmpInt), 0)
+                            ReturnType = DirectCast(Convert.ChangeType(sTmpInt, GetType(T)), T)
+                        End If
                     Else
                         ReturnType = DirectCast(Convert.ChangeType(TmpInt, GetType(T)), T)
                     End If
@@ -635,6 +641,11 @@ Public Module DisplayHelper
                     ' Drops the fraction, rounding halves to even, so a float type still stores a
                     ' whole raw count.
                     TmpFloat = CInt(TmpFloat) ' Remove any decimal place
+                    If TmpFloat < 0 AndAlso GetType(T) Is GetType(UInt32) Then
+                        ' A negative result in a UInt32 is stored as its 32-bit two's complement.
+                        ReturnType = DirectCast(Convert.ChangeType(BitConverter.ToUInt32(BitConverter.GetBytes(CInt(TmpFloat)), 0), GetType(T)), T)
+                        Return True
+                    End If
                     If TmpFloat < 0 Then TmpFloat = (BitConverter.ToUInt16((BitConverter.GetBytes(CInt(TmpFloat))), 0))
                     ReturnType = DirectCast(Convert.ChangeType(TmpFloat, GetType(T)), T)
 

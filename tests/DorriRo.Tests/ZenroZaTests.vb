@@ -66,6 +66,15 @@ Public Class ZenroZaTests
         Cfg.Offline = True
         Cfg.m_Confs16bit.Single(Function(c) c.Name = "Boost").Type = &H801FUS ' type 31, signed
         Assert.Equal("-1.5", Cfg.UpdateConfigurableFromName("-1.5", "Boost"))
+        ' A 32-bit setting keeps all 32 bits, signed or not.
+        Dim C32 As Configureable32Bit = Cfg.m_Confs32bit.Single(Function(c) c.Name = "C32")
+        C32.Type = &H8000US ' type 0, signed
+        Assert.Equal("-1", Cfg.UpdateConfigurableFromName("-1", "C32"))
+        C32.Type = 0
+        Assert.Equal("4294967295", C32.Value)
+        Assert.Equal("3000000001", Cfg.UpdateConfigurableFromName("3000000001", "C32"))
+        C32.Type = &H801FUS : C32.m_Configurable.ConfigurableInfo.Gain = 0.1F ' type 31, signed
+        Assert.Equal("-1.5", Cfg.UpdateConfigurableFromName("-1.5", "C32"))
     End Sub
 
     <Fact>
