@@ -522,9 +522,9 @@ Public Class Input
     End Sub
 
     ''' <summary>
-    ''' This rescales the X half, alarms and default from the current XType scale to SrcGain. For
-    ''' example, XType F1 (10) with SrcGain 100 multiplies by 10. XType itself is not changed here,
-    ''' and exceptions are logged and swallowed.
+    ''' This rescales the X half from the current XType scale to SrcGain. For example, XType F1
+    ''' (10) with SrcGain 100 multiplies by 10. Alarms and default follow Divider and are left
+    ''' alone. XType itself is not changed here, and exceptions are logged and swallowed.
     ''' </summary>
     Public Sub UpdateSrcGain(ByVal SrcGain As Integer)
         'Handles reverse multiplication due to resolution change with threshold
@@ -549,23 +549,11 @@ Public Class Input
                         'These are ints not floats so rounding gets lost. Multiplication should not lead to loss of accuracy unless you are scaling something below the divider level
                         m_Input.CalTable(i) *= SrcGain \ Multip
                     Next
-
-                    m_Input.AlarmMin *= SrcGain \ Multip
-                    m_Input.AlarmMax *= SrcGain \ Multip
-
-
-                    m_Input.DefaultValue *= SrcGain \ Multip
                 Else
                     For i As Integer = 0 To 10
                         'These are ints not floats so rounding gets lost. Division should find the original value
                         m_Input.CalTable(i) \= Multip \ SrcGain
                     Next
-
-                    m_Input.AlarmMin \= Multip \ SrcGain
-                    m_Input.AlarmMax \= Multip \ SrcGain
-
-
-                    m_Input.DefaultValue \= Multip \ SrcGain
                 End If
             End If
 

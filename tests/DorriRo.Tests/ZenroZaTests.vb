@@ -41,6 +41,11 @@ Public Class ZenroZaTests
         Assert.True(Cfg.UpdateFromAddress(&H204UI, &HFFFFFFF6UI))
         Assert.Equal(-56L, V8.RawValue)
         Assert.Equal(-10L, V32.RawValue)
+        ' A new source gain rescales In1's X half only; its alarm stays on the divider's scale.
+        Dim In1 As Input = Cfg.m_Inputs(0)
+        In1.AlarmMin = "12.5"
+        In1.UpdateSrcGain(100)
+        Assert.Equal("12.5", In1.AlarmMin)
     End Sub
 
     <Fact>
