@@ -736,7 +736,7 @@ Public Class GearMap
                             ElseIf ((CDbl(newValueArray(index)) * yLinkedGain) < Short.MinValue) Then
                                 _tmpData((i * 11) + j) = 32768	'0x8000 stands for null value.
                             Else
-                                _tmpData((i * 11) + j) = CDbl(newValueArray(index)) * m_yLinkedGain
+                                _tmpData((i * 11) + j) = CShort(CDbl(newValueArray(index)) * m_yLinkedGain) And &HFFFF
                             End If
                         End If
                     Else
@@ -761,7 +761,8 @@ Public Class GearMap
             ' Replaces all 121 entries: anything not assigned above is written as 0.
             Buffer.BlockCopy(_tmpData, 0, m_GearMap.GearTable, 0, _tmpData.Length * 2)
             ' Runs after the table is replaced, so an exception from here on returns False with
-            ' the new values kept. yMin and yMax come from column 0 of the first yDimLength rows.
+            ' the new values kept. yMin and yMax come from column 0 of the first yDimLength rows,
+            ' a negative one kept as its 16 bits as in the table.
             Dim minY As Integer = Integer.MaxValue
             Dim maxY As Integer = Integer.MinValue
             For i = 0 To m_GearMap.yDimLength - 1
@@ -772,8 +773,8 @@ Public Class GearMap
                     maxY = m_GearMap.GearTable(i * 11)
                 End If
             Next
-            m_GearMap.yMin = minY
-            m_GearMap.yMax = maxY
+            m_GearMap.yMin = minY And &HFFFF
+            m_GearMap.yMax = maxY And &HFFFF
             Return True
         Catch ex As Exception
             DebugLog.Instance.LogException(System.Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)

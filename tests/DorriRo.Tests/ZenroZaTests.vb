@@ -94,8 +94,8 @@ Public Class ZenroZaTests
     <Fact>
     Public Sub GearMapCellsKeepTheirSignAndClampAboveTheShortRange()
         Dim GM As New GearMap() ' cells linked with gain 10
-        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,1000,-2.5,4000"))
-        Assert.Equal({-25S, Short.MaxValue}, {GM.Table(1), GM.Table(2)})
+        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,-1000,-2.5,4000"))
+        Assert.Equal({-1000S, -25S, Short.MaxValue}, {GM.Table(0), GM.Table(1), GM.Table(2)})
     End Sub
 
     <Fact>
