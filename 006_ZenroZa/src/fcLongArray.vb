@@ -715,6 +715,8 @@ Public Class GearMap
             ' UShort so the null marker 0x8000 can be assigned. The block copy below keeps the
             ' bits, so 32768 lands in the table as -32768 (Short.MinValue).
             Dim _tmpData(m_GearMap.GearTable.Length - 1) As UShort
+            ' Starts from the current table, so entries not assigned below keep their values.
+            Buffer.BlockCopy(m_GearMap.GearTable, 0, _tmpData, 0, _tmpData.Length * 2)
             ' A trailing comma would otherwise add an empty last entry, which CDbl cannot convert.
             If NewValues.EndsWith(",") Then NewValues = NewValues.Substring(0, NewValues.Length - 1)
             Dim newValueArray() As String = NewValues.Split(",")
@@ -758,7 +760,7 @@ Public Class GearMap
                 Next
                 If (index > newValueArray.Length - 1) Then Exit For
             Next
-            ' Replaces all 121 entries: anything not assigned above is written as 0.
+            ' Replaces all 121 entries: anything not assigned above keeps its value.
             Buffer.BlockCopy(_tmpData, 0, m_GearMap.GearTable, 0, _tmpData.Length * 2)
             ' Runs after the table is replaced, so an exception from here on returns False with
             ' the new values kept. yMin and yMax come from column 0 of the first yDimLength rows,

@@ -96,6 +96,10 @@ Public Class ZenroZaTests
         Dim GM As New GearMap() ' cells linked with gain 10
         Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,-1000,-2.5,4000"))
         Assert.Equal({-1000S, -25S, Short.MaxValue}, {GM.Table(0), GM.Table(1), GM.Table(2)})
+        ' Cells of an axis with no input link, and entries past the list, keep their values.
+        GM.zInputLink = 0
+        Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,-1000,7,8"))
+        Assert.Equal({-25S, 2000S}, {GM.Table(1), GM.Table(22)})
     End Sub
 
     <Fact>
