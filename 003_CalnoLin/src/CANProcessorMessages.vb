@@ -781,8 +781,10 @@ Public Class CANProcessorMessages
                     CANParameter.Signed = CANParameterV2.Signed
                     CANParameter.Format = CANParameterV2.Format
                     CANParameter.Gain = CANParameterV2.Gain
+                    CANParameter.Offset = CANParameterV2.Offset
                     CANParameter.Type = CANParameterV2.Type
                     CANParameter.Unit = CANParameterV2.Unit
+                    CANParameter.ExtenedID = CANParameterV2.ExtenedID
 
                     CANParameter.Position = CANParameterV2.Position * 8
                     CANParameter.Len = CANParameterV2.Len * 8

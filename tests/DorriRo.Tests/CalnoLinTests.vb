@@ -156,6 +156,15 @@ Public Class CalnoLinTests
         Next
         Assert.True(CANParams.ReadCANParameters(OldRoot))
         Check()
+
+        ' The version 2 block names each property in an element, in bytes, with its own offset and extended flag.
+        CANParams.RemoveCANParameter(CANParams.GetCANParameterByName("T.Intel"))
+        Dim V2 As New Xml.XmlDocument()
+        V2.LoadXml("<CANParameters><CANParam><Name>T.Intel</Name><MsgID>291</MsgID><Type>LITTLE_ENDIAN</Type><Position>1</Position><Len>2</Len>" &
+                   "<Gain>0.5</Gain><Offset>-40</Offset><Format>F1</Format><Unit>V</Unit><ExtenedID>true</ExtenedID></CANParam></CANParameters>")
+        Assert.True(CANParams.ReadCANParametersV2(V2.DocumentElement))
+        Check()
+        Assert.True(CANParams.GetCANParameterByName("T.Intel").ExtenedID)
     End Sub
 
     <Fact>
