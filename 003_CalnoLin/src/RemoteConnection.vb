@@ -214,6 +214,10 @@ Public Class RemoteConnection
                                     Exit For
                                 Catch ex As SocketException When iTry < 10
                                     Threading.Thread.Sleep(100)
+                                Catch ex As SocketException
+                                    'The requester took no connection: keep listening for the next request
+                                    DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+                                    Continue While
                                 End Try
                             Next
                             m_oTCPClientNetworkStream = m_oTCPClient.GetStream

@@ -60,6 +60,10 @@ Public Class RemoteConnectionTests
                                           Return Device IsNot Nothing
                                       End Function, 5000))
 
+                ' A request whose connection is refused leaves the serving copy listening for the next one.
+                Viewer.SendUDPConnectRequestMessage(Device)
+                Threading.Thread.Sleep(2000)
+
                 Viewer.SetupTCPServer(Device)
                 Viewer.SendUDPConnectRequestMessage(Device)
                 Assert.True(PumpUntil(Function() Serving.RemoteiFaceClientMode, 5000))
