@@ -315,6 +315,8 @@ Public Class RemoteConnection
     End Sub
 
     Public Sub DoWork_TCPServer(ByVal oRemoteDevice As RemoteDevice)
+        Dim oTCPListener As TcpListener = Nothing
+        Dim oTCPClient As TcpClient = Nothing
 
         Try
             Dim sIPParts() As String = oRemoteDevice.IPAddress.Split(".")
@@ -333,9 +335,9 @@ Public Class RemoteConnection
 
 
             Dim oIPAddress As IPAddress = IPAddress.Parse(sIPAddress)
-            Dim oTCPListener As New TcpListener(oIPAddress, m_iTCPConnectionPort)
+            oTCPListener = New TcpListener(oIPAddress, m_iTCPConnectionPort)
             oTCPListener.Start()
-            Dim oTCPClient As TcpClient = oTCPListener.AcceptTcpClient
+            oTCPClient = oTCPListener.AcceptTcpClient
             Dim oTCPNetworkStream As NetworkStream = oTCPClient.GetStream
             m_oTCPServerNetworkStream = oTCPNetworkStream
             m_oTCPServerDataStream = New Byte() {}
@@ -436,10 +438,12 @@ Public Class RemoteConnection
 
                 End While
             End While
-            oTCPClient.Close()
-            oTCPListener.Stop()
         Catch ex As Exception
             DebugLog.Instance.LogException(Reflection.Assembly.GetExecutingAssembly.ManifestModule.ScopeName, ex)
+        Finally
+            'A reset link or any other failure frees the connection and the port too
+            If oTCPClient IsNot Nothing Then oTCPClient.Close()
+            If oTCPListener IsNot Nothing Then oTCPListener.Stop()
         End Try
 
         m_bEnableThread_TCPServer = False

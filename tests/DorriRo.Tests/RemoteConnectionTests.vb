@@ -86,6 +86,26 @@ Public Class RemoteConnectionTests
                 Serving.Dispose()
                 Dim ServerThread As Threading.Thread = CType(GetType(RemoteConnection).GetField("m_oTCPServerThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Viewer), Threading.Thread)
                 Assert.True(ServerThread.Join(5000))
+
+                ' A link the other end resets ends the loop too, and the port is free again.
+                Viewer.SetupTCPServer(Device)
+                Dim Peer As New Sockets.TcpClient
+                Assert.True(PumpUntil(Function()
+                                          Try
+                                              Peer.Connect(Device.IPAddress, 8003)
+                                              Return True
+                                          Catch ex As Sockets.SocketException
+                                              Return False
+                                          End Try
+                                      End Function, 5000))
+                ' Its socket closed at once with no linger sends a reset (TcpClient.Close would first end the link in order).
+                Peer.LingerState = New Sockets.LingerOption(True, 0)
+                Peer.Client.Close()
+                ServerThread = CType(GetType(RemoteConnection).GetField("m_oTCPServerThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Viewer), Threading.Thread)
+                Assert.True(ServerThread.Join(5000))
+                Dim Listener As New Sockets.TcpListener(IPAddress.Parse(Device.IPAddress), 8003)
+                Listener.Start()
+                Listener.Stop()
             End Using
         Finally
             Tmr.Dispose()
