@@ -11,6 +11,7 @@ Public Class RemoteConnection
 
     Private m_oUDPClient_BroadcastDeviceSend As UdpClient
     Private m_oUDPClient_ConnectionSend As UdpClient
+    Private m_oUDPClient_BroadcastListen As UdpClient
 
     Private m_oTCPClient As TcpClient = New TcpClient
     Private m_oTCPClientNetworkStream As NetworkStream
@@ -100,8 +101,10 @@ Public Class RemoteConnection
             End If
 
         Else
-            'Device Broadcast Thread Listener - Disable
+            'Device Broadcast Thread Listener - Disable: closing its client ends a waiting Receive, so the thread ends and frees the port
             m_bEnableThread_BroadcastListen = False
+            If m_oUDPClient_BroadcastListen IsNot Nothing Then m_oUDPClient_BroadcastListen.Close()
+            If m_oUDPListenThread_BroadcastDevice IsNot Nothing Then m_oUDPListenThread_BroadcastDevice.Join()
         End If
 
     End Sub
@@ -129,6 +132,7 @@ Public Class RemoteConnection
         Try
 
             Dim oUDPClient As New UdpClient(m_iUDPPort_BroadcastDevice)
+            m_oUDPClient_BroadcastListen = oUDPClient
             Dim oIPEndPoint As New IPEndPoint(IPAddress.Any, m_iUDPPort_BroadcastDevice)
 
             While m_bEnableThread_BroadcastListen

@@ -60,6 +60,14 @@ Public Class RemoteConnectionTests
                                           Return Device IsNot Nothing
                                       End Function, 5000))
 
+                ' Hiding the device window frees the port at once, and showing it again finds the serving copy again.
+                Viewer.EnableBroadcastDeviceListening(False)
+                Using Port As New Sockets.UdpClient With {.ExclusiveAddressUse = True}
+                    Port.Client.Bind(New IPEndPoint(IPAddress.Any, 8000))
+                End Using
+                Viewer.EnableBroadcastDeviceListening(True)
+                Assert.True(PumpUntil(Function() Viewer.GetRemoteDevices().Any(Function(d) d.ConnectionName = "bench"), 5000))
+
                 ' A request whose connection is refused leaves the serving copy listening for the next one.
                 Viewer.SendUDPConnectRequestMessage(Device)
                 Threading.Thread.Sleep(2000)
