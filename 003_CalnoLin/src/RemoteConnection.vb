@@ -12,6 +12,7 @@ Public Class RemoteConnection
     Private m_oUDPClient_BroadcastDeviceSend As UdpClient
     Private m_oUDPClient_ConnectionSend As UdpClient
     Private m_oUDPClient_BroadcastListen As UdpClient
+    Private m_oUDPClient_ConnectionListen As UdpClient
 
     Private m_oTCPClient As TcpClient = New TcpClient
     Private m_oTCPClientNetworkStream As NetworkStream
@@ -121,8 +122,10 @@ Public Class RemoteConnection
             End If
 
         Else
-            'Device Connection Thread Listener - Disable
+            'Device Connection Thread Listener - Disable: closing its client ends a waiting Receive, so the thread ends and frees the port
             m_bEnableThread_ConnectionListen = False
+            If m_oUDPClient_ConnectionListen IsNot Nothing Then m_oUDPClient_ConnectionListen.Close()
+            If m_oUDPListenThread_Connection IsNot Nothing Then m_oUDPListenThread_Connection.Join()
         End If
 
 
@@ -188,6 +191,7 @@ Public Class RemoteConnection
         Try
 
             Dim oUDPClient As New UdpClient(m_iUDPPort_Connection)
+            m_oUDPClient_ConnectionListen = oUDPClient
             Dim oIPEndPoint As New IPEndPoint(IPAddress.Any, m_iUDPPort_Connection)
 
             While m_bEnableThread_ConnectionListen

@@ -68,6 +68,13 @@ Public Class RemoteConnectionTests
                 Viewer.EnableBroadcastDeviceListening(True)
                 Assert.True(PumpUntil(Function() Viewer.GetRemoteDevices().Any(Function(d) d.ConnectionName = "bench"), 5000))
 
+                ' Turning remote mode off frees the serving copy's port at once too; turned on again, it listens again.
+                Serving.EnableConnectionRequestListening(False)
+                Using Port As New Sockets.UdpClient With {.ExclusiveAddressUse = True}
+                    Port.Client.Bind(New IPEndPoint(IPAddress.Any, 8001))
+                End Using
+                Serving.EnableConnectionRequestListening(True)
+
                 ' A request whose connection is refused leaves the serving copy listening for the next one.
                 Viewer.SendUDPConnectRequestMessage(Device)
                 Threading.Thread.Sleep(2000)
