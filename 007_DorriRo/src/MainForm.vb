@@ -128,13 +128,12 @@ Public Class MainForm
         m_mainDock.BackColor = Color.FromArgb(255, 231, 232, 235)
     End Sub
     ''' <summary>
-    ''' Opens one calibration window for each "-"-separated part of the command line that contains
-    ''' ".sic", for example "C:\cal.sic".
+    ''' Opens one calibration window for each command-line argument that contains ".sic", for
+    ''' example "C:\my-cals\cal.sic".
     ''' </summary>
     Private Sub CommandProcessing()
         'this handels the command passd for file association
-        Dim Props As String() = Split(Command.Trim, "-")
-        For Each Line As String In Props
+        For Each Line As String In My.Application.CommandLineArgs
             If Line.Contains(".sic") Then
                 Dim Calib As New ConfigReader
                 Calib.Text = "Calibration"
@@ -149,8 +148,7 @@ Public Class MainForm
     ''' </summary>
     Private Sub OpenAgain(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupNextInstanceEventArgs)
         'this handels the command passd for file association
-        Dim Props As String() = Split(String.Join(" ", e.CommandLine).Trim, "-")
-        For Each Line As String In Props
+        For Each Line As String In e.CommandLine
             If Line.Contains(".sic") Then
                 Dim Calib As New ConfigReader
                 Calib.Text = "Calibration"

@@ -213,11 +213,8 @@ Public Class CalFileTests
     <Fact>
     Public Sub AFileOpenedFromTheShellLaterOpensInTheRunningProgram()
         Window()
-        Dim Before As String = Environment.CurrentDirectory
-        Environment.CurrentDirectory = Path.GetDirectoryName(Sic("later")) ' the file by its name alone: the command line is split at "-"
-        Dim Args As New ObjectModel.ReadOnlyCollection(Of String)({"later.sic"})
+        Dim Args As New ObjectModel.ReadOnlyCollection(Of String)({Sic("later-on")})
         GetType(MainForm).GetMethod("OpenAgain", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(DefaultMainForm(), {Nothing, New Microsoft.VisualBasic.ApplicationServices.StartupNextInstanceEventArgs(Args, False)})
-        Environment.CurrentDirectory = Before
         Assert.Contains(Serial, DefaultMainForm().MainDock.Contents.OfType(Of ConfigReader).Select(Function(c) c.FlashCfg?.SerialNumber))
         DefaultMainForm().Close()
     End Sub
