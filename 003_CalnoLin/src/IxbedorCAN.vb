@@ -124,10 +124,9 @@ Public Class IxbedorCAN
 #Region "Events"
 
     ''' <summary>
-    ''' Shared by all instances. Each constructor and each Release replaces or clears the queue used
-    ''' by every instance.
+    ''' Each instance has its own queue, made by its constructor and cleared by its Release.
     ''' </summary>
-    Public Shared DataRxQ As Queue(Of RxData)
+    Public DataRxQ As Queue(Of RxData)
 
     Public Delegate Sub CANAnalyserConnectedDeleg()
     Public Delegate Sub CANAnalyserDisconnectedDeleg()

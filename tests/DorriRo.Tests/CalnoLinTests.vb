@@ -186,6 +186,8 @@ Public Class CalnoLinTests
             RemoveHandler CANWrapper.Instance.CANConnected, OnConnected
             Assert.True(Connected)
             Assert.Equal(enumDeviceType.IXBEDOR_ANALYSER, CANWrapper.Instance.DeviceType)
+            ' A second analyser instance, made and released, leaves this one's received data alone.
+            Call New IxbedorCAN().Release()
 
             Analyser.Send(StandInAnalyser.Heartbeat(1000), StandInAnalyser.Frame(&H18FF0010UI, True, 1, 2, 3))
             Dim Msg As iFaceCANMsg
