@@ -580,18 +580,19 @@ Public Class GearMap
     End Property
 
     ''' <summary>
-    ''' Raw, unscaled values as one comma list: a blank corner, xDimLength gear labels, then for
-    ''' each row its y breakpoint and xDimLength cells. Example, 2 columns by 1 row: "
-    ''' ,R,N,y,c1,c2". The header takes xDimLength + 1 entries, which UpdateValues skips.
+    ''' Raw, unscaled values as one comma list: a blank corner, a gear label per column, then for
+    ''' each row its y breakpoint and a cell per column. The column count is the low 15 bits of
+    ''' xDimLength. Example, 2 columns by 1 row: " ,R,N,y,c1,c2". The header takes the column count
+    ''' + 1 entries, which UpdateValues skips.
     ''' </summary>
     ReadOnly Property ValueString() As String
         Get
             Dim ListString As String = " ,"
-            For j = 0 To (m_GearMap.xDimLength - 1)
+            For j = 0 To ((m_GearMap.xDimLength And 32767) - 1)
                 ListString = ListString & GearLine(j) & ","
             Next
             For i = 0 To m_GearMap.yDimLength - 1
-                For j = 0 To (m_GearMap.xDimLength)
+                For j = 0 To (m_GearMap.xDimLength And 32767)
                     ListString = ListString & CInt(m_GearMap.GearTable(j + i * 11)) & ","
                 Next
             Next
@@ -720,12 +721,11 @@ Public Class GearMap
             ' A trailing comma would otherwise add an empty last entry, which CDbl cannot convert.
             If NewValues.EndsWith(",") Then NewValues = NewValues.Substring(0, NewValues.Length - 1)
             Dim newValueArray() As String = NewValues.Split(",")
-            ' Skips the header: a blank corner plus xDimLength column labels, as written by
-            ' ValueString.
-            Dim index As Integer = m_GearMap.xDimLength + 1
+            ' Skips the header: a blank corner plus a label per column, as written by ValueString.
+            Dim index As Integer = (m_GearMap.xDimLength And 32767) + 1
 
             For i = 0 To m_GearMap.yDimLength
-                For j = 0 To m_GearMap.xDimLength
+                For j = 0 To (m_GearMap.xDimLength And 32767)
                     ' Column 0 of each row is the y breakpoint, scaled by the y gain. Other
                     ' columns are cells scaled by the z gain. Example: a cell of 2.5 with z gain
                     ' 10 stores 25.

@@ -100,6 +100,11 @@ Public Class ZenroZaTests
         GM.zInputLink = 0
         Assert.True(GM.UpdateValues(" ,R,N,1,2,3,4,5,6,-1000,7,8"))
         Assert.Equal({-25S, 2000S}, {GM.Table(1), GM.Table(22)})
+        ' Bit 15 of the x length marks numeric x breakpoints; two columns are edited and listed.
+        GM.xTableLen = &H8002US
+        GM.zInputLink = 1
+        Assert.True(GM.UpdateValues(" ,R,N,-1000,7,8"))
+        Assert.StartsWith(" ,R,N,-1000,70,80,", GM.ValueString)
     End Sub
 
     <Fact>
