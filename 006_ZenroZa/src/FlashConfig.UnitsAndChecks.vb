@@ -160,7 +160,7 @@ Partial Public Class FlashConfig
                     UpdateConfig(True)
                 End If
                 Dim Temp As String = ""
-                For i As Integer = 0 To r.xTableLen - 1
+                For i As Integer = 0 To (r.xTableLen And 32767) - 1
                     For j As Integer = 0 To r.yTableLen - 1
                         Temp = Temp & r.Values(i, j) & ","
                     Next

@@ -365,7 +365,7 @@ Public Partial Class CalCompare
             ctlGearMap.Values = strMap
             ' The map's grid is one larger than its stored lengths in each direction, so xTableLen
             ' 6 gives 7 columns.
-            ctlGearMap.xDimension = DirectCast(Param, GearMap).xTableLen + 1
+            ctlGearMap.xDimension = (DirectCast(Param, GearMap).xTableLen And 32767US) + 1
             ctlGearMap.XLabel = "Gear"
             ctlGearMap.YLabel = (DirectCast(Param, GearMap)).yLinkedUnit
             ctlGearMap.yDimension = (DirectCast(Param, GearMap)).yTableLen + 1

@@ -350,7 +350,7 @@ Partial Public Class ConfigReader
                                     cTxt.Values = cTblValues
                                     ' The grid is one larger than the stored length in each
                                     ' direction. For example, xTableLen = 5 gives xDimension = 6.
-                                    cTxt.xDimension = DirectCast(param, ZenroZa.GearMap).xTableLen + 1
+                                    cTxt.xDimension = (DirectCast(param, ZenroZa.GearMap).xTableLen And &H7FFF) + 1
                                     cTxt.XLabel = "Gear"
                                     cTxt.YLabel = DirectCast(param, ZenroZa.GearMap).yLinkedUnit
                                     cTxt.yDimension = DirectCast(param, ZenroZa.GearMap).yTableLen + 1
