@@ -302,8 +302,16 @@ Public Class TabForm
                                         ' Color.ToString yields text such as "Color [Red]". The
                                         ' bracket is at index 6 and the length is 11, so
                                         ' Substring(7, 11 - 6 - 2) gives "Red", which FromName
-                                        ' turns back into a colour.
-                                        Prop.SetValue(Ctrl, Drawing.Color.FromName((PropNode.InnerText.Substring(PropNode.InnerText.IndexOf("["c) + 1, PropNode.InnerText.Length - PropNode.InnerText.IndexOf("["c) - 2))), Nothing)
+                                        ' turns back into a colour. A custom colour is written as
+                                        ' "Color [A=255, R=10, G=20, B=30]" and is rebuilt from
+                                        ' its four components.
+                                        Dim ColourText As String = PropNode.InnerText.Substring(PropNode.InnerText.IndexOf("["c) + 1, PropNode.InnerText.Length - PropNode.InnerText.IndexOf("["c) - 2)
+                                        If ColourText.Contains("=") Then
+                                            Dim Argb As Integer() = ColourText.Split(","c).Select(Function(Part) Integer.Parse(Part.Split("="c)(1))).ToArray()
+                                            Prop.SetValue(Ctrl, Drawing.Color.FromArgb(Argb(0), Argb(1), Argb(2), Argb(3)), Nothing)
+                                        Else
+                                            Prop.SetValue(Ctrl, Drawing.Color.FromName(ColourText), Nothing)
+                                        End If
                                     ElseIf Prop.PropertyType Is GetType(CANProcessorMessages.EndianType) Then
                                         Prop.SetValue(Ctrl, System.Enum.Parse(GetType(CANProcessorMessages.EndianType), PropNode.InnerText), Nothing)
                                     ElseIf Prop.PropertyType Is GetType(SimpleTextControl.SimpleTxtCtrl.CtrlType) Then

@@ -387,6 +387,11 @@ Public Class ParametersDashboardTests
         Dim Note As LiveNotes.LiveNotes = Tab.Controls.OfType(Of LiveNotes.LiveNotes)().Single()
         Assert.Equal({"idle check", "60"}, {Note.Notes, Note.Controls(0).Height.ToString()})
         Assert.True(PumpUntil(Function() Tab.Controls.OfType(Of TimeGraphControl.TimeGraph)().Single().NumActiveParameters = 1)) ' Speed's series is left out
+        ' A colour saved as a custom colour, not a named one, is read back as that colour.
+        Dim Saved As New Xml.XmlDocument()
+        Saved.LoadXml("<Tab><ControlV2><Type>LiveNotes.LiveNotes</Type><BackColor>Color [A=255, R=10, G=20, B=30]</BackColor></ControlV2></Tab>")
+        Assert.True(Tab.LoadControlsFromXML(Saved.DocumentElement))
+        Assert.Equal(Color.FromArgb(10, 20, 30).ToArgb(), Tab.Controls.OfType(Of LiveNotes.LiveNotes)().Last().BackColor.ToArgb())
         Menu("Close Tab")
         Assert.Empty(Again.MainDock.Contents.OfType(Of TabForm)())
         Again.Close()
