@@ -170,6 +170,26 @@ Public Class CANMessageDescribe
 
             End If
 
+            ' Every number is read once before anything is changed, so a field that is not a
+            ' number changes nothing and the dialog stays open with a message.
+            Try
+                Convert.ToUInt32(CPMsgIDCmb.Text, 16)
+                For Each Field As TextBox In {CPStartBitTxt, CPLenTxt}
+                    Integer.Parse(Field.Text)
+                Next
+                For Each Field As TextBox In {CPGainTxt, CPOffsetTxt, CPFilterTxt, CPErrorMinTxt, CPErrorMaxTxt, CPViewableMinTxt, CPViewableMaxTxt}
+                    Double.Parse(Field.Text)
+                Next
+                If MultiplexedChk.Checked AndAlso (MUXParamReferenceChk.Checked = False OrElse CPMUXParamCmb.Text <> "") Then
+                    For Each Field As TextBox In {CPMUXStartBitTxt, CPMUXLengthTxt, CPMUXValueTxt}
+                        Integer.Parse(Field.Text)
+                    Next
+                End If
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException OrElse TypeOf ex Is ArgumentException
+                MessageBox.Show("Please enter a valid number in each field", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
+            End Try
+
             'Check if it is used for a multiplexer value
             Dim bMultiIndex As Boolean = False
             ' A parameter with no stored name is new, so nothing can reference it yet and the link

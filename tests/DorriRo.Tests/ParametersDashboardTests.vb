@@ -143,6 +143,24 @@ Public Class ParametersDashboardTests
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "Mode", .MsgID = &H200, .Len = 8})
         CANProcessorMessages.Instance.AddNewCANParameter(New CANParameter With {.Name = "ModeVal", .MsgID = &H200, .Multiplexed = True, .MUXParameterRef = "Mode"})
         Sel.LoadList()
+        ' A gain that is not a number changes nothing: the dialog stays open with a message and the
+        ' links keep the old name.
+        Dim Boxes As New List(Of String)
+        Using Answers = Answer(DialogResult.Yes), Shut = Every(Sub()
+                                                                   For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(b) b.GetType.Name = "MessageBoxForm" AndAlso b.Visible).ToArray()
+                                                                       Boxes.Add(F.Text)
+                                                                       F.DialogResult = DialogResult.OK
+                                                                   Next
+                                                               End Sub)
+            Dim Edit As New CANMessageDescribe(Param("Mode"))
+            Find(Of TextBox)(Edit, "CPNameTxt").Text = "Gear"
+            Find(Of TextBox)(Edit, "CPGainTxt").Text = "x"
+            Edit.OKCmdClick(Nothing, EventArgs.Empty)
+            Assert.Equal(DialogResult.None, Edit.DialogResult)
+            Edit.CancelCmdClick(Nothing, EventArgs.Empty)
+        End Using
+        Assert.Contains("Error", Boxes)
+        Assert.Equal("Mode", Param("ModeVal").MUXParameterRef)
         Find(Of ObjectListView)(Sel, "folv").SelectedObjects = {Param("Mode")}
         Using Answers = Answer(DialogResult.Yes), Dialog = OnDialog(Of CANMessageDescribe)(Sub(D) Describe(D, "Gear", "0", Sub() Find(Of ComboBox)(D, "CPMsgIDCmb").Text = "300"))
             Sel.TVDoubleClick(Nothing, EventArgs.Empty)
