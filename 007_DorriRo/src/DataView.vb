@@ -4,6 +4,7 @@ Imports BrightIdeasSoftware
 Imports System.Drawing.Drawing2D
 Imports ZalviRio
 Imports System.IO
+Imports System.Globalization
 Imports System.Collections.Generic
 Imports System.Windows.Forms.ListViewItem
 Imports System.Windows.Forms.ToolStripMenuItem
@@ -98,13 +99,13 @@ Public Class DataView
                                 LoadTraces(Tokens(x))
                             End If
                         Next
-                        If Double.TryParse(Tokens(2), Temp) Then
+                        If Double.TryParse(Tokens(2), NumberStyles.Float, CultureInfo.InvariantCulture, Temp) Then
                             PosInf.BandMin = Temp
                             For Each p As GraphPane In ZG1.MasterPane.PaneList
                                 p.XAxis.Scale.Min = Temp
                             Next
                         End If
-                        If Double.TryParse(Tokens(3), Temp) Then
+                        If Double.TryParse(Tokens(3), NumberStyles.Float, CultureInfo.InvariantCulture, Temp) Then
                             PosInf.BandMax = Temp
 
                             For Each p As GraphPane In ZG1.MasterPane.PaneList
@@ -125,13 +126,13 @@ Public Class DataView
                                         LoadTraces(Tokens(x))
                                     End If
                                 Next
-                                If Double.TryParse(Tokens(2), Temp) Then
+                                If Double.TryParse(Tokens(2), NumberStyles.Float, CultureInfo.InvariantCulture, Temp) Then
                                     PosInf.BandMin = Temp
                                     For Each p As GraphPane In ZG1.MasterPane.PaneList
                                         p.XAxis.Scale.Min = Temp
                                     Next
                                 End If
-                                If Double.TryParse(Tokens(3), Temp) Then
+                                If Double.TryParse(Tokens(3), NumberStyles.Float, CultureInfo.InvariantCulture, Temp) Then
                                     PosInf.BandMax = Temp
 
                                     For Each p As GraphPane In ZG1.MasterPane.PaneList
@@ -182,10 +183,10 @@ Public Class DataView
                         If Int32.TryParse(Seps(2), TempInt) Then
                             trace.LineColor = System.Drawing.Color.FromArgb(TempInt)
                         End If
-                        If Double.TryParse(Seps(3), TempDbl) Then
+                        If Double.TryParse(Seps(3), NumberStyles.Float, CultureInfo.InvariantCulture, TempDbl) Then
                             trace.Min = TempDbl
                         End If
-                        If Double.TryParse(Seps(4), TempDbl) Then
+                        If Double.TryParse(Seps(4), NumberStyles.Float, CultureInfo.InvariantCulture, TempDbl) Then
                             trace.Max = TempDbl
                         End If
 
@@ -206,7 +207,7 @@ Public Class DataView
     Protected Overrides Function GetPersistString() As String
         ' The six Rvs fillers keep trace entries at token 10, where the persist constructor reads
         ' them. The X range is taken from the first lane only.
-        Return "DataView," & m_FileName & "," & ZG1.GraphPane.XAxis.Scale.Min.ToString & "," & ZG1.GraphPane.XAxis.Scale.Max.ToString & ",Rvs1,Rvs2,Rvs3,Rvs4,Rvs5,Rvs6," & GetTracePersistentString()
+        Return "DataView," & m_FileName & "," & ZG1.GraphPane.XAxis.Scale.Min.ToString(CultureInfo.InvariantCulture) & "," & ZG1.GraphPane.XAxis.Scale.Max.ToString(CultureInfo.InvariantCulture) & ",Rvs1,Rvs2,Rvs3,Rvs4,Rvs5,Rvs6," & GetTracePersistentString()
     End Function
 
     Private Function GetTracePersistentString() As String
@@ -218,7 +219,7 @@ Public Class DataView
                     ' "1##RPM##-65536##0##8000," for a red trace in the second lane. Trace names
                     ' must not contain a comma or ##, as these are the separators LoadTraces and
                     ' CheckTraceMatches split on.
-                    Out = Out & i.ToString & "##" & C.Label.Text & "##" & C.Color.ToArgb.ToString & "##" & ZG1.MasterPane.PaneList(i).YAxisList(C.YAxisIndex).Scale.Min.ToString & "##" & ZG1.MasterPane.PaneList(i).YAxisList(C.YAxisIndex).Scale.Max.ToString & ","
+                    Out = Out & i.ToString & "##" & C.Label.Text & "##" & C.Color.ToArgb.ToString & "##" & ZG1.MasterPane.PaneList(i).YAxisList(C.YAxisIndex).Scale.Min.ToString(CultureInfo.InvariantCulture) & "##" & ZG1.MasterPane.PaneList(i).YAxisList(C.YAxisIndex).Scale.Max.ToString(CultureInfo.InvariantCulture) & ","
 
                 End If
             Next

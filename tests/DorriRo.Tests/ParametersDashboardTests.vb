@@ -266,13 +266,21 @@ Public Class ParametersDashboardTests
         Assert.Matches("^Time 00:00:0(1\.99|2\.00)\d$", Find(Of StatusStrip)(View, "statusStrip1").Items(0).Text)
         Assert.Equal(2000.0, Find(Of ListView)(View, "OLV").Items.Cast(Of OLVListItem).Select(Function(i) CType(i.RowObject, DataViewType)).First(Function(t) t.Name = "Rpm").LiveValue)
 
+        ' Saved and restored where the decimal separator is a comma, the X range is kept.
+        Graph.GraphPane.XAxis.Scale.Min = 1.5
+        Graph.GraphPane.XAxis.Scale.Max = 2.5
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Dim Template As String = CStr(GetType(DataView).GetMethod("GetPersistString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(View, Nothing))
         ' With the same traces also saved as the last layout, the restored window draws them once.
         SaveSetting("ZalvaTia", "Dataview", "LastLayout", Template.Substring(Template.IndexOf("Rvs6,") + 5))
         Dim Restored As New DataView(Template)
+        Threading.Thread.CurrentThread.CurrentCulture = Culture
         SaveSetting("ZalvaTia", "Dataview", "LastLayout", "")
         Dim Traces = Find(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(2).CurveList.Skip(1)
         Assert.Equal({"Rpm"}, Traces.Select(Function(c) c.Label.Text))
+        Dim Axis As ZedGraph.Scale = Find(Of ZedGraph.ZedGraphControl)(Restored, "ZG1").MasterPane.PaneList(2).XAxis.Scale
+        Assert.Equal({1.5, 2.5}, {Axis.Min, Axis.Max})
         Assert.Equal(Lane.CurveList(1).Color, Traces.First().Color)
 
         ' A middle-button drag, the first lane holding no trace, stops at the last sample.
