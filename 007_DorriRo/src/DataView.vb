@@ -844,12 +844,14 @@ Public Class DataView
 
         Dim ZGP As GraphPane = ZG1.MasterPane.FindPane(mousept)
         ' Only curves with a visible label are offered for removal, which leaves out the cursor
-        ' curve.
-        For Each crv As CurveItem In ZGP.CurveList
-            If crv.Label.IsVisible Then
-                AddHandler RemoveTraces.DropDownItems.Add(crv.Label.Text).Click, AddressOf RemoveTrace
-            End If
-        Next
+        ' curve. Outside every lane, such as in the margin, there is none to offer.
+        If ZGP IsNot Nothing Then
+            For Each crv As CurveItem In ZGP.CurveList
+                If crv.Label.IsVisible Then
+                    AddHandler RemoveTraces.DropDownItems.Add(crv.Label.Text).Click, AddressOf RemoveTrace
+                End If
+            Next
+        End If
 
         Dim Found As Boolean
         For Each Dt As DataViewType In Curves
@@ -943,7 +945,7 @@ Public Class DataView
         Dim Pane As GraphPane = ZG1.MasterPane.FindPane(ZG1.PointToClient(RightClickPt))
 
         For Each DT As DataViewType In Curves
-            If DT.Name = CType(sender, ToolStripMenuItem).Text Then
+            If Pane IsNot Nothing AndAlso DT.Name = CType(sender, ToolStripMenuItem).Text Then
                 AddNewTraceToPane(DT, Pane)
                 Exit For
             End If

@@ -294,6 +294,18 @@ Public Class ParametersDashboardTests
         Cursor.Position = Graph.PointToScreen(New Point(CInt(Graph.GraphPane.GeneralTransform(2.0, 0, ZedGraph.CoordType.AxisXYScale).X), Y))
         View.ZG1KeyUp(Graph, New KeyEventArgs(Keys.Subtract))
         Assert.Equal({1.0, 3.0}, {Graph.GraphPane.XAxis.Scale.Min, Graph.GraphPane.XAxis.Scale.Max})
+
+        ' A right-click in the gap between two lanes, outside every lane, offers no trace to
+        ' remove, and adding one from there changes no lane.
+        Dim Menu As New ContextMenuStrip()
+        Dim Gap As New Point(CInt(Lane.Rect.Left + Lane.Rect.Width / 2), CInt((Graph.MasterPane.PaneList(1).Rect.Bottom + Lane.Rect.Top) / 2))
+        Assert.Null(Graph.MasterPane.FindPane(Gap))
+        Cursor.Position = Graph.PointToScreen(Gap)
+        GetType(DataView).GetMethod("ContextMenuBuilder", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(View, {Graph, Menu, Gap, ZedGraph.ZedGraphControl.ContextMenuObjectState.Background})
+        Dim Items = Menu.Items.OfType(Of ToolStripMenuItem)()
+        Assert.Empty(Items.Single(Function(i) i.Text = "Remove Trace").DropDownItems)
+        Items.Single(Function(i) i.Text = "Add Trace").DropDownItems(0).PerformClick()
+        Assert.Equal({"", "", "Rpm"}, Graph.MasterPane.PaneList.Select(Function(p) String.Join(" ", p.CurveList.Skip(1).Select(Function(c) c.Label.Text))))
         View.Dispose()
         Restored.Dispose()
     End Sub
